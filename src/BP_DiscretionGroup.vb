@@ -54,6 +54,7 @@ Public Class BP_DiscretionGroup
     ''' method begins no transaction itself. It commits, or on error rolls back, bTrans.
     ''' </summary>
     Public Function Save()
+        Dim bTrans As Boolean = BeginTrans("DataSource")
         Try
             Dim psSQL As String
             psSQL = "INSERT INTO BP_DiscretionGroup(ProposalId, Version, DiscretionDate "

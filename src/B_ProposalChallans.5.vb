@@ -1,7 +1,6 @@
 Imports RALNETEC.DataAccess
 
 Partial Public Class B_ProposalChallans
-    Public Property RSAppID As Integer
 
     ''' <summary>
     ''' Fills the properties from one row by column name. Every listed column must be present, since

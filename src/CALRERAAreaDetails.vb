@@ -1,5 +1,4 @@
 Imports System.Text
-Imports System.Text.StringBuilder
 Imports RALNETEC.DataAccess
 
 ''' <summary>

@@ -570,7 +570,7 @@ Public Class CALRERAPlotDetails
         Dim lbValue As Boolean
 
         Try
-            lbValue = BeginTrans(gsTCDataSource)
+            lbValue = BeginTrans(TCDataSource)
 
             lsSQL = "UPDATE BPTMC_PlotDetails SET "
             lsSQL = lsSQL & " AreaZone =  " & GetQuote(msAreaZone) & "," & vbCrLf
@@ -638,11 +638,11 @@ Public Class CALRERAPlotDetails
             lsSQL = lsSQL & " WHERE ProposalID = " & ProposalID
             If plPlotDetailID <> 0 Then lsSQL = lsSQL & " And PlotDetailID = " & plPlotDetailID
 
-            UpdateData(lsSQL, gsTCDataSource)
+            UpdateData(lsSQL, TCDataSource)
 
-            CommitTrans(lbValue, gsTCDataSource)
+            CommitTrans(lbValue, TCDataSource)
         Catch Ex As Exception
-            RollBackTrans(lbValue, gsTCDataSource)
+            RollBackTrans(lbValue, TCDataSource)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "UpdatePlotDetails", Ex.Message)
         End Try
 
@@ -653,7 +653,7 @@ Public Class CALRERAPlotDetails
         Dim lbValue As Boolean
 
         Try
-            lbValue = BeginTrans(gsTCDataSource)
+            lbValue = BeginTrans(TCDataSource)
 
 
             lsSQL = "INSERT INTO BPTMC_PlotDetails(" & vbCrLf
@@ -701,19 +701,19 @@ Public Class CALRERAPlotDetails
 
             lsSQL = lsSQL & ")" & vbCrLf
 
-            AddData(lsSQL, "CALRERA_PlotDetails", gsTCDataSource)
-            CommitTrans(lbValue, gsTCDataSource)
+            AddData(lsSQL, "CALRERA_PlotDetails", TCDataSource)
+            CommitTrans(lbValue, TCDataSource)
 
             CreatePlotDetails = mlProposalID
         Catch Ex As Exception
-            RollBackTrans(lbValue, gsTCDataSource)
+            RollBackTrans(lbValue, TCDataSource)
             CreatePlotDetails = -1
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "CreatePlotDetails", Ex.Message)
         End Try
 
     End Function
 
-    Public Function GetPlotDetailsRecord(ByVal plProposalID As Long, Optional ByVal plPlotDetailID As Long = 0, Optional ByVal plActionID As Long = 0, Optional ByVal psDataSource As String = gsTCDataSource)
+    Public Function GetPlotDetailsRecord(ByVal plProposalID As Long, Optional ByVal plPlotDetailID As Long = 0, Optional ByVal plActionID As Long = 0, Optional ByVal psDataSource As String = TCDataSource)
         Dim lsSQL As String
         Dim lodsPlotDetail As New DataSet
 
@@ -772,7 +772,7 @@ Public Class CALRERAPlotDetails
             If plPlotDetailID <> 0 Then lsSQL = lsSQL & " And PlotDetailID = " & plPlotDetailID
             If plActionID <> 0 Then lsSQL = lsSQL & " And ActionID = " & plActionID
 
-            lodsPlotDetail = GetData(lsSQL, , , gsTCDataSource)
+            lodsPlotDetail = GetData(lsSQL, , , TCDataSource)
 
             Return lodsPlotDetail
 

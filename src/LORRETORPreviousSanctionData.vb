@@ -1142,7 +1142,7 @@ Public Class LORRETORPreviousSanctionData
     ''' function ends without a Return and yields the Integer default 0. A failed query therefore
     ''' looks the same as a proposal with no previous sanction.
     ''' </summary>
-    Public Function getCurrentActive(ByVal plProposalID As Long) As [Integer]
+    Public Function getCurrentActive(ByVal plProposalID As Long) As Integer
         Dim msbSQL As New StringBuilder
         Try
             ' isnull turns "no sanction rows for this proposal" into 0 instead of NULL. For

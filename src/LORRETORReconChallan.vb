@@ -384,4 +384,8 @@ Public Class LORRETORReconChallan
         GetReconcilitionChallanSQLCondition = msSQLCondition
     End Function
 #End Region
+    Public Enum FetchReconciliationChallanListbyCriteria
+        ProposalIDwithChallanID = 1
+        ProposalID = 2
+    End Enum
 End Class

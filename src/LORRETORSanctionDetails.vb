@@ -5,6 +5,9 @@ Imports System.Text
 
 Public Class LORRETORSanctionDetails
 #Region "Declarations"
+    Private Const cDataSource As String = "DataSource"
+    Private Const cTCDataSource As String = TCDataSource
+    Private Const cModuleName As String = "RALNETEC.BPAMS.FormTemplates"
     Private msCCNo As String
     Private msAutoDCRKey As String
     Private mlProposalID As Long = 0

@@ -984,7 +984,7 @@ Public Class NTExtract
         Dim strSQL As New StringBuilder
         Try
             Dim ldsULCList As New DataSet
-            Dim lynewNTULC As New NTULC
+            Dim lynewNTULC As New NTULCTMC
             ldsULCList = lynewNTULC.GetULCList(plProposalID, plExtractDetailID)
             ' Any row in the first ULC table blocks the delete, so the caller must remove the
             ' ULC records first.

@@ -735,7 +735,7 @@ Public Class NTPropertyCard
         Dim objSB As New StringBuilder
         Try
             Dim lbDeleteFlag As Boolean
-            Dim loNTULC As New NTULC
+            Dim loNTULC As New NTULCTMC
             Dim loCardULCDS As DataSet = loNTULC.GetULCList(plProposalID, plCardDetailID)
             lbDeleteFlag = True
             psErrorMsg = ""

@@ -1,7 +1,6 @@
 Imports System.Text
 Imports RALNETEC.DataAccess
 Imports CSMsgFLow
-Imports System.String
 
 Partial Public Class ProposalAppendixA
 

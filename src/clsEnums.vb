@@ -1259,6 +1259,11 @@ Public Class clsEnums
         ByAuthority = 2
         ByArchitect = 4
         BySite = 5
+        ''' <summary>
+        ''' The final plot details, read when no check type is given.
+        ''' </summary>
+        Final = 6
+        PlotDetails = Final
 
     End Enum
 

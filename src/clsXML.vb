@@ -349,7 +349,7 @@ FoundNode:
     ''' Builds one row per FLOOR element under each PWORK of each BUILDING found under
     ''' psNodeName. Tag names are compared in upper case.
     ''' </summary>
-    Public Function readBuildingDetailsLORRETOR(ByVal psNodeName As String, ByRef pvBldgCount) As System.Data.DataSet
+    Public Function readBuildingDetailsLORRETOR(ByVal psNodeName As String, ByRef pvBldgCount As Object) As System.Data.DataSet
         Call CreateRecordSetForFloorDetails()
         Dim liCount As Integer
         Dim lsFloorFromDb As String

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_ULCUS84Details (ULCUS84DetailID serial PRIMARY KEY, ULCUS84ID bigint);

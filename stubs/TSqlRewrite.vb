@@ -1,0 +1,134 @@
+' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
+' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
+' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts). String literals are left alone.
+' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
+Imports System.Collections.Generic
+Imports System.Text
+Imports System.Text.RegularExpressions
+
+Namespace RALNETEC.DataAccess
+
+    Friend Module TSqlRewrite
+
+        ' Simple replacements, applied in order outside string literals.
+        Private ReadOnly mobjRules As String(,) = {
+            {"\bISNULL\s*\(", "COALESCE("},
+            {"\b(DATEDIFF|DATEADD)\s*\(\s*([A-Za-z]+)\s*,", "$1('$2',"},
+            {"\[([A-Za-z_][A-Za-z0-9_$#]*)\]", "$1"},
+            {"\[([^\]\x01]+)\]", """$1"""},
+            {"\bAS\s+DATETIME\b", "AS timestamp"},
+            {"\bAS\s+(SMALLDATETIME|DATETIME2)\b", "AS timestamp"},
+            {"\bAS\s+TINYINT\b", "AS smallint"},
+            {"\bAS\s+BIT\b", "AS smallint"},
+            {"\bAS\s+NVARCHAR\b", "AS varchar"},
+            {"\bAS\s+N?VARCHAR\s*\(\s*MAX\s*\)", "AS text"},
+            {"\bAS\s+MONEY\b", "AS numeric"},
+            {"\bAS\s+FLOAT\b", "AS float8"}
+        }
+
+        ' CONVERT styles as PostgreSQL formats.
+        Private ReadOnly mobjStyles As New Dictionary(Of String, String) From {
+            {"100", "Mon DD YYYY HH12:MIAM"}, {"101", "MM/DD/YYYY"}, {"102", "YYYY.MM.DD"}, {"103", "DD/MM/YYYY"},
+            {"104", "DD.MM.YYYY"}, {"105", "DD-MM-YYYY"}, {"106", "DD Mon YYYY"}, {"107", "Mon DD, YYYY"},
+            {"108", "HH24:MI:SS"}, {"110", "MM-DD-YYYY"}, {"111", "YYYY/MM/DD"}, {"112", "YYYYMMDD"},
+            {"120", "YYYY-MM-DD HH24:MI:SS"}, {"121", "YYYY-MM-DD HH24:MI:SS.MS"}}
+
+        Public Function Rewrite(ByVal psSQL As String) As String
+            Dim lobjLiterals As New List(Of String)
+            ' N'..' is a plain literal; then every literal is set aside as \x01n\x01.
+            Dim lsSQL As String = Regex.Replace(psSQL, "(?<![A-Za-z0-9_])[Nn]'", "'")
+            lsSQL = Regex.Replace(lsSQL, "'(?:[^']|'')*'", Function(m)
+                                                              lobjLiterals.Add(m.Value)
+                                                              Return ChrW(1) & (lobjLiterals.Count - 1) & ChrW(1)
+                                                          End Function)
+            For liRule As Integer = 0 To mobjRules.GetLength(0) - 1
+                lsSQL = Regex.Replace(lsSQL, mobjRules(liRule, 0), mobjRules(liRule, 1), RegexOptions.IgnoreCase)
+            Next
+            lsSQL = RewriteConvert(lsSQL, lobjLiterals)
+            lsSQL = RewriteTop(lsSQL)
+            lsSQL = Regex.Replace(lsSQL, "^\s*EXEC(?:UTE)?\s+([A-Za-z0-9_.$]+)\s*(.*?)\s*;?\s*$", _
+                                  Function(m) "SELECT * FROM " & m.Groups(1).Value & "(" & Regex.Replace(m.Groups(2).Value, "@(\w+)\s*=", "$1 =>") & ")", _
+                                  RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Return Regex.Replace(lsSQL, ChrW(1) & "(\d+)" & ChrW(1), Function(m) lobjLiterals(CInt(m.Groups(1).Value)))
+        End Function
+
+        ''' <summary>Index of the ')' that closes the '(' before piStart, or -1.</summary>
+        Private Function CloseParen(ByVal psSQL As String, ByVal piStart As Integer) As Integer
+            Dim liDepth As Integer = 0
+            For liIndex As Integer = piStart To psSQL.Length - 1
+                Select Case psSQL(liIndex)
+                    Case "("c : liDepth += 1
+                    Case ")"c
+                        If liDepth = 0 Then Return liIndex
+                        liDepth -= 1
+                End Select
+            Next
+            Return -1
+        End Function
+
+        ''' <summary>Splits the arguments between piStart and piEnd at top-level commas.</summary>
+        Private Function SplitArgs(ByVal psText As String) As List(Of String)
+            Dim lobjArgs As New List(Of String)
+            Dim liDepth As Integer = 0, liFrom As Integer = 0
+            For liIndex As Integer = 0 To psText.Length - 1
+                Select Case psText(liIndex)
+                    Case "("c : liDepth += 1
+                    Case ")"c : liDepth -= 1
+                    Case ","c
+                        If liDepth = 0 Then lobjArgs.Add(psText.Substring(liFrom, liIndex - liFrom).Trim()) : liFrom = liIndex + 1
+                End Select
+            Next
+            lobjArgs.Add(psText.Substring(liFrom).Trim())
+            Return lobjArgs
+        End Function
+
+        ''' <summary>CONVERT(type, x) as CAST(x AS type); with a style, to_char / to_timestamp.</summary>
+        Private Function RewriteConvert(ByVal psSQL As String, ByVal pobjLiterals As List(Of String)) As String
+            Dim lobjMatch As Match = Regex.Match(psSQL, "\bCONVERT\s*\(", RegexOptions.IgnoreCase)
+            While lobjMatch.Success
+                Dim liOpen As Integer = lobjMatch.Index + lobjMatch.Length
+                Dim liClose As Integer = CloseParen(psSQL, liOpen)
+                If liClose < 0 Then Exit While
+                Dim lobjArgs As List(Of String) = SplitArgs(psSQL.Substring(liOpen, liClose - liOpen))
+                Dim lsType As String = lobjArgs(0)
+                Dim lsCast As String = Rewrite("CAST(x AS " & lsType & ")")
+                lsType = lsCast.Substring(10, lsCast.Length - 11)
+                Dim lsFormat As String = Nothing
+                Dim lsNew As String
+                If lobjArgs.Count > 2 AndAlso mobjStyles.TryGetValue(lobjArgs(2), lsFormat) Then
+                    If Regex.IsMatch(lsType, "char|text", RegexOptions.IgnoreCase) Then
+                        lsNew = "to_char(" & lobjArgs(1) & ", '" & lsFormat & "')"
+                    Else
+                        lsNew = "CAST(to_timestamp(" & lobjArgs(1) & ", '" & lsFormat & "') AS " & lsType & ")"
+                    End If
+                Else
+                    lsNew = "CAST(" & lobjArgs(1) & " AS " & lsType & ")"
+                End If
+                psSQL = psSQL.Substring(0, lobjMatch.Index) & lsNew & psSQL.Substring(liClose + 1)
+                lobjMatch = Regex.Match(psSQL, "\bCONVERT\s*\(", RegexOptions.IgnoreCase)
+            End While
+            Return psSQL
+        End Function
+
+        ''' <summary>SELECT [DISTINCT] TOP n ... as SELECT ... LIMIT n, at the end of the statement or
+        ''' of the bracketed sub-query it stands in.</summary>
+        Private Function RewriteTop(ByVal psSQL As String) As String
+            Dim lobjPattern As New Regex("\bSELECT(\s+DISTINCT)?\s+TOP\s*\(?\s*(\d+)\s*\)?\s", RegexOptions.IgnoreCase)
+            Dim lobjMatch As Match = lobjPattern.Match(psSQL)
+            While lobjMatch.Success
+                Dim liEnd As Integer = CloseParen(psSQL, lobjMatch.Index)
+                Dim lsLimit As String = " LIMIT " & lobjMatch.Groups(2).Value & " "
+                If liEnd < 0 Then
+                    Dim lsRest As String = psSQL.TrimEnd()
+                    liEnd = lsRest.Length - If(lsRest.EndsWith(";"), 1, 0)
+                End If
+                psSQL = psSQL.Substring(0, liEnd) & lsLimit & psSQL.Substring(liEnd)
+                psSQL = psSQL.Substring(0, lobjMatch.Index) & "SELECT" & lobjMatch.Groups(1).Value & " " & psSQL.Substring(lobjMatch.Index + lobjMatch.Length)
+                lobjMatch = lobjPattern.Match(psSQL)
+            End While
+            Return psSQL
+        End Function
+
+    End Module
+
+End Namespace

@@ -1,0 +1,1 @@
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
