@@ -8,5 +8,12 @@ dotnet build "$root/tests/RALNETECBPAMS.Tests.vbproj" -nologo -v q
 [ $load = 1 ] && bash "$root/src/Database/load.sh"
 export MONO_IOMAP=all
 unset DISPLAY
+out=$(mktemp)
+rc=0
 mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-  "$root/tests/bin/Debug/net48/RALNETECBPAMS.Tests.dll" -noshadow "$@"
+  "$root/tests/bin/Debug/net48/RALNETECBPAMS.Tests.dll" -noshadow "$@" | tee "$out" || rc=$?
+# The summary as 'N passed, N failed, N skipped'.
+sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$out" |
+  awk '{ t += $1; e += $2; f += $3; s += $4 } END { if (NR) printf "xunit: %d passed, %d failed, %d skipped\n", t - e - f - s, e + f, s }'
+rm -f "$out"
+exit $rc
