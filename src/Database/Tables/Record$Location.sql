@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Record$Location (LocationID serial PRIMARY KEY, LocationFlag int, category int);
