@@ -403,10 +403,12 @@ Public Class CALRERAChargesCalculation
                     Next
 
                     ' An empty area formula becomes "0", so a rule with no area gives just its
-                    ' default amount.
+                    ' default amount. An empty condition becomes "0" too, so e_eval gets no
+                    ' empty text; the row still applies through the Else branch below.
                     If Len(Trim(lsEvalArea)) = 0 Then
                         lsEvalArea = "0"
                     End If
+                    If Len(Trim(lsEvalCondition)) = 0 Then lsEvalCondition = "0"
 
                     e_eval(CStr(lsEvalCondition), ERetVal)
                     ' True converts to -1 when compared with a Double, so the condition counts

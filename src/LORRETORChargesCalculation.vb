@@ -724,6 +724,8 @@ Public Class LORRETORChargesCalculation
 
                     'IF AREA IS EMPTY THEN CONSIDER IT AS 0 .
                     If Len(Trim(sTmpArea)) = 0 Then sTmpArea = "0"
+                    'IF CONDITION IS EMPTY, EVALUATE "0"; THE ROW STILL APPLIES THROUGH THE ELSE BELOW.
+                    If Len(Trim(sTmpCondition)) = 0 Then sTmpCondition = "0"
 
                     'Checking the condition
                     e_eval(sTmpCondition, blnCon)
