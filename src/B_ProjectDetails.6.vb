@@ -62,6 +62,7 @@ Partial Public Class B_ProjectDetails
                      .Append(" Developer_EmailId,Developer_LicenceNo,CaseType,Category,ProjectType,ApplicationType,ProposalDate,") _
                      .Append(" OwnerPincode,CaseDept, NoofSubmission, ApprovedOn, CaseTrack, DependentName,SpecialProjectType,BP.ApprovedByID,BP.ApprByName,BP.DeveloperID, ") _
                      .Append(" BP.Address1,BP.Address2,BP.City,BP.LandlineNumber,BP.LocationID,BP.DwgSrcId,BP.OrgID, BP.ThreadId,BP.ConsultantID, BP.InitiatorType, BP.ProjectRiskLavel ") _
+                     .Append(" ,BP.OwnerAadhar,BP.Ref_File_No,BP.CertifyingOrgID,BP.ProjofFlowVer,BP.ConsultantType,BP.ProjectID,BP.ProjectSource,BP.OwnerParentName,BP.ProjectNature,BP.UniqueProjNum,BP.DevelopmentArea,BP.SubDevelopmentArea,BP.AreaSubZone,BP.PlanScrutinyType ") _
                      .Append(" From B_ProjectDetails BP ") _
                      .Append(" Inner Join B_ProjectSiteVisits PS On PS.ProposalID=BP.ProposalId ") _
                      .Append(" Where  PS.ActionId=").Append(piActionId) _

@@ -128,6 +128,8 @@ Namespace RALNETEC.DataAccess
                     For Each lobjEntry As DictionaryEntry In pobjParams
                         Dim lobjParam = CType(lobjEntry.Value, DBParameter)
                         Dim lobjValue As Object = If(lobjParam.Value, DBNull.Value)
+                        ' As SqlClient does, a date parameter handed text takes the date that text names.
+                        If TypeOf lobjValue Is String AndAlso (lobjParam.Type = DbType.Date OrElse lobjParam.Type = DbType.DateTime) Then lobjValue = Convert.ToDateTime(lobjValue, CultureInfo.InvariantCulture)
                         lobjCommand.Parameters.Add(New NpgsqlParameter(lobjParam.Name.TrimStart("@"c), lobjValue) With {.DbType = lobjParam.Type})
                     Next
                 End If

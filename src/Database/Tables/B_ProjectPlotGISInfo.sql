@@ -1,0 +1,11 @@
+CREATE TABLE dbo.B_ProjectPlotGISInfo (ID serial PRIMARY KEY, ProposalId int, Zone varchar(200), ward varchar(200),
+  village varchar(200), villageCode varchar(50), airportBoundary varchar(200), crz varchar(200), ctsFp varchar(200),
+  ctsNo varchar(200), dpRoads varchar(200), dpZones varchar(200), existingRoads varchar(200), forest varchar(200),
+  heightRestriction varchar(200), heritage varchar(200), highTensionLine varchar(200), highways varchar(200),
+  layoutName varchar(200), zalromex varchar(200), mmrda varchar(200), modification varchar(200), nallas varchar(200),
+  pipeLine varchar(200), precinct varchar(200), railRoads varchar(200), realignment varchar(200), relocation varchar(200),
+  reservation varchar(200), tpsName varchar(200), planPDF varchar(500), heritageGrade varchar(200), landlockedPlan varchar(200),
+  coordinates text, reservationAffect varchar(200), reservationAbut varchar(200), designationAffect varchar(200),
+  designationAbut varchar(200), demarcation varchar(200), withinCemetry varchar(200), withinZonalSeparation varchar(200),
+  dcrNoPrecinct varchar(200), amalgamation varchar(200), setback varchar(200), militarySignalZone varchar(200),
+  signalZoneDistance varchar(200), sheetNumber varchar(200), barcBoundary varchar(200), PhysicalPath varchar(500));

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Record$Location (LocationId serial PRIMARY KEY, ParentLocationId int, OfficeCode varchar(50));
