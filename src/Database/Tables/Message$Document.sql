@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Message$Document (DocId int PRIMARY KEY);

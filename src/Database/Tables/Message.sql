@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Message (MsgID serial PRIMARY KEY, MsgTypID int, MsgSubTypID int, State int);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Message_Flow (FlowID serial PRIMARY KEY, MsgID int, FlowOrder int, FlowSequenceNo int, InwardNo varchar(50), InwardDate timestamp, OutwardDate timestamp, FlowStatus int, Remarks varchar(500), MsgFlowSrcClsId int, MsgFlowSrcId int, MsgFlowSrcPostId int, PrevFlowId int, TargetDesignationID int);
