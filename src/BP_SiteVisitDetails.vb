@@ -326,7 +326,7 @@ Public Class BP_SiteVisitDetails
             lsSQL.Append(" Select Checked ").Append( _
              " From BP_SiteVisitCheckList ").Append( _
             " where ").Append(" ProposalID = ").Append(pyProposalID).Append( _
-            " AND SiteVisitValue = ").Append(ayEnum)
+            " AND SiteVisitID = ").Append(ayEnum)
             If piSiteVisitNo > 0 Then
                 lsSQL.Append(" AND SiteVisitNo = ").Append(piSiteVisitNo)
             Else

@@ -12,6 +12,7 @@ Namespace RALNETEC.DataAccess
 
         ' Simple replacements, applied in order outside string literals.
         Private ReadOnly mobjRules As String(,) = {
+            {"\bISNULL\s*\(\s*([\w.]+)\s*,\s*(\x01\d+\x01)\s*\)", "tsql_isnull($1, $2)"},
             {"\bISNULL\s*\(", "COALESCE("},
             {"\b(DATEDIFF|DATEADD)\s*\(\s*([A-Za-z]+)\s*,", "$1('$2',"},
             {"\[([A-Za-z_][A-Za-z0-9_$#]*)\]", "$1"},

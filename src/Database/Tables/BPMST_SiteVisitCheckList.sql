@@ -1,0 +1,25 @@
+CREATE TABLE dbo.BPMST_SiteVisitCheckList (CheckListID int PRIMARY KEY, MainType int, Type int, ParentId int DEFAULT 0,
+  ParentValue varchar(50), OrgId int DEFAULT -1, StatusFlag int DEFAULT 0, sType int DEFAULT 0, sSubType int DEFAULT 0,
+  ProjectType int DEFAULT 0, SpecialProjectType int DEFAULT 0, IsDefaultVisible int DEFAULT 1, SortID int,
+  mstDataType int DEFAULT 3, mstOptionValue varchar(500), Description varchar(1000), ValidationType int DEFAULT 0,
+  OtherRemarks varchar(1000), DocumentId varchar(500) DEFAULT '', SysCode varchar(50), DataType int DEFAULT 0,
+  Code varchar(50), RegExp varchar(500));
+-- The checklist items the code names (BP_SiteVisitDetails.SiteVisiteCheckList): site visit (Type 1), plinth (2), OC (3).
+INSERT INTO dbo.BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, Description) VALUES
+  (1, 1, 1, 1, 'Is site in insanitation'), (2, 1, 1, 2, 'Is any water course present'),
+  (3, 1, 1, 3, 'Is there enough drain provision'), (4, 1, 1, 4, 'Is site filled with offensive material'),
+  (5, 1, 1, 5, 'Is the plot of the site approved for building'), (6, 1, 1, 6, 'Level of the plot'),
+  (7, 1, 1, 7, 'Is plot listed in the heritage'), (8, 1, 1, 8, 'Is site within the vicinity of structure'),
+  (9, 1, 1, 9, 'Is physical access to site available'), (10, 1, 1, 10, 'Site topography less than'),
+  (11, 1, 1, 11, 'Contour drawing is submitted'), (12, 1, 1, 12, 'Is there any existing structure'),
+  (13, 1, 1, 13, 'Is it to be demolished'), (14, 1, 1, 14, 'Are there any trees'),
+  (15, 1, 1, 15, 'Is the non commercial'), (16, 1, 1, 16, 'Is direct access provided'),
+  (17, 1, 1, 17, 'Is there any well / water source / irrigation'), (18, 1, 1, 18, 'Has any care been taken'),
+  (20, 1, 2, 20, 'Plinth case verified'), (21, 1, 2, 21, 'Structural engineer certificate verified'),
+  (22, 1, 2, 22, 'Structural design drawing attached are of same proposal'), (23, 1, 2, 23, 'Site photograph is of same site'),
+  (24, 1, 2, 24, 'NA order verified'), (25, 1, 2, 25, 'Architect request letter'),
+  (30, 1, 2, 30, 'Measurement of building found as per plan'), (31, 1, 2, 31, 'Marginal distance as per approved plan'),
+  (32, 1, 2, 32, 'Plinth sketch verified'),
+  (40, 1, 3, 40, 'Measurement of building found as per plan'), (41, 1, 3, 41, 'Marginal distance as per approved plan'),
+  (42, 1, 3, 42, 'Area for which OC asked is as per approved plan'), (43, 1, 3, 43, 'Sewage treatment plant installed'),
+  (44, 1, 3, 44, 'Rain water harvesting provision made'), (45, 1, 3, 45, 'Solar energy equipment installed');

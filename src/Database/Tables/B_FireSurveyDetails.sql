@@ -1,0 +1,10 @@
+CREATE TABLE dbo.B_FireSurveyDetails (Id serial PRIMARY KEY, ProposalId int, InspectionDate timestamp, AreaLimit numeric(18,4),
+  Appliedfor int, Distance numeric(18,4), VisitedBy varchar(200), MobileNo varchar(20), PlotArea numeric(18,4),
+  BuiltupArea numeric(18,4), ProposedArea numeric(18,4), NocNumber varchar(100), NocDate timestamp, SanctionNo varchar(100),
+  SanctionDate timestamp, TotalBuilding int, Whether int, ConstructionStage varchar(200), ApproachRoad numeric(18,4),
+  FrontMargin numeric(18,4), RearMargin numeric(18,4), Side1 numeric(18,4), Side2 numeric(18,4), FloarArea numeric(18,4),
+  NoOfStaircases int, StaircaseWidth numeric(18,4), FireStaircase int, FireStaircaseWidth numeric(18,4), NoOfLift int,
+  NoOfFireLift int, Traveldistance int, RefugeArea numeric(18,4), RefugeFloor int, ParkingType varchar(200),
+  OtherParking varchar(200), OverheadTank numeric(18,4), UndergroundTank numeric(18,4), GoathanArea numeric(18,4),
+  Zone varchar(100), NOCFees numeric(18,4), FireSystem varchar(500), RecptNo varchar(100), RecptDate timestamp,
+  NOCFeesPaid numeric(18,4), Remarks varchar(4000));

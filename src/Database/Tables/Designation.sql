@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Designation (DesignationID serial PRIMARY KEY, DesignationName varchar(200));

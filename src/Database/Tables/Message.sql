@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Message (MsgId serial PRIMARY KEY, State int);

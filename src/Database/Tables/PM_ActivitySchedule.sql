@@ -1,0 +1,1 @@
+CREATE TABLE dbo.PM_ActivitySchedule (ID serial PRIMARY KEY, ProposalID int, RefID int);
