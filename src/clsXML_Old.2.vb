@@ -137,9 +137,9 @@ Partial Public Class clsXML_Old
                                         ElseIf strNodeAttribute = "FLOORSTAIRAREA" Then
                                             dblTotalStair = CDbl(objGrandChildNode.text)
                                         ElseIf strNodeAttribute = "FLOOR_FAR" Then
-                                            dblFLoorAreaBUA = CDbl(objGrandChildNode.text)
-                                        ElseIf strNodeAttribute = "FLOOR_BUA" Then
                                             dblFloorAreaFSI = CDbl(objGrandChildNode.text)
+                                        ElseIf strNodeAttribute = "FLOOR_BUA" Then
+                                            dblFLoorAreaBUA = CDbl(objGrandChildNode.text)
                                         ElseIf Trim(strFloorName) <> "" Then
                                             dblTotalProp = 0
                                             dblTotalCarpet = 0
@@ -166,8 +166,8 @@ Partial Public Class clsXML_Old
                                     drData.Item("TotalTerraceArea") = dblTotalTerrace
                                     drData.Item("TotalFloorHeight") = dblFloorAreaFAR
                                     drData.Item("TotalSlab") = dblTotalSlab
-                                    drData.Item("TotalStair") = dblTotalLift
-                                    drData.Item("TotalLift") = dblTotalStair
+                                    drData.Item("TotalStair") = dblTotalStair
+                                    drData.Item("TotalLift") = dblTotalLift
                                     drData.Item("TotBUA") = dblFLoorAreaBUA
                                     drData.Item("TotFSI") = dblFloorAreaFSI
 

@@ -1,8 +1,10 @@
 ' Stand-in for MSXML2, the COM XML DOM (Microsoft XML Core Services), which can't be had here.
 ' Each MSXML2 node wraps a System.Xml node; the same System.Xml node always gives back the same
 ' wrapper, so a node read twice is one object. Members are those the callers use, with MSXML's
-' results: text is the trimmed text of the node and its descendants, item(i) past the end and
-' getNamedItem of a missing attribute give Nothing, load answers False on a bad file.
+' results under its default white-space handling: white space alone between tags is not a node
+' (childNodes skip it) and counts as one space in text; text is the concatenated text of the node
+' and its descendants, trimmed. item(i) past the end and getNamedItem of a missing attribute give
+' Nothing; load answers False on a file it can't read.
 Imports System.Collections
 Imports System.Runtime.CompilerServices
 Imports System.Xml
@@ -37,12 +39,28 @@ Namespace MSXML2
 
         Public Property text() As String
             Get
-                Return mobjNode.InnerText.Trim()
+                Dim lobjText As New System.Text.StringBuilder
+                AppendText(mobjNode, lobjText)
+                Return lobjText.ToString().Trim(" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf)
             End Get
             Set(ByVal Value As String)
                 mobjNode.InnerText = Value
             End Set
         End Property
+
+        ''' <summary>Text and CDATA as written; white space alone between tags as one space.</summary>
+        Private Shared Sub AppendText(ByVal pobjNode As XmlNode, ByVal pobjText As System.Text.StringBuilder)
+            Select Case pobjNode.NodeType
+                Case XmlNodeType.Text, XmlNodeType.CDATA, XmlNodeType.SignificantWhitespace, XmlNodeType.Attribute
+                    pobjText.Append(pobjNode.Value)
+                Case XmlNodeType.Whitespace
+                    pobjText.Append(" ")
+                Case XmlNodeType.Element, XmlNodeType.Document, XmlNodeType.EntityReference
+                    For Each lobjChild As XmlNode In pobjNode.ChildNodes
+                        AppendText(lobjChild, pobjText)
+                    Next
+            End Select
+        End Sub
 
         Public ReadOnly Property nodeName() As String
             Get
@@ -71,7 +89,7 @@ Namespace MSXML2
         End Property
 
         Public Function hasChildNodes() As Boolean
-            Return mobjNode.HasChildNodes
+            Return childNodes.length > 0
         End Function
 
         Public Function appendChild(ByVal pobjNewChild As IXMLDOMNode) As IXMLDOMNode
@@ -114,7 +132,8 @@ Namespace MSXML2
         End Sub
     End Class
 
-    ''' <summary>A live list of nodes (child nodes or elements found by tag name).</summary>
+    ''' <summary>A live list of nodes (child nodes or elements found by tag name), without
+    ''' the white space between tags.</summary>
     Public Class IXMLDOMNodeList
         Implements IEnumerable
         Private mobjList As XmlNodeList
@@ -123,26 +142,31 @@ Namespace MSXML2
             mobjList = pobjList
         End Sub
 
+        Private Function Nodes() As ArrayList
+            Dim lobjNodes As New ArrayList
+            For Each lobjNode As XmlNode In mobjList
+                If lobjNode.NodeType <> XmlNodeType.Whitespace Then lobjNodes.Add(IXMLDOMNode.Wrap(lobjNode))
+            Next
+            Return lobjNodes
+        End Function
+
         ''' <summary>The node at a 0-based index, or Nothing past either end.</summary>
         Default Public ReadOnly Property item(ByVal piIndex As Integer) As IXMLDOMNode
             Get
-                If piIndex < 0 OrElse piIndex >= mobjList.Count Then Return Nothing
-                Return IXMLDOMNode.Wrap(mobjList(piIndex))
+                Dim lobjNodes As ArrayList = Nodes()
+                If piIndex < 0 OrElse piIndex >= lobjNodes.Count Then Return Nothing
+                Return lobjNodes(piIndex)
             End Get
         End Property
 
         Public ReadOnly Property length() As Integer
             Get
-                Return mobjList.Count
+                Return Nodes().Count
             End Get
         End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Dim lobjNodes As New ArrayList
-            For Each lobjNode As XmlNode In mobjList
-                lobjNodes.Add(IXMLDOMNode.Wrap(lobjNode))
-            Next
-            Return lobjNodes.GetEnumerator()
+            Return Nodes().GetEnumerator()
         End Function
     End Class
 
@@ -186,7 +210,7 @@ Namespace MSXML2
         Inherits IXMLDOMNode
 
         Public Sub New()
-            MyBase.New(New XmlDocument())
+            MyBase.New(New XmlDocument() With {.PreserveWhitespace = True})
         End Sub
 
         Private ReadOnly Property Doc() As XmlDocument
