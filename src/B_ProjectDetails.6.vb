@@ -59,7 +59,7 @@ Partial Public Class B_ProjectDetails
             lsbQuery.Append(" Select BP.ProposalId,DocId,Title,FormNo,Tempno,DCRVersion,FileNo,PreviouseFileNo,FolderPath,RevisionNo, ") _
                      .Append(" NoofSubmissionAllowed,ParentProposalId,CreatedOfficeId,ApplicantId,OwnerName,OwnerAddress, ") _
                      .Append(" Owner_ContactNo,Owner_EmailId,Self_Selluse,DeveloperName,DeveloperAddress,Developer_ContactNo, ") _
-                     .Append(" Developer_EmailId,Developer_LicenceNo,CaseType,Category,ProjectType,ApplicationType,ProposalDate,") _
+                     .Append(" Developer_EmailId,Developer_LicenceNo,CaseType,BP.Category,ProjectType,ApplicationType,ProposalDate,") _
                      .Append(" OwnerPincode,CaseDept, NoofSubmission, ApprovedOn, CaseTrack, DependentName,SpecialProjectType,BP.ApprovedByID,BP.ApprByName,BP.DeveloperID, ") _
                      .Append(" BP.Address1,BP.Address2,BP.City,BP.LandlineNumber,BP.LocationID,BP.DwgSrcId,BP.OrgID, BP.ThreadId,BP.ConsultantID, BP.InitiatorType, BP.ProjectRiskLavel ") _
                      .Append(" ,BP.OwnerAadhar,BP.Ref_File_No,BP.CertifyingOrgID,BP.ProjofFlowVer,BP.ConsultantType,BP.ProjectID,BP.ProjectSource,BP.OwnerParentName,BP.ProjectNature,BP.UniqueProjNum,BP.DevelopmentArea,BP.SubDevelopmentArea,BP.AreaSubZone,BP.PlanScrutinyType ") _
