@@ -1,6 +1,7 @@
 ' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
-' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts). String literals are left alone.
+' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
+' @variables). String literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -24,7 +25,8 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+NVARCHAR\b", "AS varchar"},
             {"\bAS\s+N?VARCHAR\s*\(\s*MAX\s*\)", "AS text"},
             {"\bAS\s+MONEY\b", "AS numeric"},
-            {"\bAS\s+FLOAT\b", "AS float8"}
+            {"\bAS\s+FLOAT\b", "AS float8"},
+            {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "}
         }
 
         ' CONVERT styles as PostgreSQL formats.
@@ -42,6 +44,7 @@ Namespace RALNETEC.DataAccess
                                                               lobjLiterals.Add(m.Value)
                                                               Return ChrW(1) & (lobjLiterals.Count - 1) & ChrW(1)
                                                           End Function)
+            lsSQL = InlineVariables(lsSQL)
             For liRule As Integer = 0 To mobjRules.GetLength(0) - 1
                 lsSQL = Regex.Replace(lsSQL, mobjRules(liRule, 0), mobjRules(liRule, 1), RegexOptions.IgnoreCase)
             Next
@@ -81,6 +84,38 @@ Namespace RALNETEC.DataAccess
             Next
             lobjArgs.Add(psText.Substring(liFrom).Trim())
             Return lobjArgs
+        End Function
+
+        ''' <summary>A batch's DECLAREd @variables: each SET @v = x or SELECT @v = x FROM ... is dropped and
+        ''' its value, as a sub-query, stands where @v is read after it.</summary>
+        Private Function InlineVariables(ByVal psSQL As String) As String
+            Dim lobjValues As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            For Each lobjDeclare As Match In Regex.Matches(psSQL, "\bDECLARE\s+@(\w+)\s+(?:AS\s+)?\w+(?:\s*\([^)]*\))?\s*;?", RegexOptions.IgnoreCase)
+                lobjValues(lobjDeclare.Groups(1).Value) = "NULL"
+            Next
+            If lobjValues.Count = 0 Then Return psSQL
+            psSQL = Regex.Replace(psSQL, "\bDECLARE\s+@(\w+)\s+(?:AS\s+)?\w+(?:\s*\([^)]*\))?\s*;?", "", RegexOptions.IgnoreCase)
+            Dim lobjAssign As New Regex("\b(SET|SELECT)\s+@(\w+)\s*=", RegexOptions.IgnoreCase)
+            Dim lobjNext As New Regex("^(?:;|\s(?:SET|SELECT|INSERT|UPDATE|DELETE)\b)", RegexOptions.IgnoreCase)
+            Dim lobjMatch As Match = lobjAssign.Match(psSQL)
+            While lobjMatch.Success AndAlso lobjValues.ContainsKey(lobjMatch.Groups(2).Value)
+                ' The value runs to the next statement at the same bracket depth.
+                Dim liEnd As Integer = lobjMatch.Index + lobjMatch.Length, liDepth As Integer = 0
+                While liEnd < psSQL.Length AndAlso Not (liDepth = 0 AndAlso lobjNext.IsMatch(psSQL.Substring(liEnd)))
+                    If psSQL(liEnd) = "("c Then liDepth += 1 Else If psSQL(liEnd) = ")"c Then liDepth -= 1
+                    liEnd += 1
+                End While
+                Dim lsValue As String = ReadVariables(psSQL.Substring(lobjMatch.Index + lobjMatch.Length, liEnd - lobjMatch.Index - lobjMatch.Length).Trim(), lobjValues)
+                lobjValues(lobjMatch.Groups(2).Value) = If(lobjMatch.Groups(1).Value.ToUpper() = "SET", "(" & lsValue & ")", "(SELECT " & lsValue & ")")
+                If liEnd < psSQL.Length AndAlso psSQL(liEnd) = ";"c Then liEnd += 1
+                psSQL = psSQL.Substring(0, lobjMatch.Index) & psSQL.Substring(liEnd)
+                lobjMatch = lobjAssign.Match(psSQL)
+            End While
+            Return ReadVariables(psSQL, lobjValues)
+        End Function
+
+        Private Function ReadVariables(ByVal psSQL As String, ByVal pobjValues As Dictionary(Of String, String)) As String
+            Return Regex.Replace(psSQL, "@(\w+)", Function(m) If(pobjValues.ContainsKey(m.Groups(1).Value), pobjValues(m.Groups(1).Value), m.Value))
         End Function
 
         ''' <summary>CONVERT(type, x) as CAST(x AS type); with a style, to_char / to_timestamp.</summary>

@@ -56,6 +56,11 @@ Public Class SiteVisitTests
         Assert.Equal("Site$Inspector", lobjRead.SIName)
         Assert.Equal(#3/15/2024#, lobjRead.DueDate)
         Assert.Equal(B_ProjectSiteVisits.enCategory.Plinth, lobjRead.Category)
+        lobjRead.Remarks = "Plinth visit, done"
+        lobjRead.Update()
+        lobjRead.GetDetailsById(liFirst)
+        Assert.Equal("Plinth visit, done", lobjRead.Remarks)
+        Assert.Equal("Site$Inspector", lobjRead.SIName)
 
         ' A new visit for the same proposal and action cancels the earlier one.
         lobjVisit.SiteVisitNumber = 2
@@ -242,7 +247,7 @@ Public Class SiteVisitTests
     <Fact>
     Public Sub MAFormIsCreatedReadListedUpdatedAndDeleted()
         Dim liProposal As Integer = InsertKey("INSERT INTO ELLANO_TemplateProposals (BCPNO) VALUES (@BCPNO) RETURNING ProposalID", "@BCPNO", "BCP/1")
-        Dim lobjForm As New BPTMC_MAForm With {.ProposalID = liProposal, .Sector = 4, .ReservationNo = "R-12", .InspectionDate = #5/6/2024#,
+        Dim lobjForm As New BPTMC_MAForm With {.ProposalID = liProposal, .Sector = 4, .ReservationNo = "12", .InspectionDate = #5/6/2024#,
             .AreaOfLand = 450.75, .NoOfFloor = 3, .Village = "Ward C", .Verified = 1}
         Dim llId As Long = lobjForm.Create()
         Assert.True(llId > 0)
@@ -257,7 +262,7 @@ Public Class SiteVisitTests
         lobjRead.Update()
         Assert.Equal("Ward D", lobjRead.GetListOfMAForm(liProposal, llId).Rows(0)("Village"))
 
-        Dim lobjJoined As DataTable = lobjRead.GetMAFormDetails(4).Tables(0)
+        Dim lobjJoined As DataTable = lobjRead.GetMAFormDetails(4, 12).Tables(0)
         Assert.Equal("BCP/1", lobjJoined.Rows(0)("BCPNO"))
         Assert.Equal(450.75, CDbl(lobjJoined.Rows(0)("AreaOfLand")))
 

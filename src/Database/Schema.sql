@@ -35,6 +35,10 @@ CREATE FUNCTION dbo.dateadd(unit text, n int, d timestamp) RETURNS timestamp LAN
 CREATE FUNCTION dbo.textplus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS $$ SELECT $1 || $2 $$;
 CREATE OPERATOR dbo.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = dbo.textplus);
 
+-- Text compared with a number is read as a number, as in T-SQL.
+CREATE FUNCTION dbo.text_eq_int(text, int) RETURNS boolean LANGUAGE sql IMMUTABLE AS $$ SELECT $1::numeric = $2 $$;
+CREATE OPERATOR dbo.= (LEFTARG = text, RIGHTARG = int, FUNCTION = dbo.text_eq_int);
+
 -- sysobjects: the tables and views of schema dbo (type U / V).
 CREATE VIEW dbo.sysobjects AS
   SELECT c.relname::varchar AS name, CASE c.relkind WHEN 'v' THEN 'V' ELSE 'U' END::varchar AS type, c.oid::int AS id
