@@ -239,7 +239,7 @@ Public Class B_SiteInspectionPolicy
             ' ProjectName null. DISTINCT removes duplicate rows from several matching enum
             ' entries.
             lsSQL = "Select DISTINCT SIP.ID as ID, PolicyNumber,OrgEnumConfig.Description as PermissionType, MC.Description as ProjectName, ProjectType, PermissionType, " _
-                        & "IsInspectionRequired, NoofInspections, CreatedDate, ValidityDate, CreatedBy, IsActive,OfficeID,OrgID " _
+                        & "IsInspectionRequired, NoofInspections, CreatedDate, ValidityDate, CreatedBy, IsActive,OfficeID,SIP.OrgID " _
                         & "From B_SiteInspection_Policy SIP LEFT OUTER JOIN BP_Misc MC ON MC.ID=SIP.PermissionType " _
                         & "INNER JOIN Config_OrgEnumConfig OrgEnumConfig ON OrgEnumConfig.MemberValue=SIP.ProjectType and BaseEnumValue=3 "
 

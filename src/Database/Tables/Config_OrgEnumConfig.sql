@@ -1,0 +1,2 @@
+CREATE TABLE dbo.Config_OrgEnumConfig (ID serial PRIMARY KEY, BaseEnumValue int, MemberValue int, Description varchar(500),
+  OrgID int);
