@@ -273,7 +273,7 @@ Partial Public Class ProposalAppendixA
             If dt.Rows.Count() = 0 Then
                 lCurrentIncount = 1
                 sSqlString = " INSERT INTO Proposal_Config(Prefix,CurrentIncount,LocId,Type,FromDate,ToDate,DeptID) VALUES(" & _
-                            GetQuote(psPrefix, False) & ", " & lCurrentIncount & "," & piZoneId & "," & piCategoryID & "," & _
+                            GetQuote(psPrefix, False) & ", " & lCurrentIncount & ",0," & piCategoryID & "," & _
                             GetQuote(sCurrentFinYear, False) & "," & GetQuote(sCurrentFinYearTo, False) & "," & plDepartmentID & _
                             ")"
 

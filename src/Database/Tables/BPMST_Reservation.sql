@@ -1,0 +1,1 @@
+CREATE TABLE dbo.BPMST_Reservation (Id serial PRIMARY KEY, ResShortName varchar(50));

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.B_TokenAssignment (Id serial PRIMARY KEY, ProposalId int, TokenNo int, TokenDate timestamp, TokenStatus smallint, AutoScrutinyDate timestamp, ScrutinyStartDate timestamp, ScrutinyEndDate timestamp, ScrutinyRemarks varchar(500), AttachmentId int, ScrutinyStatus int);
