@@ -215,7 +215,7 @@ Public Class B_User_OTP
             If penUserType = B_User_OTP.enPersonType.Developer Then
                 lsSql = "Select Id, UserType, FD.FirmId as UserId, UniqueNo, FD.MobileNo, IMEI_No, Device_Type, OTP_No, O.CreatedOn, ValidTill, O.Status  From B_User_OTP O Left Outer Join B_FirmDetails FD On O.UserId=FD.FirmId Where RegistrationNo='" & Replace(psUniqueNo, "'", "''") & "'"
             Else
-                lsSql = "Select Id, UserType, UserId, UniqueNo, P.Mobile, IMEI_No, Device_Type, OTP_No, O.CreatedOn, ValidTill, O.Status From B_User_OTP O Left Outer Join Person P On O.UserId=P.PersonId Where RegistrationNo='" & Replace(psUniqueNo, "'", "''") & "'"
+                lsSql = "Select Id, UserType, UserId, UniqueNo, P.Mobile as MobileNo, IMEI_No, Device_Type, OTP_No, O.CreatedOn, ValidTill, O.Status From B_User_OTP O Left Outer Join Person P On O.UserId=P.PersonId Where RegistrationNo='" & Replace(psUniqueNo, "'", "''") & "'"
             End If
             ldtbResult = GetData(lsSql, "", Nothing, "DataSource", Nothing).Tables(0)
             If ldtbResult.Rows.Count > 0 Then
@@ -240,7 +240,7 @@ Public Class B_User_OTP
             If penUserType = B_User_OTP.enPersonType.Developer Then
                 lsSql = "Select FD.FirmId as UserId,  MobileNo From B_FirmDetails FD Where PANCardNo='" & Replace(psUniqueNo, "'", "''") & "'"
             Else
-                lsSql = "Select Id, UserType, UserId, UniqueNo, P.Mobile, IMEI_No, Device_Type, OTP_No, O.CreatedOn, ValidTill, O.Status From B_User_OTP O Left Outer Join Person P On O.UserId=P.PersonId Where RegistrationNo='" & Replace(psUniqueNo, "'", "''") & "'"
+                lsSql = "Select Id, UserType, UserId, UniqueNo, P.Mobile as MobileNo, IMEI_No, Device_Type, OTP_No, O.CreatedOn, ValidTill, O.Status From B_User_OTP O Left Outer Join Person P On O.UserId=P.PersonId Where RegistrationNo='" & Replace(psUniqueNo, "'", "''") & "'"
             End If
             ldtbResult = GetData(lsSql, "", Nothing, "DataSource", Nothing).Tables(0)
             If ldtbResult.Rows.Count > 0 Then

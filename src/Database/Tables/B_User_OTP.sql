@@ -1,0 +1,1 @@
+CREATE TABLE dbo.B_User_OTP (Id serial PRIMARY KEY, UserType int, UserId int, UniqueNo varchar(50), MobileNo varchar(20), IMEI_No varchar(50), Device_Type int, OTP_No varchar(20), CreatedOn timestamp, ValidTill timestamp, Status int);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Person_Security (Id serial PRIMARY KEY, PersonID int, Description varchar(200), Caption varchar(200), MACAddress varchar(50), MobileNo varchar(20), PersonName varchar(200), IsActive smallint, MachineName varchar(100), DeviceType int, PublicKey text);
