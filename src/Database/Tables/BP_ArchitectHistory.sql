@@ -1,0 +1,1 @@
+CREATE TABLE dbo.BP_ArchitectHistory (ID serial PRIMARY KEY, ProposalID bigint, ArchitectID bigint, FromDate timestamp, ToDate timestamp, HistoryType int, Status int, FileNo varchar(100), Remarks varchar(1000), MsgId int, RefFileName varchar(500), RefFilePath varchar(1000));

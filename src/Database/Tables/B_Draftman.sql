@@ -1,0 +1,1 @@
+CREATE TABLE dbo.B_Draftman (Id serial PRIMARY KEY, Name varchar(200), Address varchar(500), City varchar(100), LocationId int, State varchar(100), EmailId varchar(100), AuthenticationCode varchar(50), MobileNo varchar(20), IsActive smallint, PinCode int);

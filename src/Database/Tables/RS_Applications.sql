@@ -1,0 +1,1 @@
+CREATE TABLE dbo.RS_Applications (ID serial PRIMARY KEY, RefId int, Status smallint);

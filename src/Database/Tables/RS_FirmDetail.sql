@@ -1,0 +1,1 @@
+CREATE TABLE dbo.RS_FirmDetail (ID serial PRIMARY KEY, RegDate timestamp, Name varchar(200), Address3 varchar(500), SanctionNo varchar(100), SysRegNo varchar(100), Status int, PayStatus int, FirmType int);

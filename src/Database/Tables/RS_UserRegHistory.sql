@@ -1,0 +1,1 @@
+CREATE TABLE dbo.RS_UserRegHistory (HistoryID serial PRIMARY KEY, PersonId int, DesignID int, HistoryDate timestamp, RegistrationNo varchar(50), ValidityDate timestamp, Version int, IPAddress varchar(50), CreatedBY varchar(100), VerifiedBy varchar(100), VerifiedOn timestamp, VerifiedIPAddress varchar(50), Flag smallint);
