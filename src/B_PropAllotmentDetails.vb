@@ -262,7 +262,7 @@ Public Class B_PropAllotmentDetails
                    "Where AD.ParentId=" & piParentId & " And PA.PostId = " & piPostId
             ' A psStatus of "1, 3" becomes IN (1,3).
             If Trim(psStatus) <> "" Then
-                lsSQL += "And  AD.Status IN (" & ToIntegerList(psStatus) & ")"
+                lsSQL += " And  AD.Status IN (" & ToIntegerList(psStatus) & ")"
             End If
             lsSQL = lsSQL + " Order By TotalFileInHand, Priority ASC "
             ldsDetail = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing)

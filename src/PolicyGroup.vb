@@ -342,7 +342,7 @@ Public Class BPM_FlowAlotPolicy
         lsSQL = "EXEC SP_AllotPerson " & piProposalID & "," & piMessageID & ",'" & Replace(piDesignationID, "'", "''") & "'"
         loDs = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", Nothing)
         If loDs.Tables(0).Rows.Count > 1 Then
-            lirandom = loRandomObj.Next(1, (loDs.Tables(0).Rows.Count))
+            lirandom = loRandomObj.Next(0, (loDs.Tables(0).Rows.Count))
         ElseIf loDs.Tables(0).Rows.Count = 1 Then
             lirandom = 0
         End If
@@ -383,7 +383,7 @@ Public Class BPM_FlowAlotPolicy
     End Function
 
     ''' <summary>
-    ''' piID is a policy ID. A new round starts only when no member with IsActive = 0 still has
+    ''' piID is a policy ID. A new round starts only when no active member still has
     ''' IsAlloted 1 or 2. Then every member of the policy is reset to 1 and CurIterNum goes up by
     ''' one. For example, three members at 0,0,0 with CurIterNum 3 become 1,1,1 with CurIterNum 4.
     ''' </summary>
@@ -392,7 +392,7 @@ Public Class BPM_FlowAlotPolicy
         Try
             ' The fragments are joined with no separator. The leading spaces in each one keep the
             ' keywords apart.
-            loSQL.Append("IF (SELECT COUNT(*) FROM BPM_FlowPolicyGroup WHERE PolicyID=" & piID & " AND IsActive=0 AND IsAlloted In (1,2))=0")
+            loSQL.Append("IF (SELECT COUNT(*) FROM BPM_FlowPolicyGroup WHERE PolicyID=" & piID & " AND IsActive=1 AND IsAlloted In (1,2))=0")
             loSQL.Append("      BEGIN")
             loSQL.Append("          UPDATE BPM_FlowPolicyGroup  SET IsAlloted=1 WHERE PolicyID=" & piID & ";")
             loSQL.Append("          UPDATE BPM_FlowAlotPolicy   SET CurIterNum=CurIterNum+1 WHERE ID=" & piID)

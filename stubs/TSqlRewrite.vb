@@ -1,7 +1,7 @@
 ' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
 ' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
-' @variables). String literals are left alone.
+' @variables, a batch IF (cond) BEGIN ... END as a DO block). String literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -26,7 +26,8 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+N?VARCHAR\s*\(\s*MAX\s*\)", "AS text"},
             {"\bAS\s+MONEY\b", "AS numeric"},
             {"\bAS\s+FLOAT\b", "AS float8"},
-            {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "}
+            {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
+            {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"}
         }
 
         ' CONVERT styles as PostgreSQL formats.
