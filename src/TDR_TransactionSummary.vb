@@ -1348,7 +1348,7 @@ Public Class TDR_TransactionSummary
                         "WHEN 3 THEN 'Approved'" & _
                         " ELSE '-'" & _
                         " END AS TrTypeName, DRCType,IsBaseline, FD.FirmName, ValidityDate, " & _
-                        "DBO.GetTransfreeName(TS.ProposalID, TrType, ApplicationType) as OwnerName " & _
+                        "DBO.GetTransfreeName(TS.ProposalID, TrType, TS.ApplicationType) as OwnerName " & _
                         "From TDR_TransactionSummary TS" & _
                      " Inner Join B_FirmDetails FD On FD.FirmId=TS.FirmId" & _
                      " Left Outer Join B_ProjectDetails BP On BP.ProposalId=TS.ProposalId" & _
