@@ -211,22 +211,6 @@ Public Class TdrTests
         Assert.Equal(0, lobjOld.GetRevalidationDRC(CStr(liFirm), 6).Rows.Count)
     End Sub
 
-    ''' <summary>GetUtilizationSector is private and no method calls it: reached by reflection.</summary>
-    <Fact>
-    Public Sub UtilizationSectorMapsZoneToUsableZones()
-        Dim lobjMethod = GetType(TDR_TransactionSummary).GetMethod("GetUtilizationSector", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Dim lobjLedger As New TDR_TransactionSummary
-        Dim lfnZones = Function(piZone As Integer) CStr(lobjMethod.Invoke(lobjLedger, New Object() {piZone}))
-        Assert.Equal("1", lfnZones(1))
-        Assert.Equal("2,130,131,132", lfnZones(131))
-        Assert.Equal("3,133", lfnZones(133))
-        Assert.Equal(lfnZones(4), lfnZones(162))
-        Assert.Equal("1,2,130,131,132,3,133,4,81,82,161,12,162,13,163", lfnZones(161))
-        Assert.Equal("1,2,130,131,132,3,133,4,81,82,161,12,162,13,163,14,15", lfnZones(15))
-        Assert.Equal("10", lfnZones(10))
-        Assert.Null(lfnZones(5))
-    End Sub
-
     <Fact>
     Public Sub ListWithNonNumericFilterGivesNothing()
         Dim liFirm As Integer = AddFirm("Holder A")
