@@ -1,0 +1,1 @@
+CREATE TABLE dbo.LocationEnumMapping (ID serial PRIMARY KEY, OrgID int, LocationID int, FlagType smallint, FlagValue int);
