@@ -294,7 +294,7 @@ Public Class BP_ProposalAction
             lsSQL1 += "VALUES(" & mlProposalActionID & "," & RALNETEC.DataAccess.clsFunctions.GetQuote(mdtStartDate, False)
             lsSQL1 += "," & vbCrLf & RALNETEC.DataAccess.clsFunctions.GetQuote(mdtEndDate, False) & "," & CInt(mlStageType) & "," & miVerifyFlag & "," & RALNETEC.DataAccess.clsFunctions.GetQuote(msFileNo, False) & "," _
                 & RALNETEC.DataAccess.clsFunctions.GetQuote(mdtValidTillDate, False) & ")"
-            lbStatus = DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
+            If Not lbStatus Then lbStatus = DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
 
             mlDetailID = DataAccess.clsDataAccessFunctions.AddData(lsSQL1, "BP_ProposalActionDetails", "TCDataSource", Nothing)
             DataAccess.clsDataAccessFunctions.CommitTrans(lbStatus, "DataSource")
