@@ -1,0 +1,10 @@
+CREATE TABLE dbo.B_SanctionBuildings (BuildingId serial PRIMARY KEY, PlotId int, BuildingDetail_Id varchar(100), Name varchar(200),
+  No_Of_Pworks int, BuildingType int, BuildingHeight numeric(18,4), DeleteStatus smallint, PWorkId int, PWorkName varchar(200),
+  FrontMargin numeric(18,4), RearMargin numeric(18,4), Side1Margin numeric(18,4), Side2Margin numeric(18,4),
+  NO_Of_Columns numeric(18,4), NoOfBasement int, IsChecked smallint, PremiumTerraceArea numeric(18,4),
+  ReqFrontMargin numeric(18,4), ReqRearMargin numeric(18,4), ReqSide1Margin numeric(18,4), ReqSide2Margin numeric(18,4),
+  AppFrontMargin numeric(18,4), AppRearMargin numeric(18,4), AppSide1Margin numeric(18,4), AppSide2Margin numeric(18,4),
+  FrontMarginRemarks varchar(500), RearMarginRemarks varchar(500), Side1MarginRemarks varchar(500), Side2MarginRemarks varchar(500),
+  NO_OF_ResiToilet int, NO_OF_NonResiToilet int, NO_OF_DOORS int, NO_OF_RSDOORS int, NO_OF_WINDOWS int, FLOOR_NO varchar(100),
+  Total_Slab_Area numeric(18,4), NO_OF_Staircases int, LiftNos int, RefugeArea numeric(18,4), TypeOfRoof int, BldgStruct int,
+  ParentReferenceID int);
