@@ -2480,7 +2480,7 @@ Public Class B_SanctionPlots
 
             lsbSQLString.Append(" Select B.BuildingId, B.BuildingHeight, B.Name,B.FrontMargin,B.RearMargin,B.Side1Margin,B.Side2Margin, U.FSI, ").
                 Append(" Isnull(U.BuildingUseId,0) as BuildingUseId, DBO.GetBuildingUse(U.BuildingUseId) as BuildingUse,").
-                Append("  DBO.GetBuildingSubUse(U.BuildingSubUseId) as BuildingSubUse, FloorId, FloorName, SlabArea, FloorHeight, NoOfUnits, ACTUALPROPFSIAREA, EXISTINGFSIAREA, FLOORBUA ").
+                Append("  DBO.GetBuildingSubUse(U.BuildingSubUse) as BuildingSubUse, FloorId, FloorName, SlabArea, FloorHeight, NoOfUnits, ACTUALPROPFSIAREA, EXISTINGFSIAREA, FLOORBUA ").
                 Append(" From B_SanctionBuildings B Inner Join B_SanctionPlots P On P.PlotId=B.PlotId ").
                 Append(" Inner Join B_SanctionBuildingUse U On B.BuildingId=U.BuildingId ").
                 Append(" Inner Join B_SanctionFloors F On B.BuildingId=F.BuildingId ").
