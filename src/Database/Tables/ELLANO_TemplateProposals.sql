@@ -2,4 +2,4 @@ CREATE TABLE dbo.ELLANO_TemplateProposals (ProposalID serial PRIMARY KEY, DocID 
   InwardDate timestamp, ArchitectID int, ReservationID int, PlotNo varchar(50), CaseType varchar(10), RevNo varchar(50),
   FinalPlotNo varchar(50), HissaNo varchar(50), CTSNo varchar(50), TikaNo varchar(50), GutNo varchar(50),
   AreaCode int, DeveloperName varchar(200), OwnerPeth varchar(200), ProposalStatus int,
-  CaseSubType varchar(10), FolderName varchar(500), AutoDCRRunKey varchar(100));
+  CaseSubType varchar(10), FolderName varchar(500), AutoDCRRunKey varchar(100), CaseDept varchar(100));
