@@ -258,7 +258,7 @@ Public Class DocumentMaster
         Try
             lblnStatus = DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
             lsSql = "Delete From NT_Document_Master Where DocumentID=" & DocumentID & ";"
-            lsSql = "Delete From NT_Document_Process Where DocumentID=" & DocumentID & ";"
+            lsSql &= "Delete From NT_Document_Process Where DocumentID=" & DocumentID & ";"
 
             DataAccess.clsDataAccessFunctions.DeleteData(lsSql, "TCDataSource", Nothing)
 

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Message_Flow_Attachments (MsgID int);

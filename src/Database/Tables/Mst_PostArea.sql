@@ -1,0 +1,1 @@
+CREATE TABLE dbo.Mst_PostArea (LocationId int, PostId int);
