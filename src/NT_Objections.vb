@@ -27,7 +27,7 @@ Public Class NT_Objections
     Private Const _ObjectionHeadTableName = "NT_ObjectionHead"
     Private blnIsBINotChecked As Boolean
     Private miCaseType As Integer
-    Private mbObjectionInsertIntoDataBase As Boolean
+    Private mbObjectionInsertIntoDataBase As Boolean = True
 
 
     Private ayDTChkSendStatus As New DataTable

@@ -1,7 +1,7 @@
 ' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
 ' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
-' @variables). String literals are left alone.
+' @variables, a number run into the next word as in "= 5AND"). String literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -13,6 +13,7 @@ Namespace RALNETEC.DataAccess
 
         ' Simple replacements, applied in order outside string literals.
         Private ReadOnly mobjRules As String(,) = {
+            {"(?<![\w.$@#\[""\x01])(\d+(?:\.\d+)?)(?=[A-DF-Za-df-z_]|[eE](?![+-]?\d))", "$1 "},
             {"\bISNULL\s*\(\s*([\w.]+)\s*,\s*(\x01\d+\x01)\s*\)", "tsql_isnull($1, $2)"},
             {"\bISNULL\s*\(", "COALESCE("},
             {"\b(DATEDIFF|DATEADD)\s*\(\s*([A-Za-z]+)\s*,", "$1('$2',"},

@@ -26,7 +26,7 @@ CREATE FUNCTION dbo.datediff(unit text, a timestamp, b timestamp) RETURNS int LA
 CREATE FUNCTION dbo.dateadd(unit text, n int, d timestamp) RETURNS timestamp LANGUAGE sql IMMUTABLE AS $$
   SELECT d + CASE lower(unit)
     WHEN 'year' THEN make_interval(years => n) WHEN 'yy' THEN make_interval(years => n)
-    WHEN 'month' THEN make_interval(months => n) WHEN 'mm' THEN make_interval(months => n)
+    WHEN 'month' THEN make_interval(months => n) WHEN 'mm' THEN make_interval(months => n) WHEN 'm' THEN make_interval(months => n)
     WHEN 'hour' THEN make_interval(hours => n) WHEN 'minute' THEN make_interval(mins => n)
     WHEN 'second' THEN make_interval(secs => n)
     ELSE make_interval(days => n) END $$;

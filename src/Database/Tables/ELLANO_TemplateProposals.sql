@@ -1,3 +1,13 @@
 CREATE TABLE dbo.ELLANO_TemplateProposals (ProposalID serial PRIMARY KEY, DocID int, BCPNO varchar(50), TempNo varchar(50),
   InwardDate timestamp, ArchitectID int, ReservationID int, PlotNo varchar(50), CaseType varchar(10), RevNo varchar(50),
-  FinalPlotNo varchar(50), HissaNo varchar(50), CTSNo varchar(50), TikaNo varchar(50), GutNo varchar(50));
+  FinalPlotNo varchar(50), HissaNo varchar(50), CTSNo varchar(50), TikaNo varchar(50), GutNo varchar(50),
+  Title varchar(500), ProposalType varchar(50), ProposedProject varchar(500), AreaCode varchar(50), Sector varchar(50),
+  DEID int, DEName varchar(200), EEID int, EEName varchar(200), ApplicantName varchar(500), ApplicantAddress varchar(1000),
+  ArchitectType varchar(50), ArchitectTypeName varchar(200), PlotArea numeric(18,4), ProposalStatus varchar(10),
+  ApprovalDate timestamp, ActionID int, CaseTrack varchar(10), WardID int, CaseDept varchar(10), CaseSubType varchar(10),
+  PahFName varchar(200), PahMName varchar(200), PahLName varchar(200), PahAddress varchar(1000), PahPeth varchar(200),
+  OwnerPeth varchar(200), OwnerFName varchar(200), OwnerMName varchar(200), OwnerLName varchar(200), OwnerAddrress varchar(1000),
+  TotalFSI numeric(18,4), PrintingFlag smallint, ParentProposalID int, AutoDCRRunKey varchar(100), PropUniqueID varchar(100),
+  CurrentStageID int, ProposalOtherType varchar(10), FolderName varchar(500), PinCode1 varchar(20), PinCode2 varchar(20),
+  ApprovedById int, IsThisForSelfUse int, DeveloperName varchar(500), LicenseNo varchar(100), ProposalRemarks varchar(4000),
+  FastTrackNo varchar(100), OfficeNm1 varchar(200), OfficeNm2 varchar(200), ProjectID int, ProposalSubType varchar(10));

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.ELLANO_PlotCheckList (ProposalID int, PlotCheckValue int, Checked smallint);

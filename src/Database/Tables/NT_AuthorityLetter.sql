@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_AuthorityLetter (ProposalID int, LetterDate timestamp);

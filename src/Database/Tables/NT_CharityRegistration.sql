@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_CharityRegistration (ProposalID int, RegDate timestamp);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_DPOpinion (ProposalID int, IsDevZonigMap int);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_DevelopmentAgreement (ProposalID int, IsAgrreementReg int);

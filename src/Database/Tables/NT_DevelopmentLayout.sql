@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_DevelopmentLayout (ProposalID int, DevLayoutDate timestamp);

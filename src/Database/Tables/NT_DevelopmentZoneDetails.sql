@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_DevelopmentZoneDetails (ZoneMapID int, OutwardNo varchar(100));

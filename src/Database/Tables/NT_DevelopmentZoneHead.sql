@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_DevelopmentZoneHead (ZoneMapID serial PRIMARY KEY, ProposalID int);

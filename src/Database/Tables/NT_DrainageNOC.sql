@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_DrainageNOC (ProposalID int, DrainageNOCDate timestamp);

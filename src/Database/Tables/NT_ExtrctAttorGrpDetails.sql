@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_ExtrctAttorGrpDetails (GroupDetailID serial PRIMARY KEY, ExtractID int, ExtractDetailID int, ProposalID int, OwnerIDs varchar(500), GroupNo int, PAHSigned smallint, BIChecked smallint);

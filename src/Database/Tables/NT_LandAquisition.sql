@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_LandAquisition (ProposalID int, RoadWideningMap smallint, ReservationMap smallint);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_MAHADALeaseDeed (ProposalID int, LeaseEndDate timestamp);

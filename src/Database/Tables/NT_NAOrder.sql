@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_NAOrder (ProposalID int, NAOrderDate timestamp);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_OwnerPAHAffdvtWater (ProposalID int, AffidavitDate timestamp);

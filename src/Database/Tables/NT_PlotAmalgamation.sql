@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_PlotAmalgamation (ProposalID int, AmlgDate timestamp);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_PlotSubdivision (ProposalID int, DivisionDate timestamp);

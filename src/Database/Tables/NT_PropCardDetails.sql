@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_PropCardDetails (CardDetailID serial PRIMARY KEY, CardID int, ProposalID int, CardNo varchar(100), CardDate timestamp, BIChecked smallint, CumulativeArea numeric(18,4), AreaDivision int, OwnerCount int, PAHGroupCount int);

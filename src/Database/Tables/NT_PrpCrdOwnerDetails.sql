@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_PrpCrdOwnerDetails (CardID int, CardDetailID int, ProposalID int, OwnerName varchar(500), IsProposer smallint, IndivisualArea numeric(18,4), OwnerSignStatus int, BIChecked smallint);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_SEAppointLetter (ProposalID int, SEAppointmentDate timestamp);

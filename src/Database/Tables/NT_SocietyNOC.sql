@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_SocietyNOC (ProposalID int, SocietyNOCDate timestamp);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_StructuralStability (ProposalID int, ReportDate timestamp);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_TPOpinion (ProposalID int, TPOpinionDate timestamp);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_TenementNOC (ProposalID int, IsNOCGivenAllTenements smallint);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_TitleSearchReport (ProposalID int, ReportDate timestamp);

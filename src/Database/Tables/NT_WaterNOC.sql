@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_WaterNOC (ProposalID int, WaterNOCDate timestamp);

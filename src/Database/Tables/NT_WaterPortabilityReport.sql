@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_WaterPortabilityReport (ProposalID int, ReportDate timestamp);

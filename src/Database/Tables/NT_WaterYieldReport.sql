@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_WaterYieldReport (ProposalID int, ReportDate timestamp);
