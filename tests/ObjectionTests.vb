@@ -205,6 +205,21 @@ Public Class ObjectionTests
     End Sub
 
     <Fact>
+    Public Sub SendStatusNamesWhatStopsAProposalMovingOn()
+        AddProposal(451, #6/1/2024#)
+        Dim lobjEngine As New NT_Objections
+        Dim lbMayGo As Boolean
+        Dim lobjReasons As DataTable = lobjEngine.chkSendStatusOfDocument(NT_Objections.chkSendStatusType.SingleWinSendToBI, 451, lbMayGo).Tables(0)
+        Assert.False(lbMayGo)
+        Assert.StartsWith("BCP NO Not Generated", CStr(lobjReasons.Rows.Cast(Of DataRow)().Single()("Description")))
+        Assert.Equal(0, lobjEngine.chkSendStatusOfDocument(NT_Objections.chkSendStatusType.AELogin, 451, lbMayGo).Tables(0).Rows.Count)
+        Assert.True(lbMayGo)
+        lobjReasons = lobjEngine.chkSendStatusOfDocument(NT_Objections.chkSendStatusType.AELogin, 452, lbMayGo).Tables(0)
+        Assert.False(lbMayGo)
+        Assert.Equal("Proposal Not found !", lobjReasons.Rows(0)("Description"))
+    End Sub
+
+    <Fact>
     Public Sub CheckingAnInvalidOrUnknownProposalGivesNothing()
         Dim lobjEngine As New NT_Objections
         Assert.Null(lobjEngine.CheckProposalforObjections(0, 9))
