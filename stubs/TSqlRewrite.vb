@@ -1,7 +1,7 @@
 ' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
 ' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
-' @variables, a batch IF (cond) BEGIN ... END as a DO block, a number run into the next keyword,
+' @variables, a batch IF (cond) BEGIN ... END as a DO block, a number run into the next word ("5AND"),
 ' alias.column in the ORDER BY after a UNION). String literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
@@ -14,6 +14,7 @@ Namespace RALNETEC.DataAccess
 
         ' Simple replacements, applied in order outside string literals.
         Private ReadOnly mobjRules As String(,) = {
+            {"(?<![\w.$@#\[""\x01])(\d+(?:\.\d+)?)(?=[A-DF-Za-df-z_]|[eE](?![+-]?\d))", "$1 "},
             {"\bISNULL\s*\(\s*([\w.]+)\s*,\s*(\x01\d+\x01)\s*\)", "tsql_isnull($1, $2)"},
             {"\bISNULL\s*\(", "COALESCE("},
             {"\b(DATEDIFF|DATEADD)\s*\(\s*([A-Za-z]+)\s*,", "$1('$2',"},
@@ -29,7 +30,6 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+FLOAT\b", "AS float8"},
             {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
             {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"},
-            {"\b(\d+)(AND|OR|UNION|ORDER)\b", "$1 $2"},
             {"(?<=\bUNION\b[\s\S]*\bORDER\s+BY\b[^()\x01]*)\b[A-Za-z_]\w*\.(?=[A-Za-z_])", ""}
         }
 

@@ -1,2 +1,15 @@
 CREATE TABLE dbo.BPTMC_PlotDetails (PlotDetailID serial PRIMARY KEY, ProposalID int, PossessionArea numeric(18,4),
-  ReadyRecknorRate numeric(18,4));
+  ReadyRecknorRate numeric(18,4), AreaZone varchar(100), Generating_TDR_Zone varchar(100),
+  Receiving_TDR_Zone varchar(100), SEID int, SE_Name varchar(200), LocationType varchar(100), North varchar(200),
+  North_Value varchar(200), South varchar(200), South_Value varchar(200), West varchar(200), West_Value varchar(200),
+  East varchar(200), East_Value varchar(200), IsPlotNotInPossesion int, IsPhysicallyTally int,
+  IsPlotBoundriesTally int, NoOfTreesOnSite int, NoOfTreesAffected int, NoOfExistingStructures int,
+  IsStructAreaTalliesDrwg int, StructuresDemolished varchar(500), IsHighTentionLocMatchDrwg int,
+  IsDrwgTallyDPRemark int, IsOccupantTenentsTallies int, IsTreesShownCorrectly int, IsPlotUnderReservation int,
+  NameofReservation varchar(500), IsResBoundTallies int, IsArchitectPropShifting int, IsResTalliesWithDP int,
+  IsArchPropChangeInFlow int, IsReqRoadFrmCenterOfLane int, IsPropertyTaxRecptSubmited int, SurveyorNote varchar(4000),
+  StateDetails varchar(4000), IsPropHeritage int, HeritageRemarks varchar(1000), IsPropForest int,
+  ForestFull varchar(100), ForestPart varchar(100), IsPropKharland int, IsKharlandFull varchar(100),
+  IsKharlandPart varchar(100), IsAnyReservation int, ReservationType varchar(200), ReservationArea varchar(100),
+  RoadWidth numeric(18,4), SiteMeasurement numeric(18,4), IsDrawingVerfy int, ActionID int, LandUse int,
+  LandSubUse int, DeputyEnggNote varchar(4000), CityEnggNote varchar(4000), CommEnggNote varchar(4000));
