@@ -35,9 +35,12 @@ CREATE FUNCTION dbo.dateadd(unit text, n int, d timestamp) RETURNS timestamp LAN
 CREATE FUNCTION dbo.textplus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS $$ SELECT $1 || $2 $$;
 CREATE OPERATOR dbo.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = dbo.textplus);
 
--- Text compared with a number is read as a number, as in T-SQL.
-CREATE FUNCTION dbo.text_eq_int(text, int) RETURNS boolean LANGUAGE sql IMMUTABLE AS $$ SELECT $1::numeric = $2 $$;
-CREATE OPERATOR dbo.= (LEFTARG = text, RIGHTARG = int, FUNCTION = dbo.text_eq_int);
+-- Text compared with a number is read as a number ('' as 0), as in T-SQL.
+CREATE FUNCTION dbo.text_eq_int(text, int) RETURNS boolean LANGUAGE sql IMMUTABLE AS
+  $$ SELECT CASE WHEN trim($1) = '' THEN 0 ELSE $1::numeric END = $2 $$;
+CREATE FUNCTION dbo.int_eq_text(int, text) RETURNS boolean LANGUAGE sql IMMUTABLE AS $$ SELECT dbo.text_eq_int($2, $1) $$;
+CREATE OPERATOR dbo.= (LEFTARG = text, RIGHTARG = int, FUNCTION = dbo.text_eq_int, COMMUTATOR = OPERATOR(dbo.=));
+CREATE OPERATOR dbo.= (LEFTARG = int, RIGHTARG = text, FUNCTION = dbo.int_eq_text);
 
 -- sysobjects: the tables and views of schema dbo (type U / V).
 CREATE VIEW dbo.sysobjects AS
