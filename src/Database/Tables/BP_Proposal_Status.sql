@@ -1,1 +1,16 @@
-CREATE TABLE dbo.BP_Proposal_Status (ProposalID int PRIMARY KEY);
+CREATE TABLE dbo.BP_Proposal_Status (ID serial PRIMARY KEY, ProposalID int, MsgID int, DwgStatus int, DwgSubStatus int,
+  DocStatus int, DocSubStatus int, SiteStatus int, SiteSubStatus int, PaymentStatus int, PaymentSubStatus int,
+  OtherStatus int, OtherSubStatus int, Remark varchar(4000), DwgRemark varchar(4000), DocRemark varchar(4000),
+  SiteVisitRemark varchar(4000), DwgVerifyState int, DwgScrutinyDate timestamp, DocReceiveDate timestamp,
+  SanctionStatus int, AcknowlegementNo varchar(50), AcknowlegementDate timestamp, ConstructionPeriodStatus int,
+  CourtCasesStatus int, OwnershipVerificationStatus int, IsResubmitRequired smallint, AutoScrutinyStatus int,
+  AutoScrutinyDate timestamp, AutoScrutinyRemarks varchar(4000), IsDrawingSigned int, IsCertificateSigned int,
+  ApprovalAuthority int, ScrutinyDoneDate timestamp, ScrutinyVerifyDate timestamp, PrintingDoneDate timestamp,
+  PaymentRemark varchar(4000), ConstructionPeriodRemark varchar(4000), CourtCasesRemark varchar(4000),
+  MiscRejectionStatus int, MiscRejectionSubStatus int, MiscRejectionRemark varchar(4000), TaxStatus int,
+  IsPrintProvided int, IsPlotVerified smallint, PlotVerifyRemark varchar(4000), PrintTakenOn timestamp,
+  PermanentRejectOn timestamp, OrgRejectionCount int, IsPermanentReject smallint, IsVerifyByDCRCell smallint,
+  IsDWGVerifyByOfficer smallint, RejectionType int, IsMoved smallint, QueueNumber varchar(50), IsVisitedByMobile smallint,
+  ScrutinyReceivedDate timestamp, ScrutinyMode int, ScrutinySubStatus int, FinalSignAuthority int, IsInspectionReq smallint,
+  LastPaymentRecOn timestamp, PaymentRecMode int, CorpInitiateDate timestamp, AppPositionFrom timestamp, AppPosition int,
+  Timelimit int, IsObjected int, IsWithdrawn smallint, LastNotifyDate timestamp, RejectionMode int);

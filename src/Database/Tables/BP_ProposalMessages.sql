@@ -1,0 +1,1 @@
+CREATE TABLE dbo.BP_ProposalMessages (ProposalID int, MessageID int);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.BP_Proposal_AnnexureA1 (ProposalID int);

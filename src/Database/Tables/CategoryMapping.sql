@@ -1,0 +1,1 @@
+CREATE TABLE dbo.CategoryMapping (CategoryID int, DeptID int, Severity int, Nature int);
