@@ -1,1 +1,1 @@
-CREATE TABLE dbo.OrgPerson__Info (Id int, ClsId int);
+CREATE TABLE dbo.OrgPerson__Info (Id int, ClsId int, Name varchar(200));
