@@ -178,7 +178,7 @@ Public Class B_RemarkHistory
         Try
 
             lblnResult = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
-            lsSQL = " Delete From B_DepartmentRemarks where ID = " & miID & " AND HistoryID=" & miHistoryID & ";"
+            lsSQL = " Delete From B_RemarkHistory where ID = " & miID & " AND HistoryID=" & miHistoryID & ";"
             DataAccess.clsDataAccessFunctions.DeleteData(lsSQL.ToString, "TCDataSource", Nothing)
 
             DataAccess.clsDataAccessFunctions.CommitTrans(lblnResult, "TCDataSource")

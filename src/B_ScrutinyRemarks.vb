@@ -515,7 +515,7 @@ Public Class B_ScrutinyRemarks
         Try
             lsSQL = "SELECT ID, ProposalId, NoType, Remarks, RemarksDate, AuthorityId, AuthName," & _
                     "LanguageId, Description, Description, Attachment," & _
-                    "Status, MessageId, Remarks1, Description1 " & _
+                    "Status, MessageId, Remarks1, Description1,FlowId " & _
                     " From B_ScrutinyRemarks" & _
                     " where 1 = 1 "
             lsSQL += " AND   NoType = " & menNoType.GetHashCode

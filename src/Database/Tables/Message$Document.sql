@@ -1,1 +1,1 @@
-CREATE TABLE dbo.Message$Document (DocId int PRIMARY KEY);
+CREATE TABLE dbo.Message$Document (DocId int PRIMARY KEY, Remarks varchar(500));
