@@ -27,7 +27,8 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+MONEY\b", "AS numeric"},
             {"\bAS\s+FLOAT\b", "AS float8"},
             {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
-            {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"}
+            {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"},
+            {"(?<=\bUNION\b[\s\S]*\bORDER\s+BY\b[^()\x01]*)\b[A-Za-z_]\w*\.(?=[A-Za-z_])", ""}
         }
 
         ' CONVERT styles as PostgreSQL formats.
@@ -39,10 +40,9 @@ Namespace RALNETEC.DataAccess
 
         Public Function Rewrite(ByVal psSQL As String) As String
             Dim lobjLiterals As New List(Of String)
-            ' N'..' is a plain literal; then every literal is set aside as \x01n\x01.
-            Dim lsSQL As String = Regex.Replace(psSQL, "(?<![A-Za-z0-9_])[Nn]'", "'")
-            lsSQL = Regex.Replace(lsSQL, "'(?:[^']|'')*'", Function(m)
-                                                              lobjLiterals.Add(m.Value)
+            ' Every literal is set aside as \x01n\x01, N'..' as the plain '..' (a literal 'N' keeps its N).
+            Dim lsSQL As String = Regex.Replace(psSQL, "(?:(?<![A-Za-z0-9_])[Nn])?('(?:[^']|'')*')", Function(m)
+                                                              lobjLiterals.Add(m.Groups(1).Value)
                                                               Return ChrW(1) & (lobjLiterals.Count - 1) & ChrW(1)
                                                           End Function)
             lsSQL = InlineVariables(lsSQL)

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.BPTMC_Discr_RuleStatus (ProposalID int, RuleID int, ApprovalStatus varchar(1));
