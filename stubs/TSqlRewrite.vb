@@ -42,10 +42,9 @@ Namespace RALNETEC.DataAccess
 
         Public Function Rewrite(ByVal psSQL As String) As String
             Dim lobjLiterals As New List(Of String)
-            ' N'..' is a plain literal; then every literal is set aside as \x01n\x01.
-            Dim lsSQL As String = Regex.Replace(psSQL, "(?<![A-Za-z0-9_])[Nn]'", "'")
-            lsSQL = Regex.Replace(lsSQL, "'(?:[^']|'')*'", Function(m)
-                                                              lobjLiterals.Add(m.Value)
+            ' Every literal is set aside as \x01n\x01, N'..' as the plain '..' (a literal 'N' keeps its N).
+            Dim lsSQL As String = Regex.Replace(psSQL, "(?:(?<![A-Za-z0-9_])[Nn])?('(?:[^']|'')*')", Function(m)
+                                                              lobjLiterals.Add(m.Groups(1).Value)
                                                               Return ChrW(1) & (lobjLiterals.Count - 1) & ChrW(1)
                                                           End Function)
             lsSQL = InlineVariables(lsSQL)

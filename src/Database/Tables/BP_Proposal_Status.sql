@@ -10,7 +10,8 @@ CREATE TABLE dbo.BP_Proposal_Status (ID serial PRIMARY KEY, ProposalID int, MsgI
   MiscRejectionStatus int, MiscRejectionSubStatus int, MiscRejectionRemark varchar(4000), TaxStatus int,
   IsPrintProvided int, IsPlotVerified smallint, PlotVerifyRemark varchar(4000), PrintTakenOn timestamp,
   PermanentRejectOn timestamp, OrgRejectionCount int, IsPermanentReject smallint, IsVerifyByDCRCell smallint,
-  IsDWGVerifyByOfficer smallint, RejectionType int, IsMoved smallint, QueueNumber varchar(50), IsVisitedByMobile smallint,
-  ScrutinyReceivedDate timestamp, ScrutinyMode int, ScrutinySubStatus int, FinalSignAuthority int, IsInspectionReq smallint,
-  LastPaymentRecOn timestamp, PaymentRecMode int, CorpInitiateDate timestamp, AppPositionFrom timestamp, AppPosition int,
-  Timelimit int, IsObjected int, IsWithdrawn smallint, LastNotifyDate timestamp, RejectionMode int);
+  IsDWGVerifyByOfficer smallint, RejectionType int, IsMoved smallint, QueueNumber varchar(50),
+  IsVisitedByMobile smallint, ScrutinyReceivedDate timestamp, ScrutinyMode int, ScrutinySubStatus int,
+  FinalSignAuthority int, IsInspectionReq smallint, LastPaymentRecOn timestamp, PaymentRecMode int,
+  CorpInitiateDate timestamp, AppPositionFrom timestamp, AppPosition int, Timelimit int, IsObjected int,
+  IsWithdrawn smallint, LastNotifyDate timestamp, RejectionMode int);
