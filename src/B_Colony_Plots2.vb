@@ -269,7 +269,7 @@ Public Class B_Colony_Plots2
         Dim lsSql As New StringBuilder
         Try
             With lsSql
-                .Append(" Insert Into B_Colony_Plots ")
+                .Append(" Insert Into B_Colony_Plots2 ")
                 .Append(" (PlotID, DevlpmntPlanID, DevlpmntPlanName, LayoutType, LayoutName, LayoutSanctionNum,")
                 .Append(" LayoutSanctionDate, IsLayoutVerified, PlotDepth, PermBUA, PermFSIFactor, PermCoverage,")
                 .Append(" PermRoadWideningArea, PermRecreationalArea, PermAmenityArea, IsCommonParkingAvbl,")

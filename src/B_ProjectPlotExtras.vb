@@ -516,12 +516,11 @@ Public Class B_ProjectPlotExtras
             ' The transaction begins only after the SQL text is complete. If building the text
             ' fails, lbTransStarted is still False when it is passed to RollBackTrans.
             lbTransStarted = BeginTrans("TCDataSource")
-            ' The value from AddData replaces miPlotID, so the PlotID property reads that value
-            ' after a successful Save, and Save returns it.
-            miPlotID = AddData(lsSql.ToString, "Into B_ProjectPlotExtras", "TCDataSource", Nothing)
+            ' The value from AddData is the new row's ID; Save returns it and PlotID is kept.
+            miID = AddData(lsSql.ToString, "Into B_ProjectPlotExtras", "TCDataSource", Nothing)
             CommitTrans(lbTransStarted, "TCDataSource")
 
-            Return miPlotID
+            Return miID
 
         Catch loError As Exception
             ' The value is assigned rather than returned, so the Catch goes on to RollBackTrans.
@@ -747,11 +746,11 @@ Public Class B_ProjectPlotExtras
                 .Append(" Inner Join B_Colony_Plots CP On CP.PlotID=PE.PlotID ") _
                 .Append(" Where 1 = 1 ")
 
-            ' The ColonyId and ProposalId filters test columns on PE, the extras table, not on CP.
+            ' The ColonyId and ProposalId filters test columns of the plot, CP.
             If piType = enColumnType.ColonyId Then
-                lsSql.Append(" And PE.ColonyId=").Append(piId)
+                lsSql.Append(" And CP.ColonyId=").Append(piId)
             ElseIf piType = enColumnType.ProposalId Then
-                lsSql.Append(" And PE.ProposalId=").Append(piId)
+                lsSql.Append(" And CP.ProposalId=").Append(piId)
             ElseIf piType = enColumnType.PlotId Then
                 lsSql.Append(" And PE.PlotID=").Append(piId)
             End If

@@ -1,7 +1,8 @@
 ' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
-' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
-' @variables, a batch IF (cond) BEGIN ... END as a DO block). String literals are left alone.
+' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a DELETE run on
+' after a statement, a batch's DECLAREd @variables, a batch IF (cond) BEGIN ... END as a DO block). String
+' literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -27,6 +28,7 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+MONEY\b", "AS numeric"},
             {"\bAS\s+FLOAT\b", "AS float8"},
             {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
+            {"(?<=[0-9\x01)])\s+(?=DELETE\s)", "; "},
             {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"}
         }
 
