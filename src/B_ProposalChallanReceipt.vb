@@ -528,8 +528,8 @@ Public Class B_ProposalChallanReceipt
         Try
             lsSQL.Append(" UPDate B_ProposalChallanReceipt set  ").Append _
            ("").Append _
-           ("ReconcileDate = ").Append(clsFunctions.GetQuote(Me.mdtReconcileDate))
-            lsSQL.Append(" where ID = ").Append(mlID)
+           ("ReconcileDate = ").Append(clsFunctions.GetQuote(dReconcileDate))
+            lsSQL.Append(" where ID = ").Append(piId)
 
             clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource")
 
@@ -561,8 +561,8 @@ Public Class B_ProposalChallanReceipt
     Public Function UpdateReconcileStatus(ByVal piId As Integer, ByVal dReconcileDate As Date, ByVal ReceiptStatus As Integer, ByVal IsCustomLogic As Integer)
         Dim lsSQL As New StringBuilder
         Try
-            lsSQL.Append("UPDATE B_ProposalChallanReceipt SET  ").Append("ReconcileDate = ").Append(clsFunctions.GetQuote(Me.mdtReconcileDate)).Append(",ReceiptStatus = ").Append(ReceiptStatus).Append(",IsCustomLogic = ").Append(IsCustomLogic)
-            lsSQL.Append(" where ID = ").Append(mlID)
+            lsSQL.Append("UPDATE B_ProposalChallanReceipt SET  ").Append("ReconcileDate = ").Append(clsFunctions.GetQuote(dReconcileDate)).Append(",ReceiptStatus = ").Append(ReceiptStatus).Append(",IsCustomLogic = ").Append(IsCustomLogic)
+            lsSQL.Append(" where ID = ").Append(piId)
 
             clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource")
 
