@@ -479,7 +479,7 @@ Public Class B_Signer
         Me.BoxWidth = pyDataRow("BoxWidth")
         Me.XPosition = pyDataRow("XPosition")
         Me.YPosition = pyDataRow("YPosition")
-        Me.YPosition = pyDataRow("YPosition")
+        Me.BoxType = pyDataRow("BoxType")
         Me.AuthorityID = pyDataRow("AuthorityID")
         Me.Name = pyDataRow("Name")
         Me.DesignName = pyDataRow("DesignName")

@@ -205,7 +205,7 @@ Public Class Mst_Signer
                      DesignID & "," & _
                      clsFunctions.GetQuote(ImgName) & "," & _
                      clsFunctions.GetQuote(FieldName) & "," & _
-                     IsMultiple & "," & _
+                     clsFunctions.GetQuote(IsMultiple) & "," & _
                    DocumentId & ")"
 
             SignerID = clsDataAccessFunctions.AddData(strSQL, "Mst_Signer", "TCDataSource")
@@ -235,7 +235,7 @@ Public Class Mst_Signer
                 .Append(" ConditionID = " & ConditionID & ",")
                 .Append(" BoxType = " & BoxType & ",")
                 .Append(" BoxHeight = " & BoxHeight & ",")
-                .Append(" BoxWidth = N" & clsFunctions.GetQuote(BoxWidth) & ",")
+                .Append(" BoxWidth = N" & clsFunctions.GetQuote(CStr(BoxWidth)) & ",")
                 .Append(" Name = N" & clsFunctions.GetQuote(Name) & ",")
                 .Append(" XPosition = " & XPosition & ",")
                 .Append(" YPosition = " & YPosition & ",")
@@ -245,9 +245,9 @@ Public Class Mst_Signer
                 .Append(" ImageName = N" & clsFunctions.GetQuote(ImgName) & ",")
                 .Append(" FieldName = N" & clsFunctions.GetQuote(FieldName) & ",")
                 .Append(" DocumentId = " & DocumentId & ",")
-                .Append(" IsMultiple = " & IsMultiple)
+                .Append(" IsMultiple = " & clsFunctions.GetQuote(IsMultiple))
 
-                .Append(" Where  SignerID= " & SignerID)
+                .Append(" Where  ID= " & SignerID)
 
             End With
 
