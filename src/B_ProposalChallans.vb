@@ -522,10 +522,10 @@ Public Partial Class B_ProposalChallans
     End Property
     Public Property AmountCanbe() As enAmountCanbe
         Get
-            Return menIsPaymentResponseStatus
+            Return menAmountCanbe
         End Get
         Set(ByVal Value As enAmountCanbe)
-            menIsPaymentResponseStatus = Value
+            menAmountCanbe = Value
         End Set
     End Property
     Public Property MessageId() As Integer

@@ -1,7 +1,7 @@
 ' Part of the RALNETEC.DataAccess stand-in: rewrites only the T-SQL forms that PostgreSQL can't take
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
 ' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
-' @variables). String literals are left alone.
+' @variables, a number run into the keyword after it as in 5And). String literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -26,7 +26,8 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+N?VARCHAR\s*\(\s*MAX\s*\)", "AS text"},
             {"\bAS\s+MONEY\b", "AS numeric"},
             {"\bAS\s+FLOAT\b", "AS float8"},
-            {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "}
+            {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
+            {"(\b\d+(?:\.\d+)?)(?=[A-Za-z_])", "$1 "}
         }
 
         ' CONVERT styles as PostgreSQL formats.

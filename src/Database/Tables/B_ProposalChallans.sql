@@ -1,0 +1,10 @@
+CREATE TABLE dbo.B_ProposalChallans (ChallanId serial PRIMARY KEY, ProposalID int, CreatedOn timestamp, LastModifiedOn timestamp,
+  CreatorClsId int, CreatorId int, ChallanNo varchar(50), Challandate timestamp, ChallanType int, FileNo varchar(50),
+  Area varchar(100), OwnerName varchar(200), ArchitectName varchar(200), Address varchar(500), ChallanStatus int,
+  DeptType varchar(50), TotalAmountBySystem numeric(18,4), TotalAmountByAuthority numeric(18,4), GrossAmount numeric(18,4),
+  AvblForAdjustment numeric(18,4), AdjustedAmt numeric(18,4), PrevPaidAmount numeric(18,4), PrevPaymentDate timestamp,
+  PrevReceiptNo varchar(50), PaymentStatus int, ValidityDate timestamp, FirmId int, FundType int, ReferenceChallanID int,
+  IsAttemptedOnline int, ConsultantId int, IsPaymentResponseStatus int, PaidAmount numeric(18,4), ChallanStage int,
+  ULBCode varchar(50), MessageId int, OrgID int, IsCustomLogic int, IsFullPayReq smallint, Flag smallint, IsAdjusted smallint,
+  CreatorName varchar(200), InstallmentStatus int, DeptCode varchar(50), IsExemptApplied smallint, ExemptedAmt numeric(18,4),
+  Remarks varchar(500), IsAmtTransferable smallint, IsDemandFor smallint, RSAppID int);
