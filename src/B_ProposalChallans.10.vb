@@ -36,7 +36,7 @@ Partial Public Class B_ProposalChallans
             If bNewProposalTable = False Then
                 stBuilder.Append(" Select Distinct BP.ProposalId, CASE BP.BCPNO  WHEN ' ' THEN BP.TempNo  ELSE BP.BCPNO END  AS FileNo , CaseType, InwardDate, ChallanNo,  " _
                              ).Append(" C.ChallanId, C.IsFullPayReq, Challandate, CASE ChallanStatus WHEN 0 THEN 'Draft' WHEN 1 THEN 'Publish' Else '-' End as ChallanStatus, ChallanType, " _
-                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " _
+                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,C.GrossAmount,C.AvblForAdjustment,C.AdjustedAmt, " _
                              ).Append(" TotalAmountBySystem  , Isnull(RC.ReceiptNo,'') as ReceiptNo, Isnull(RC.PaymentDate,'01/01/1900') as PaymentDate, " _
                              ).Append(" CASE Isnull(RC.PaymentMode,-1) WHEN '1' THEN 'Cash' WHEN '2' THEN 'cheque' WHEN '3' THEN 'MR' WHEN '4' THEN 'DD' WHEN '5' THEN 'BG' " _
                              ).Append(" WHEN '6' THEN 'Online' WHEN '7' THEN 'RTGS_NEFT' WHEN '8' THEN 'MutltiModes' WHEN '9' THEN 'MultiBankTransactions' WHEN '10' THEN 'Payorder' Else '-' End as PaymentMode, " _
@@ -54,7 +54,7 @@ Partial Public Class B_ProposalChallans
             Else
                 stBuilder.Append(" Select Distinct BP.ProposalId, CASE BP.FileNo  WHEN ' ' THEN BP.TempNo  ELSE BP.FileNo END  AS FileNo , CaseType, ChallanNo,  " _
                              ).Append(" C.ChallanId, C.IsFullPayReq, Challandate, CASE ChallanStatus WHEN 0 THEN 'Draft' WHEN 1 THEN 'Publish' Else '-' End as ChallanStatus, ChallanType, " _
-                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " _
+                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,C.GrossAmount,C.AvblForAdjustment,C.AdjustedAmt, " _
                              ).Append(" TotalAmountBySystem  , Isnull(RC.ReceiptNo,'') as ReceiptNo, Isnull(RC.PaymentDate,'01/01/1900') as PaymentDate, " _
                              ).Append(" CASE Isnull(RC.PaymentMode,-1) WHEN '1' THEN 'Cash' WHEN '2' THEN 'cheque' WHEN '3' THEN 'MR' WHEN '4' THEN 'DD' WHEN '5' THEN 'BG' " _
                              ).Append(" WHEN '6' THEN 'Online' WHEN '7' THEN 'RTGS_NEFT' WHEN '8' THEN 'MutltiModes' WHEN '9' THEN 'MultiBankTransactions' WHEN '10' THEN 'Payorder' Else '-' End as PaymentMode, " _
@@ -95,7 +95,7 @@ Partial Public Class B_ProposalChallans
             If bNewProposalTable = False Then
                 stBuilder.Append(" Select Distinct BP.ProposalId, CASE BP.BCPNO  WHEN ' ' THEN BP.TempNo  ELSE BP.BCPNO END  AS FileNo , CaseType, InwardDate, ChallanNo,  " _
                              ).Append(" C.ChallanId, C.IsFullPayReq, Challandate, CASE ChallanStatus WHEN 0 THEN 'Draft' WHEN 1 THEN 'Publish' Else '-' End as ChallanStatus, ChallanType, " _
-                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " _
+                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,C.GrossAmount,C.AvblForAdjustment,C.AdjustedAmt, " _
                              ).Append(" TotalAmountBySystem  , Isnull(RC.ReceiptNo,'') as ReceiptNo, Isnull(RC.PaymentDate,'01/01/1900') as PaymentDate, " _
                              ).Append(" CASE Isnull(RC.PaymentMode,-1) WHEN '1' THEN 'Cash' WHEN '2' THEN 'cheque' WHEN '3' THEN 'MR' WHEN '4' THEN 'DD' WHEN '5' THEN 'BG' " _
                              ).Append(" WHEN '6' THEN 'Online' WHEN '7' THEN 'RTGS_NEFT' WHEN '8' THEN 'MutltiModes' WHEN '9' THEN 'MultiBankTransactions' WHEN '10' THEN 'Payorder' Else '-' End as PaymentMode, " _
@@ -113,7 +113,7 @@ Partial Public Class B_ProposalChallans
             Else
                 stBuilder.Append(" Select Distinct BP.ProposalId, CASE BP.FileNo  WHEN ' ' THEN BP.TempNo  ELSE BP.FileNo END  AS FileNo , CaseType, ChallanNo,  " _
                              ).Append(" C.ChallanId, C.IsFullPayReq, Challandate, CASE ChallanStatus WHEN 0 THEN 'Draft' WHEN 1 THEN 'Publish' Else '-' End as ChallanStatus, ChallanType, " _
-                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " _
+                             ).Append(" CASE PaymentStatus WHEN 0 THEN 'UnPaid' WHEN 1 THEN 'Paid' WHEN 2 THEN 'Partially Paid' WHEN 3 THEN 'Reconcilation' Else '-' End as PaymentStatus, TotalAmountByAuthority,C.GrossAmount,C.AvblForAdjustment,C.AdjustedAmt, " _
                              ).Append(" TotalAmountBySystem  , Isnull(RC.ReceiptNo,'') as ReceiptNo, Isnull(RC.PaymentDate,'01/01/1900') as PaymentDate, " _
                              ).Append(" CASE Isnull(RC.PaymentMode,-1) WHEN '1' THEN 'Cash' WHEN '2' THEN 'cheque' WHEN '3' THEN 'MR' WHEN '4' THEN 'DD' WHEN '5' THEN 'BG' " _
                              ).Append(" WHEN '6' THEN 'Online' WHEN '7' THEN 'RTGS_NEFT' WHEN '8' THEN 'MutltiModes' WHEN '9' THEN 'MultiBankTransactions' WHEN '10' THEN 'Payorder' Else '-' End as PaymentMode, " _

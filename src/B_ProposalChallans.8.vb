@@ -123,7 +123,7 @@ Partial Public Class B_ProposalChallans
                     " CreatorId, ChallanNo, Challandate, ChallanType, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " & vbCrLf & _
                     " FileNo, Area, OwnerName, ArchitectName, Address , ChallanStatus, DeptType, TotalAmountBySystem, " & vbCrLf & _
                     " PrevPaidAmount, PrevPaymentDate, PrevReceiptNo, PaymentStatus , ValidityDate, FirmId, FundType, " & vbCrLf & _
-                    " ReferenceChallanID, IsAttemptedOnline, ConsultantId, IsPaymentResponseStatus, PaidAmount, ChallanStage,ULBCode, MessageId,OrgID,IsCustomLogic,IsFullPayReq,InstallmentStatus,DeptCode,IsExemptApplied,ExemptedAmt,Remarks,IsAmtTransferable,IsDemandFor "
+                    " ReferenceChallanID, IsAttemptedOnline, ConsultantId, IsPaymentResponseStatus, PaidAmount, ChallanStage,ULBCode, MessageId,OrgID,IsCustomLogic,IsFullPayReq,CreatorName,InstallmentStatus,DeptCode,IsExemptApplied,ExemptedAmt,Remarks,IsAmtTransferable,IsDemandFor, RSAppID "
             ls_sql += " FROM B_ProposalChallans WHERE 1=1 "
             ls_sql += " AND ChallanNo='" & Replace(psChallanNo, "'", "''") & "'"
             If psChallanType <> clsEnums.enChallanType.All Then

@@ -10,7 +10,7 @@ Public Class ChallanTests
     Public Sub New()
         For Each lsTable As String In {"B_ProposalChallans", "B_ProposalChallansHistory", "B_ProposalChallanHeads", "B_ChallanReceiptHeads",
                                        "B_MstBudgetHeads", "B_ProposalChallanReceipt", "B_ProposalChPaySch", "B_ProposalChPaySchItems",
-                                       "BP_Proposal_Status", "B_ProjectDetails", "ELLANO_TemplateProposals", "Message"}
+                                       "BP_Proposal_Status", "B_ProjectDetails", "ELLANO_TemplateProposals", "Message", "Record$Location"}
             clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
         Next
     End Sub
@@ -71,6 +71,9 @@ Public Class ChallanTests
         Assert.Equal("O'Neil", lobjLoaded.OwnerName)
         Assert.Equal(1500.0, lobjLoaded.TotalAmountByAuthority)
         Assert.Equal(clsEnums.enChallanStatus.Draft, lobjLoaded.ChallanStatus)
+        Dim lobjByNo As New B_ProposalChallans
+        lobjByNo.GetMyDetailByCHNo("CH/1")
+        Assert.Equal(llId, lobjByNo.ChallanId)
 
         lobjLoaded.ChallanStatus = clsEnums.enChallanStatus.Publish
         lobjLoaded.Remarks = "published"
@@ -194,7 +197,8 @@ Public Class ChallanTests
 
     <Fact>
     Public Sub ChallanIsPaidWhenReceiptsOrInstallmentsCoverIt()
-        Dim lobjChallan As B_ProposalChallans = NewChallan(16, "CH/7", 1000)
+        Dim liProposal As Integer = AddProposal("F-16")
+        Dim lobjChallan As B_ProposalChallans = NewChallan(liProposal, "CH/7", 1000)
         lobjChallan.CreateChallan()
         Dim liId As Integer = CInt(lobjChallan.ChallanId)
         Assert.False(lobjChallan.GetTotalChallanAmtPaid(liId))
@@ -204,16 +208,33 @@ Public Class ChallanTests
         Assert.True(lobjChallan.GetTotalChallanAmtPaid(liId))
 
         ' An instalment challan is paid when no instalment is left unpaid, whatever the receipts.
-        Dim lobjInstalments As B_ProposalChallans = NewChallan(16, "CH/8", 1000)
+        Dim lobjInstalments As B_ProposalChallans = NewChallan(liProposal, "CH/8", 1000)
         lobjInstalments.InstallmentStatus = 1
         lobjInstalments.CreateChallan()
         Dim liInstalmentId As Integer = CInt(lobjInstalments.ChallanId)
-        Dim lobjSchedule As New B_ProposalChPaySch With {.ProposalID = 16, .ChallanId = liInstalmentId, .InstallmentNo = 1, .Amount = 500}
+        Dim lobjSchedule As New B_ProposalChPaySch With {.ProposalID = liProposal, .ChallanId = liInstalmentId, .InstallmentNo = 1, .Amount = 500}
         lobjSchedule.Save()
         Assert.False(lobjChallan.GetTotalChallanAmtPaid(liInstalmentId))
+        ' The department list names the unpaid instalments.
+        Assert.Equal("1: 500.00", lobjChallan.GetChallanListbyDepartmentID(liProposal, "", True).Tables(0).Select("ChallanId=" & liInstalmentId)(0)("InsDetail"))
         lobjSchedule.UpdateReceiptId(lobjSchedule.ID, 0, clsEnums.enPayStatus.Paid)
         Assert.True(lobjChallan.GetTotalChallanAmtPaid(liInstalmentId))
+        Assert.Equal(" ", lobjChallan.GetChallanListbyDepartmentID(liProposal, "", True).Tables(0).Select("ChallanId=" & liInstalmentId)(0)("InsDetail"))
         Assert.False(lobjChallan.GetTotalChallanAmtPaid(0))
+    End Sub
+
+    <Fact>
+    Public Sub ProposalDetailOfChallanJoinsOwnerAndAddress()
+        Dim liLocation As Integer = CInt(clsDataAccessFunctions.AddData("INSERT INTO Record$Location (LocationName) VALUES ('Ward 1')", "Record$Location", "TCDataSource"))
+        Dim liProposal As Integer = CInt(clsDataAccessFunctions.AddData("INSERT INTO ELLANO_TemplateProposals (BCPNO, TempNo, OwnerFName, OwnerMName, OwnerLName, " &
+            "PahFName, PahMName, PahLName, AreaCode, TikaNo, HissaNo, PlotNo, FinalPlotNo, CTSNo) VALUES ('', 'T-18', 'Asha', 'R', 'Rao', '', '', '', " &
+            liLocation & ", '5', '', '7', '', '')", "ELLANO_TemplateProposals", "TCDataSource"))
+        Dim lobjChallan As B_ProposalChallans = NewChallan(liProposal, "CH/9", 10)
+        lobjChallan.CreateChallan()
+        Dim lobjRow As DataRow = lobjChallan.GetChallanProposalDetail(lobjChallan.ChallanId).Rows(0)
+        Assert.Equal("Asha R Rao", lobjRow("Owner_Name"))
+        Assert.Equal("T-18", lobjRow("FileNo"))
+        Assert.Equal("Ward 1 Survey NO: 5 Plot NO: 7", lobjRow("Address"))
     End Sub
 
     <Fact>

@@ -34,6 +34,9 @@ CREATE FUNCTION dbo.dateadd(unit text, n int, d timestamp) RETURNS timestamp LAN
 -- '+' joins text, as in T-SQL.
 CREATE FUNCTION dbo.textplus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS $$ SELECT $1 || $2 $$;
 CREATE OPERATOR dbo.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = dbo.textplus);
+-- A unary '+' before text leaves it as it is (T-SQL takes + ' x' after ELSE).
+CREATE FUNCTION dbo.textplus(text) RETURNS text LANGUAGE sql IMMUTABLE AS $$ SELECT $1 $$;
+CREATE OPERATOR dbo.+ (RIGHTARG = text, FUNCTION = dbo.textplus);
 
 -- Text compared with a number is read as a number, as in T-SQL.
 CREATE FUNCTION dbo.text_eq_int(text, int) RETURNS boolean LANGUAGE sql IMMUTABLE AS $$ SELECT $1::numeric = $2 $$;

@@ -1,1 +1,1 @@
-CREATE TABLE dbo.Department (DeptID serial PRIMARY KEY, DeptShortName varchar(50));
+CREATE TABLE dbo.Department (DeptID serial PRIMARY KEY, DeptShortName varchar(50), DeptName varchar(200));
