@@ -580,7 +580,7 @@ Public Class B_ProposalChPaySch
         Dim lsSQL As String
         Dim lds As DataSet
         Try
-            lsSQL = "SELECT ID, ReceiptID, ProposalID, ChallanId, InstrumentType, InstrumentNo, InstrumentDate, Amount, IssuingBank,IssueBranch, InstallmentNo, Description, DueDate, BudgetID, SchType, Level1, PayStatus, CreatedBy, CreatedOn,AcceptedByLevel1, IsLocked, IsAdvance, InstallmentType,CalculationFormula,PaidAmount,Level2,AcceptedByLevel2, Principle, InterestRate, InterestAmt, PenaltyAmt From B_ProposalChPaySch Where  ID=" & miId
+            lsSQL = "SELECT ID, ReceiptID, ProposalID, ChallanId, InstrumentType, InstrumentNo, InstrumentDate, Amount, IssuingBank,IssueBranch, InstallmentNo, Description, DueDate, BudgetID, SchType, Level1, PayStatus, CreatedBy, CreatedOn,AcceptedByLevel1, IsLocked, IsAdvance, InstallmentType,CalculationFormula,PaidAmount,Level2,AcceptedByLevel2, Principle, InterestRate, InterestAmt, TotalSDRRRate, PenaltyAmt From B_ProposalChPaySch Where  ID=" & miId
             lds = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing)
             If lds.Tables(0).Rows.Count > 0 Then
                 Call Ini_B_ProposalChPaySch(lds.Tables(0).Rows(0))

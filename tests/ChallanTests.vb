@@ -3,7 +3,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Group J11: challans (B_ProposalChallans), their budget heads (B_ProposalChallanHeads) and the head-wise
-''' split of a receipt (B_ChallanReceiptHeads).
+''' split of a receipt (B_ChallanReceiptHeads); group J12: instalment schedules (B_ProposalChPaySch, B_ProposalChPaySchItems).
 ''' </summary>
 Public Class ChallanTests
 
@@ -57,7 +57,7 @@ Public Class ChallanTests
     Public Sub ChallanCreateLoadListDelete()
         Dim liProposal As Integer = AddProposal("F-11")
         Dim lobjChallan As B_ProposalChallans = NewChallan(liProposal, "CH/1", 1500)
-        lobjChallan.OwnerName = "O'Neil"
+        lobjChallan.OwnerName = "O'Neil" : lobjChallan.DeptCode = "TP-1"
         Assert.Equal("Successfully Challan has been created.", lobjChallan.CreateChallan())
         Dim llId As Long = lobjChallan.ChallanId
         Assert.True(llId > 0)
@@ -73,7 +73,7 @@ Public Class ChallanTests
         Assert.Equal(clsEnums.enChallanStatus.Draft, lobjLoaded.ChallanStatus)
         Dim lobjByNo As New B_ProposalChallans
         lobjByNo.GetMyDetailByCHNo("CH/1")
-        Assert.Equal(llId, lobjByNo.ChallanId)
+        Assert.Equal("TP-1", lobjByNo.DeptCode)
 
         lobjLoaded.ChallanStatus = clsEnums.enChallanStatus.Publish
         lobjLoaded.Remarks = "published"
@@ -149,6 +149,58 @@ Public Class ChallanTests
         Assert.True(lobjOne.Id > 0)
         Assert.Equal(250.0, lobjSplit.GetBudgetWisePaidAmt(CInt(lobjChallan.ChallanId), liDevelopment))
         Assert.Equal(300.0, CDbl(lobjChallan.GetHeadWisePaidAmount("13", CStr(CInt(clsEnums.enChallanType.Scrutiny))).Tables(0).Select("BdHeadId=" & liScrutiny)(0)("PaidAmount")))
+    End Sub
+
+    <Fact>
+    Public Sub InstalmentScheduleSavePayAndDelete()
+        Dim lobjChallan As B_ProposalChallans = NewChallan(19, "CH/10", 1000)
+        lobjChallan.InstallmentStatus = 1
+        lobjChallan.CreateChallan()
+        Dim liChallan As Integer = CInt(lobjChallan.ChallanId), liHead As Integer = AddHead("Development Charge")
+        AddChallanHead(liChallan, liHead, 1000)
+        Dim lobjSchedules As New List(Of B_ProposalChPaySch), lobjItem As B_ProposalChPaySchItems = Nothing
+        For Each liNo As Integer In {1, 2}
+            Dim lobjSchedule As New B_ProposalChPaySch With {.ProposalID = 19, .ChallanId = liChallan, .InstallmentNo = liNo, .Amount = 500, .Principle = 500, .DueDate = Today.AddMonths(liNo)}
+            lobjSchedule.Save()
+            lobjItem = New B_ProposalChPaySchItems With {.SchID = lobjSchedule.ID, .BudgetID = liHead, .Description = "Development Charge", .InstallmentNo = liNo, .Principal = 500, .TotalAmount = 500}
+            lobjItem.Save()
+            lobjSchedules.Add(lobjSchedule)
+        Next
+        Dim lobjItems As New B_ProposalChPaySchItems
+        Assert.Equal(1, lobjItems.GetPaySchBySchID(lobjSchedules(0).ID).Tables(0).Rows.Count)
+        Assert.Equal(1000.0, CDbl(lobjItems.GetTotalPricipalByBudgetId(liChallan, liHead, 2).Tables(0).Rows(0)("Principal")))
+        lobjItem.Penalty = 25
+        lobjItem.Update()
+        lobjItems.GetMyDetail(lobjItem.ItemID)
+        Assert.Equal(25.0, lobjItems.Penalty)
+
+        Dim lobjSchedule2 As New B_ProposalChPaySch
+        Assert.Equal(2, lobjSchedule2.GetInstallmentList(liChallan).Tables(0).Rows.Count)
+        lobjSchedule2.GetCurrentUnpaidInstallment(liChallan)
+        Assert.Equal(lobjSchedules(0).ID, lobjSchedule2.ID)
+
+        ' Paying the first instalment moves the current one on; its receipt is split by the instalment's items.
+        Dim llReceipt As Long = Pay(liChallan, 500)
+        lobjSchedule2.UpdateReceiptId(lobjSchedules(0).ID, CInt(llReceipt), clsEnums.enPayStatus.Paid)
+        lobjSchedule2.GetCurrentUnpaidInstallment(liChallan)
+        Assert.Equal(lobjSchedules(1).ID, lobjSchedule2.ID)
+        Assert.Equal("2", Column(lobjSchedule2.GetNoOfInstallment(liChallan), "InstallmentNo"))
+        Dim lobjSplit As New B_ChallanReceiptHeads
+        lobjSplit.SaveAllHeads(liChallan, llReceipt, True)
+        Assert.Equal(500.0, lobjSplit.GetBudgetWisePaidAmt(liChallan, liHead))
+
+        lobjSchedule2.Amount = 450 : lobjSchedule2.PenaltyAmt = 15
+        lobjSchedule2.Update()
+        Dim lobjLoaded As New B_ProposalChPaySch
+        lobjLoaded.GetDetailsById(lobjSchedules(1).ID)
+        Assert.Equal(450.0, lobjLoaded.Amount)
+        Assert.Equal(15.0, lobjLoaded.PenaltyAmt)
+        Assert.Equal(450.0, CDbl(lobjLoaded.GetTotalInstallmentAmount(liChallan, 2).Tables(0).Rows(0)("Amount")))
+
+        lobjLoaded.DeleteByChallanID(liChallan)
+        Assert.Equal(0, lobjLoaded.GetInstallmentList(liChallan).Tables(0).Rows.Count)
+        lobjItems.Delete(lobjItem.ItemID)
+        Assert.Equal(0, lobjItems.GetPaySchBySchID(lobjSchedules(1).ID).Tables(0).Rows.Count)
     End Sub
 
     <Fact>
