@@ -12,4 +12,4 @@ CREATE TABLE dbo.ELLANO_TemplateProposals (ProposalID serial PRIMARY KEY, DocID 
   TotalFSI numeric(18,4), PrintingFlag smallint, PropUniqueID varchar(100), CurrentStageID int,
   ProposalOtherType varchar(10), PinCode1 varchar(20), PinCode2 varchar(20), ApprovedById int, IsThisForSelfUse int,
   LicenseNo varchar(100), ProposalRemarks varchar(4000), FastTrackNo varchar(100), OfficeNm1 varchar(200),
-  OfficeNm2 varchar(200), ProjectID int, ProposalSubType varchar(10), Boundres int);
+  OfficeNm2 varchar(200), ProjectID int, ProposalSubType varchar(10), Boundres int, FormNo varchar(50));
