@@ -16,8 +16,6 @@ Namespace RALNETEC.DataAccess
         ' Simple replacements, applied in order outside string literals.
         Private ReadOnly mobjRules As String(,) = {
             {"(?<![\w.$@#\[""\x01])(\d+(?:\.\d+)?)(?=[A-DF-Za-df-z_]|[eE](?![+-]?\d))", "$1 "},
-            {"\bISNULL\s*\(\s*([\w.]+)\s*,\s*(\x01\d+\x01)\s*\)", "tsql_isnull($1, $2)"},
-            {"\bISNULL\s*\(", "COALESCE("},
             {"\b(DATEDIFF|DATEADD)\s*\(\s*([A-Za-z]+)\s*,", "$1('$2',"},
             {"\[([A-Za-z_][A-Za-z0-9_$#]*)\]", "$1"},
             {"\[([^\]\x01]+)\]", """$1"""},
@@ -55,6 +53,9 @@ Namespace RALNETEC.DataAccess
                 lsSQL = Regex.Replace(lsSQL, mobjRules(liRule, 0), mobjRules(liRule, 1), RegexOptions.IgnoreCase)
             Next
             lsSQL = RewriteConvert(lsSQL, lobjLiterals)
+            lsSQL = RewriteIsNull(lsSQL)
+            ' A text literal as a column alias (AS 'ID') is a quoted name.
+            lsSQL = Regex.Replace(lsSQL, "\bAS\s+\x01(\d+)\x01", Function(m) "AS """ & lobjLiterals(CInt(m.Groups(1).Value)).Trim("'"c) & """", RegexOptions.IgnoreCase)
             lsSQL = RewriteTop(lsSQL)
             lsSQL = Regex.Replace(lsSQL, "^\s*EXEC(?:UTE)?\s+([A-Za-z0-9_.$]+)\s*(.*?)\s*;?\s*$", _
                                   Function(m) "SELECT * FROM " & m.Groups(1).Value & "(" & Regex.Replace(m.Groups(2).Value, "@(\w+)\s*=", "$1 =>") & ")", _
@@ -148,6 +149,28 @@ Namespace RALNETEC.DataAccess
                 End If
                 psSQL = psSQL.Substring(0, lobjMatch.Index) & lsNew & psSQL.Substring(liClose + 1)
                 lobjMatch = Regex.Match(psSQL, "\bCONVERT\s*\(", RegexOptions.IgnoreCase)
+            End While
+            Return psSQL
+        End Function
+
+        ''' <summary>ISNULL(x, y) as COALESCE; where y is a text or number literal, as tsql_isnull (src/Database),
+        ''' which gives x's type and converts y to it as T-SQL does ('' giving 0 for numbers).</summary>
+        Private Function RewriteIsNull(ByVal psSQL As String) As String
+            Dim lobjPattern As New Regex("\bISNULL\s*\(", RegexOptions.IgnoreCase)
+            Dim lobjMatch As Match = lobjPattern.Match(psSQL)
+            While lobjMatch.Success
+                Dim liOpen As Integer = lobjMatch.Index + lobjMatch.Length
+                Dim liClose As Integer = CloseParen(psSQL, liOpen)
+                If liClose < 0 Then Exit While
+                Dim lobjArgs As List(Of String) = SplitArgs(psSQL.Substring(liOpen, liClose - liOpen))
+                Dim lsNew As String = "COALESCE(" & psSQL.Substring(liOpen, liClose - liOpen) & ")"
+                If lobjArgs.Count = 2 AndAlso Regex.IsMatch(lobjArgs(1), "^\x01\d+\x01$") Then
+                    lsNew = "tsql_isnull(" & lobjArgs(0) & ", " & lobjArgs(1) & ")"
+                ElseIf lobjArgs.Count = 2 AndAlso Regex.IsMatch(lobjArgs(1), "^-?\d+(\.\d+)?$") Then
+                    lsNew = "tsql_isnull(" & lobjArgs(0) & ", '" & lobjArgs(1) & "')"
+                End If
+                psSQL = psSQL.Substring(0, lobjMatch.Index) & lsNew & psSQL.Substring(liClose + 1)
+                lobjMatch = lobjPattern.Match(psSQL)
             End While
             Return psSQL
         End Function
