@@ -165,8 +165,10 @@ Public Class B_AutoDCRMapping
 
             ' ID takes the value AddData returns. Delete and Update both key on ID.
             ID = AddData(lsSQL, "B_AutoDCRMapping", "DataSource", Nothing)
+            CommitTrans(lbFlag, "DataSource")
 
         Catch loEx As Exception
+            RollBackTrans(lbFlag, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS ", "B_AutoDCRMapping", "Save", loEx.Message)
         End Try
     End Function

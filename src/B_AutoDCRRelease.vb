@@ -304,8 +304,10 @@ Public Class B_AutoDCRRelease
                 UpdateData(lsSql, "DataSource", Nothing)
                 AddMappiing(lnVersionId, VersionID)
             End If
+            CommitTrans(lbFlag, "DataSource")
 
         Catch loEx As Exception
+            RollBackTrans(lbFlag, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS ", "B_AutoDCRRelease", "Save", loEx.Message)
         End Try
     End Function
