@@ -1,1 +1,1 @@
-CREATE TABLE dbo.Person (PersonId serial PRIMARY KEY, Name varchar(200), Mobile varchar(20), DeptID int, DesignID int, PostID int, SiteVisitLastAssignee smallint, RegistrationNo varchar(50), Status int, PersonSubClsID int, OrgID int);
+CREATE TABLE dbo.Person (PersonId serial PRIMARY KEY, Name varchar(200), Mobile varchar(20), DeptID int, DesignID int, PostID int, SiteVisitLastAssignee smallint, RegistrationNo varchar(50), Status int, PersonSubClsID int, OrgID int, Address varchar(1000));

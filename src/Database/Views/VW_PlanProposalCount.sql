@@ -1,0 +1,9 @@
+-- Plan counts of an architect's proposals: in process (status 1 / 4), rejected (2), plan approved
+-- (drawing verified, enDwgVerifyState 2), approved (3).
+CREATE VIEW dbo.VW_PlanProposalCount AS
+  SELECT TP.ArchitectID AS ArchitectId,
+    CASE WHEN TP.ProposalStatus IN ('1', '4') THEN 1 ELSE 0 END AS InProcess,
+    CASE WHEN TP.ProposalStatus = '2' THEN 1 ELSE 0 END AS Rejected,
+    CASE WHEN BPS.DwgVerifyState = 2 THEN 1 ELSE 0 END AS PlanApproved,
+    CASE WHEN TP.ProposalStatus = '3' THEN 1 ELSE 0 END AS Approved
+  FROM dbo.ELLANO_TemplateProposals TP LEFT JOIN dbo.BP_Proposal_Status BPS ON BPS.ProposalID = TP.ProposalID;
