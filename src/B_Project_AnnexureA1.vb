@@ -645,7 +645,7 @@ Public Class B_Project_AnnexureA1
             If ldsTemp.Tables(0).Rows.Count <> 0 Then
                 Ini_B_ProjectAnnexureA1(ldsTemp.Tables(0).Rows(0))
             Else
-                miProposalID = 0
+                mlProposalID = 0
             End If
 
         Catch ex As Exception

@@ -781,7 +781,7 @@ Public Class B_Project_AnnexureA2
             If lobjDataSet.Tables(0).Rows.Count <> 0 Then
                 Ini_B_Project_AnnexureA2(lobjDataSet.Tables(0).Rows(0))
             Else
-                miProposalID = 0
+                mlProposalID = 0
             End If
 
         Catch ex As Exception

@@ -973,7 +973,7 @@ Public Class LORRETORNonTechnicaldetails
             Dim lsSql As String
 
             'Insert Record in LORRETOR_NONTechnicalDetais
-            lsSql = "INSERT INTO ELLANO_NonTechnical1( ProposalId, PlotExtract, ExtraFld1, NTSScrutinyDone, BCPNoDPCase, " & vbNewLine & _
+            lsSql = "INSERT INTO LORRETOR_NonTechnicaldetails1( ProposalId, PlotExtract, ExtraFld1, NTSScrutinyDone, BCPNoDPCase, " & vbNewLine & _
                 " NoofExtract, InformationTab, NoofOwners, OwnerDetails, NoofPAH, " & vbNewLine & _
                 " PAHDetails, GroupCount, GroupDetails, RemarksEncumCheckStatus712, " & vbNewLine & _
                 " ULDData, ExistingBuilding, NonBuildable, ULCOtherInfo, Reservation, VacantRetainSrpls, " & vbNewLine & _
@@ -1020,9 +1020,9 @@ Public Class LORRETORNonTechnicaldetails
             lsSql = lsSql & GetQuote(msAllotmentLetter, False) & "," & GetQuote(msTpOpinion, False) & "," & vbNewLine
             lsSql = lsSql & GetQuote(msStabilityReport, False) & "," & GetQuote(msDvpAgreement, False) & "," & vbNewLine
             lsSql = lsSql & GetQuote(msPahWaterAffidavit, False) & "," & GetQuote(msExtraFld4, False) & "," & GetQuote(msULCInfo, False) & "," & GetQuote(msFerFar, False) & ")" & vbNewLine
-            AddData(lsSql, "ELLANO_NonTechnical1", "TCDataSource", Nothing)
+            AddData(lsSql, "LORRETOR_NonTechnicaldetails1", "TCDataSource", Nothing)
             ' Insert Record in LORRETOR_NONTechnicalDetais
-            lsSql = "INSERT INTO ELLANO_NonTechnical2( ProposalId, Objections712, ObjectionPRC, ObjectionDemarcation, " & vbNewLine & _
+            lsSql = "INSERT INTO LORRETOR_NonTechnicaldetails2( ProposalId, Objections712, ObjectionPRC, ObjectionDemarcation, " & vbNewLine & _
                 " ObjectionTitleSearch, ObjectionBForm, ObjectionULC, ObjectionDA, " & vbNewLine & _
                 " ObjectionNAOrder, ObjectionMahada, ObjectionDPOpinion, ObjectionTPOpion, " & vbNewLine & _
                 " ObjectionLAQ, PlotGeneralDtls, ObjectionTaxClrnce, ObjectionFireNoc, " & vbNewLine & _
@@ -1057,7 +1057,7 @@ Public Class LORRETORNonTechnicaldetails
             lsSql = lsSql & GetQuote(msExtraFld9, False)
 
             lsSql = lsSql & ")" & vbNewLine
-            AddData(lsSql, "ELLANO_NonTechnical2", "TCDataSource", Nothing)
+            AddData(lsSql, "LORRETOR_NonTechnicaldetails2", "TCDataSource", Nothing)
             'Commit the Transaction as insertion of record is successful 
             'and No errors have occurred
             CommitTrans(lbCommitTrans, "DataSource")

@@ -143,7 +143,6 @@ Partial Public Class ProposalAppendixA
             sSQL.Append(" PreviousSanctionDate = ").Append(GetQuote(PreviousSanctionDate))
             sSQL.Append(" WHERE ProposalID  = " & CStr(mlProposalID))
 
-            bTrans = BeginTrans("DataSource")
             UpdateData(sSQL.ToString, "TCDataSource")
 
 

@@ -1,1 +1,15 @@
-CREATE TABLE dbo.BP_Proposal_AnnexureA1 (ProposalID int);
+CREATE TABLE dbo.BP_Proposal_AnnexureA1 (ProposalID int, IsTallyCollRecord int, PlotActualArea numeric(18,4),
+  IsULCCleareanceObtain int, SectionRemarks1 varchar(500), IsPlansRequiredUnReg int, IsPlotPartOfCityTraverse int,
+  StateSanctionNo varchar(500), SubDivisionLayoutDate timestamp, PlotZone varchar(500), IsBldgCategorySpecialType int,
+  IsNocCommThaneObtain int, IsNocCollectorObtain int, IsAttachedToProposal int, IsWorkConnIndustry int,
+  DescMainAccessoryProc varchar(500), MaxNumberWorkmen int, TotalHPEmpPerShift int,
+  ProposalIndusClassification varchar(500), ReferenceByLaw varchar(500), IsProposalForRelocation int,
+  IndustryName varchar(500), IndustryAddress varchar(500), IsPropForEstablishmentNewInd int,
+  IsPropForExpansionExistInd int, IsNocFrmDirectorOfIndEnc int, IsAwayResCommZone int, IsPropForServOrIndZone int,
+  IsPlotResForServIndustry int, IsPlotResForIndutrialZone int, NatureQuantumOfIndWaste varchar(500),
+  ProposalAverage varchar(500), ProposalPescribedWidth numeric(18,4), ProposalBldgHeight numeric(18,4),
+  AboveCenterOfStreet varchar(500), NoOfExitingTenemnets numeric(18,4), NoOfTenementsProposed numeric(18,4),
+  SectionRemarks2 varchar(500), IsAbuttingTwoStreet int, FstStreetPescribedWidth numeric(18,4),
+  FstStreetExitingWidth numeric(18,4), HowManyTrees numeric(18,4), NoOfTreesAffected numeric(18,4),
+  PreviousSanctionNo varchar(500), PreviousSanctionDate timestamp, PlotLat float8, PlotLong float8,
+  DCRVersion varchar(500));

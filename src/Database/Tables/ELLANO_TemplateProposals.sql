@@ -9,7 +9,7 @@ CREATE TABLE dbo.ELLANO_TemplateProposals (ProposalID serial PRIMARY KEY, DocID 
   ArchitectType varchar(50), PlotArea numeric(18,4), ApprovalDate timestamp, ActionID int, WardID int,
   PahFName varchar(200), PahMName varchar(200), PahLName varchar(200), PahAddress varchar(1000), PahPeth varchar(200),
   OwnerFName varchar(200), OwnerMName varchar(200), OwnerLName varchar(200), OwnerAddrress varchar(1000),
-  TotalFSI numeric(18,4), PrintingFlag smallint, PropUniqueID varchar(100), CurrentStageID int,
+  TotalFSI numeric(18,4), PrintingFlag smallint DEFAULT 0, PropUniqueID varchar(100), CurrentStageID int,
   ProposalOtherType varchar(10), PinCode1 varchar(20), PinCode2 varchar(20), ApprovedById int, IsThisForSelfUse int,
   LicenseNo varchar(100), ProposalRemarks varchar(4000), FastTrackNo varchar(100), OfficeNm1 varchar(200),
   OfficeNm2 varchar(200), ProjectID int, ProposalSubType varchar(10), Boundres int);

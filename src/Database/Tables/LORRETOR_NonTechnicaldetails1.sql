@@ -1,0 +1,12 @@
+CREATE TABLE dbo.LORRETOR_NonTechnicaldetails1 (ProposalId int, PlotExtract text, ExtraFld1 text,
+  NTSScrutinyDone text, BCPNoDPCase text, NoofExtract text, InformationTab text, NoofOwners text, OwnerDetails text,
+  NoofPAH text, PAHDetails text, GroupCount text, GroupDetails text, RemarksEncumCheckStatus712 text, ULDData text,
+  ExistingBuilding text, NonBuildable text, ULCOtherInfo text, Reservation text, VacantRetainSrpls text,
+  AreaforFSI text, ULCRemarks text, ExtraFld2 text, ExtraFld3 text, DPOpinion text, Demarcation text, LAQ text,
+  TitleSearch text, CharityComissionors text, TenamentNOC text, AuthorityLetter text, WaterPortability text,
+  WaterYeild text, DevelopmentLayout text, PlotSubdivision text, PlotAmalgamation text, WaterNOC text, FireNOC text,
+  NAOrder text, DrainageNOC text, MhadaLease text, BForm text, Affadavit text, Indeminity text, TaxClerance text,
+  ZoningCertificate text, NoPRC text, InfoPRC text, OwnerCount text, OwnerInfo text, PahCount text, PahInfo text,
+  PAHGrp text, PAHGrpInfo text, RemarksEncumCheckStatusPRC text, StructuralEngAppointLtr text, LEArchCert text,
+  SocietyNoc text, AllotmentLetter text, TpOpinion text, StabilityReport text, DvpAgreement text,
+  PahWaterAffidavit text, ExtraFld4 text, ULCInfo text, FerFar text);
