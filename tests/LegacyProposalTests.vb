@@ -186,67 +186,30 @@ Public Class LegacyProposalTests
         Assert.Empty(Differences(lobjLoaded, lobjUpdated))
     End Sub
 
-    <Fact>
-    Public Sub ProjectAnnexureA1IsSavedLoadedUpdatedAndDeleted()
-        Dim lobjAnnexure As New B_Project_AnnexureA1
+    <Theory>
+    <InlineData(GetType(B_Project_AnnexureA1))>
+    <InlineData(GetType(B_Project_AnnexureA2))>
+    <InlineData(GetType(B_Project_AnnexureB))>
+    Public Sub ProjectAnnexureIsSavedLoadedUpdatedAndDeleted(ByVal pobjType As Type)
+        Dim lobjAnnexure As Object = Activator.CreateInstance(pobjType)
         Fill(lobjAnnexure, 0)
-        Assert.Equal(lobjAnnexure.ProposalID, CLng(lobjAnnexure.Save()))
-        Dim lobjLoaded As New B_Project_AnnexureA1
-        lobjLoaded.GetByProposalID(CInt(lobjAnnexure.ProposalID))
+        Dim liProposalId As Integer = CInt(lobjAnnexure.ProposalID)
+        Assert.Equal(CLng(liProposalId), CLng(lobjAnnexure.Save()))
+        Dim lobjLoaded As Object = Activator.CreateInstance(pobjType)
+        lobjLoaded.GetByProposalID(liProposalId)
         Assert.Empty(Differences(lobjAnnexure, lobjLoaded))
 
         Fill(lobjLoaded, 500)
-        lobjLoaded.ProposalID = lobjAnnexure.ProposalID
+        lobjLoaded.ProposalID = liProposalId
         lobjLoaded.Update()
-        Dim lobjUpdated As New B_Project_AnnexureA1
-        lobjUpdated.GetByProposalID(CInt(lobjAnnexure.ProposalID))
+        Dim lobjUpdated As Object = Activator.CreateInstance(pobjType)
+        lobjUpdated.GetByProposalID(liProposalId)
         Assert.Empty(Differences(lobjLoaded, lobjUpdated))
 
-        lobjUpdated.DeleteByProposalID(CInt(lobjAnnexure.ProposalID))
-        lobjUpdated.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Equal(0L, lobjUpdated.ProposalID)
-    End Sub
-
-    <Fact>
-    Public Sub ProjectAnnexureA2IsSavedLoadedUpdatedAndDeleted()
-        Dim lobjAnnexure As New B_Project_AnnexureA2
-        Fill(lobjAnnexure, 0)
-        Assert.Equal(lobjAnnexure.ProposalID, CLng(lobjAnnexure.Save()))
-        Dim lobjLoaded As New B_Project_AnnexureA2
-        lobjLoaded.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Empty(Differences(lobjAnnexure, lobjLoaded))
-
-        Fill(lobjLoaded, 500)
-        lobjLoaded.ProposalID = lobjAnnexure.ProposalID
-        lobjLoaded.Update()
-        Dim lobjUpdated As New B_Project_AnnexureA2
-        lobjUpdated.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Empty(Differences(lobjLoaded, lobjUpdated))
-
-        lobjUpdated.DeleteByProposalID(CInt(lobjAnnexure.ProposalID))
-        lobjUpdated.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Equal(0L, lobjUpdated.ProposalID)
-    End Sub
-
-    <Fact>
-    Public Sub ProjectAnnexureBIsSavedLoadedUpdatedAndDeleted()
-        Dim lobjAnnexure As New B_Project_AnnexureB
-        Fill(lobjAnnexure, 0)
-        Assert.Equal(lobjAnnexure.ProposalID, CLng(lobjAnnexure.Save()))
-        Dim lobjLoaded As New B_Project_AnnexureB
-        lobjLoaded.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Empty(Differences(lobjAnnexure, lobjLoaded))
-
-        Fill(lobjLoaded, 500)
-        lobjLoaded.ProposalID = lobjAnnexure.ProposalID
-        lobjLoaded.Update()
-        Dim lobjUpdated As New B_Project_AnnexureB
-        lobjUpdated.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Empty(Differences(lobjLoaded, lobjUpdated))
-
-        lobjUpdated.DeleteByProposalID(CInt(lobjAnnexure.ProposalID))
-        lobjUpdated.GetByProposalID(CInt(lobjAnnexure.ProposalID))
-        Assert.Equal(0L, lobjUpdated.ProposalID)
+        ' After the delete a load finds nothing and says so by a zero key.
+        lobjUpdated.DeleteByProposalID(liProposalId)
+        lobjUpdated.GetByProposalID(liProposalId)
+        Assert.Equal(0L, CLng(lobjUpdated.ProposalID))
     End Sub
 
     <Fact>
