@@ -1,1 +1,2 @@
-CREATE TABLE dbo.NT_StructuralStability (ProposalID int, ReportDate timestamp);
+CREATE TABLE dbo.NT_StructuralStability (StructStabilityID serial PRIMARY KEY, ProposalID int, ReportDate timestamp, SEID int,
+  ReportSignBy varchar(200), ExistingFloorGiven smallint, ExistingFloorUnstable smallint, ReportRemarks varchar(1000));
