@@ -1,1 +1,2 @@
-CREATE TABLE dbo.NT_DevelopmentLayout (ProposalID int, DevLayoutDate timestamp);
+CREATE TABLE dbo.NT_DevelopmentLayout (DevLayoutID serial PRIMARY KEY, ProposalID int, DevLayoutDate timestamp, OutwardNo varchar(100),
+  DevLayoutRemarks varchar(1000));

@@ -1,1 +1,1 @@
-CREATE TABLE dbo.NT_DevelopmentZoneHead (ZoneMapID serial PRIMARY KEY, ProposalID int);
+CREATE TABLE dbo.NT_DevelopmentZoneHead (ZoneMapID serial PRIMARY KEY, ProposalID int, ZoneMapRemarks varchar(1000));

@@ -1,1 +1,2 @@
-CREATE TABLE dbo.NT_PlotAmalgamation (ProposalID int, AmlgDate timestamp);
+CREATE TABLE dbo.NT_PlotAmalgamation (AmlgID serial PRIMARY KEY, ProposalID int, AmlgDate timestamp, OutwardNo varchar(100),
+  PlotArea numeric(18,4), AmlgRemarks varchar(1000));

@@ -1,1 +1,2 @@
-CREATE TABLE dbo.NT_TenementNOC (ProposalID int, IsNOCGivenAllTenements smallint);
+CREATE TABLE dbo.NT_TenementNOC (TenementNOCID serial PRIMARY KEY, ProposalID int, IsNOCGivenAllTenements smallint, TenementNOCDate timestamp,
+  TenementNOCRemarks varchar(1000));

@@ -1,0 +1,2 @@
+CREATE TABLE dbo.NT_DemarcationDetails (DemarcationDetailID serial PRIMARY KEY, DemarcationID int, MeasurementRegNo varchar(100),
+  MeasurementDate timestamp);
