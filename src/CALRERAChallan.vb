@@ -686,7 +686,7 @@ Public Class CALRERAChallan
             End If
 
             If plProposalID = 0 And psChallanType = "ALL" And psChallanNo = "ALL" Then
-                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", "", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             Else
                 lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             End If
@@ -800,7 +800,7 @@ Public Class CALRERAChallan
 
 
             If plProposalID = 0 And psChallanType = "ALL" And psChallanNo = "ALL" Then
-                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", "", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             Else
                 lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             End If
@@ -915,7 +915,7 @@ Public Class CALRERAChallan
             End If
 
             If plProposalID = 0 And psChallanType = "ALL" And psChallanNo = "ALL" Then
-                lsSql = lsSql & GetDateRangeFilteration(pdtInwardFromDate, pdtInwardToDate, "BP.InwardDate", "", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtInwardFromDate, pdtInwardToDate, "BP.InwardDate", " AND ", " BETWEEN ")
             Else
                 lsSql = lsSql & GetDateRangeFilteration(pdtInwardFromDate, pdtInwardToDate, "BP.InwardDate", " AND ", " BETWEEN ")
             End If
@@ -1177,7 +1177,7 @@ Public Class CALRERAChallan
             End If
 
             If plProposalID = 0 And psChallanType = "ALL" And psChallanNo = "ALL" Then
-                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", "", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             Else
                 lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             End If

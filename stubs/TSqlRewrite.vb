@@ -15,7 +15,7 @@ Namespace RALNETEC.DataAccess
         ' Simple replacements, applied in order outside string literals.
         Private ReadOnly mobjRules As String(,) = {
             {"(?<![\w.$@#\[""\x01])(\d+(?:\.\d+)?)(?=[A-DF-Za-df-z_]|[eE](?![+-]?\d))", "$1 "},
-            {"\bISNULL\s*\(\s*([\w.]+)\s*,\s*(\x01\d+\x01)\s*\)", "tsql_isnull($1, $2)"},
+            {"\bISNULL\s*\(\s*([\w.]+|\([^()]*\))\s*,\s*(\x01\d+\x01)\s*\)", "tsql_isnull($1, $2)"},
             {"\bISNULL\s*\(", "COALESCE("},
             {"\b(DATEDIFF|DATEADD)\s*\(\s*([A-Za-z]+)\s*,", "$1('$2',"},
             {"\[([A-Za-z_][A-Za-z0-9_$#]*)\]", "$1"},

@@ -112,6 +112,9 @@ Public Class LegacyChallanTests
         Assert.Equal("SCR", lobjBudget.Rows(0)("BudgetHead"))
         Assert.Equal(750.0, CDbl(lobjBudget.Rows(0)("Amount")))
 
+        Dim lobjMaster As DataTable = lobjHead.GetBudgetMasterChallan(plChallanID:=lobjFirst.ChallanId, BlnAmtOrPrevAmtOrAmtBySys:=True).Tables(0)
+        Assert.Equal({"SCR", "DEP"}, lobjMaster.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("BudgetHead"))).ToArray())
+
         Dim lobjSums As DataTable = lobjHead.GetBudgetAmountByProposalID(liProposal).Tables(0)
         Assert.Equal(800.0, CDbl(lobjSums.Rows(0)("Amount")))
         Assert.Equal(750.0, CDbl(lobjHead.GetBudgetAmountByProposalID(liProposal, Paid).Tables(0).Rows(0)("Amount")))
@@ -179,7 +182,9 @@ Public Class LegacyChallanTests
         Assert.Equal(3, lobjChallans.GetChallanRecord(liProposal).Tables(0).Rows.Count)
         Assert.Equal(4, lobjChallans.GetChallanRecord(liProposal, pbDraftChallan:=True).Tables(0).Rows.Count)
         Assert.Equal(2, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
-        Assert.Equal(1, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#, miPaymentDue:=UnPaid, pbDraftChallan:=False, psChallanNo:="D-2").Tables(0).Rows.Count)
+        Assert.Equal(1, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#, miPaymentDue:=UnPaid, psChallanNo:="D-2").Tables(0).Rows.Count)
+        Run("UPDATE ELLANO_TemplateProposals SET ArchitectID = 44 WHERE ProposalID = @p0 RETURNING ArchitectID", liProposal)
+        Assert.Equal(3, lobjChallans.GetArchitectWiseChallan(0, plArchitectID:=44, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
 
         For Each ldtDate As Date In {#1/5/2024#, #1/31/2024 11:00:00 PM#, #2/1/2024#}
             Dim lobjChallan As New LORRETORChallan With {.ProposalID = liProposal, .ChallanNo = "L", .ChallanDate = ldtDate, .DepartmentType = "BP"}

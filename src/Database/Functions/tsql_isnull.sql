@@ -4,9 +4,9 @@ CREATE FUNCTION dbo.tsql_isnull(pValue anyelement, pDefault text) RETURNS anyele
 DECLARE lResult pValue%TYPE;
 BEGIN
   IF pValue IS NOT NULL THEN RETURN pValue; END IF;
-  IF pDefault = '' AND pg_typeof(pValue)::text IN ('smallint', 'integer', 'bigint', 'numeric', 'real', 'double precision') THEN
+  IF trim(pDefault) = '' AND pg_typeof(pValue)::text IN ('smallint', 'integer', 'bigint', 'numeric', 'real', 'double precision') THEN
     pDefault := '0';
-  ELSIF pDefault = '' AND pg_typeof(pValue)::text LIKE 'timestamp%' THEN
+  ELSIF trim(pDefault) = '' AND pg_typeof(pValue)::text LIKE 'timestamp%' THEN
     pDefault := '1900-01-01';
   END IF;
   EXECUTE format('SELECT CAST(%L AS %s)', pDefault, pg_typeof(pValue)) INTO lResult;
