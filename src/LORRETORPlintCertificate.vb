@@ -561,7 +561,7 @@ Public Class LORRETORPlintCertificate
             sSQL = "SELECT   PlinthCertificateID, BPC.ProposalID, CreatedOn, LastModifiedOn," _
             & "InwardNo, ApplicationDate, BPC.ApplicationType, PartNo, PartDesc," _
             & "PlinthArea, PCCNo, PCCDate,CertificateType ,FileNo,DocId, " _
-            & " StructEngrID, ApplicantID,ApplicantType, NumOfFloors, CFOCertNum , CFOCertDate, " _
+            & " StructEngrID, BPC.ApplicantID,ApplicantType, NumOfFloors, CFOCertNum , CFOCertDate, " _
             & " MemberName, MemLicenseNo, MessageId , CCPermitNum , CCPermitDate"
 
             sSQL &= " FROM ELLANO_PlintCertificate BPC INNER JOIN B_ProjectDetails PROP ON BPC.ProposalId = PROP.ProposalId "
