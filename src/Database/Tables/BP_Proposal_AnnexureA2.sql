@@ -17,7 +17,7 @@ CREATE TABLE dbo.BP_Proposal_AnnexureA2 (ProposalID int, ProposalPlintArea numer
   MaterialForConstructionWalls varchar(500), MaterialForConstructionColumn varchar(500),
   MaterialForConstructionBeams varchar(500), MaterialForConstructAnyOther varchar(500), NoOfWaterClosetExisting int,
   NoOfBathsExisting int, NoOfUrinalsExisting int, NoOfKitchenExisting int, SourceOfWaterForConst varchar(500),
-  DistanceFromSewer numeric(18,4), LandForStackingMaterial numeric(18,4), SectionRemarks5 varchar(500),
-  CheckList1 int, CheckList2 int, DocumentPageNo varchar(500), ManualObjection1 int, ManualObjection2 int,
+  DistanceFromSewer numeric(18,4), LandForStackingMaterial numeric(18,4), SectionRemarks5 varchar(500), CheckList1 int,
+  CheckList2 int, DocumentPageNo varchar(500), ManualObjection1 int, ManualObjection2 int,
   DepthOfInnerChowk numeric(18,4), DepthOfOuterChowk numeric(18,4), BasementArea numeric(18,4), PreWardID int,
-  PreZoneID int, PreColonyID int);
+  PreZoneID int, PreColonyID int, ID serial PRIMARY KEY);

@@ -4,4 +4,4 @@ CREATE TABLE dbo.Message (MsgID serial PRIMARY KEY, MsgTypID int, MsgSubTypID in
   MsgCreateDt timestamp, LastModified timestamp, Resolved smallint, StatusReason int, MessageMode int,
   MessageNo varchar(50), PrevMsgId int, OriginatorActive int, TotalTimeSpend int, messagebody text, MsgSrcPostId int,
   LastAttachOrder int, CurrentDesignationID int, DraftState int, SubmittedON timestamp, FirstSubmitDate timestamp,
-  IsAssign int);
+  IsAssign int, BillStatus int);
