@@ -374,7 +374,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function deleteUS84() As Object
-        Dim objULCUS84Details As New ULCUS84DetailsCALRERA()
+        Dim objULCUS84Details As New ULCUS84HeadCALRERA()
 
         objULCUS84Details = ULCUS84(0)
         objULCUS84Details.Delete()

@@ -2,7 +2,7 @@
 ' and the project's SQL uses (TOP n, [name], ISNULL(, CONVERT(type, x[, style]), the unit word of
 ' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a batch's DECLAREd
 ' @variables, a batch IF (cond) BEGIN ... END as a DO block, a number run into the next word ("5AND"),
-' alias.column in the ORDER BY after a UNION). String literals are left alone.
+' alias.column in the ORDER BY after a UNION, a DELETE run on after another statement of the batch). String literals are left alone.
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -29,6 +29,7 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+MONEY\b", "AS numeric"},
             {"\bAS\s+FLOAT\b", "AS float8"},
             {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
+            {"(?<=[\w)\x01])(?<!\b(?:BEGIN|ELSE|THEN))\s+(?=DELETE\s+FROM\b)", "; "},
             {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"},
             {"(?<=\bUNION\b[\s\S]*\bORDER\s+BY\b[^()\x01]*)\b[A-Za-z_]\w*\.(?=[A-Za-z_])", ""}
         }
