@@ -1,1 +1,2 @@
-CREATE TABLE dbo.NT_PrpCrdOwnerDetails (CardID int, CardDetailID int, ProposalID int, OwnerName varchar(500), IsProposer smallint, IndivisualArea numeric(18,4), OwnerSignStatus int, BIChecked smallint);
+CREATE TABLE dbo.NT_PrpCrdOwnerDetails (OwnerDetailID serial PRIMARY KEY, CardID int, CardDetailID int, ProposalID int, OwnerName varchar(500), IsProposer smallint, IndivisualArea numeric(18,4), OwnerSignStatus int, BIChecked smallint,
+  OwnerGroupNo varchar(50), Encumbrances varchar(500), EncumbranceDetails varchar(4000), OwnerType varchar(100), LeaseCondition varchar(1000), LeaseDate timestamp, ULCStatus int);

@@ -1,0 +1,1 @@
+CREATE TABLE dbo.NT_PlotExtractHead (PlotExtactID serial PRIMARY KEY, ProposalID int, ExtractType int, NoOfPlot int, NoOfExtract int);
