@@ -214,6 +214,10 @@ Public Class LandRecordTests
         Dim lobjExtract As NTExtract = NewExtract(907, 1)
         lobjExtract.CreateNTExtractDetails(907, 1, "14", "1", #1/10/2020#, "Class I", 1, 450, "2", 0, 0, 0, 1, CInt(lobjPlot.PlotID))
         Assert.Equal("Plot B", lobjExtract.GetNTExtractWithPlotDetails(907).Rows(0)("PlotDesc"))
+        Dim lobjCard As New NTPropertyCard With {.ProposalID = 907, .CardCount = 1}
+        lobjCard.Save()
+        lobjCard.CreateNTPropertyCardDetails(907, 3, "30", "4", #5/6/2021#, 1, 350, "2", 0, 0, 0, 1, CInt(lobjPlot.PlotID))
+        Assert.Equal(350.0, CDbl(lobjCard.GetPRCardWithPlotDetails(907, lobjPlot.PlotID).Rows(0)("Area")))
 
         lobjPlot.PlotDesc = "Plot B-1"
         lobjPlot.Update()

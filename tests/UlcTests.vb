@@ -51,6 +51,10 @@ Public Class UlcTests
         Assert.Equal(1, lobjReadHead.ULCUS84Details.Count)
         Assert.Equal(150.5, lobjRead.getSurplusArea(501, 71))
         Assert.Equal(1, lobjRead.GetULCList(501).Tables(0).Rows.Count)
+        lobjReadHead.SurplusArea = 140
+        lobjReadHead.Update()
+        Assert.Equal(140.0, lobjRead.getSurplusArea(501, 71))
+        Assert.Equal(1, lobjReadHead.getULCUS84DetailsDataSet().Tables(0).Rows.Count)
 
         lobjRead.OwnerName = "S. and R. Patil"
         lobjReadOrder.Remarks = "Order checked"
@@ -68,7 +72,9 @@ Public Class UlcTests
     <Fact>
     Public Sub OrderSavesOnlyTheDetailOfItsSection()
         ' Section 19: the US19 detail and the ULD documents are written, the US84 entry is ignored.
-        Dim lobjUS19 As New NTULCORDER With {.ULCID = 31, .UnderSection = NTULCORDER.ULCUnderSection.US19, .OrderNo = "ULC/19/4", .Remarks = ""}
+        Dim lobjUlc As New NTULCTMC With {.ProposalID = 511, .GroupNo = 3, .OwnerName = "R. Joshi"}
+        lobjUlc.Create()
+        Dim lobjUS19 As New NTULCORDER With {.ULCID = lobjUlc.ULCID, .UnderSection = NTULCORDER.ULCUnderSection.US19, .OrderNo = "ULC/19/4", .Remarks = ""}
         lobjUS19.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 3, .Area = 420.25})
         lobjUS19.ULCUS84.Add(New ULCUS84Details With {.SurplusArea = 99})
         lobjUS19.ULDData.Add(New NTULDDATA With {.CaseNo = "ULD/7", .ULDYear = 1998, .Name = "R. Joshi", .Village = "Baner", .SGatNo = "22", .Area = "1.2 H", .ULCDocID = 31})
@@ -78,6 +84,7 @@ Public Class UlcTests
         Dim lobjDoc As NTULDDATA = New NTULDDATA().GetULDDataByID(31)
         Assert.Equal("ULD/7", lobjDoc.CaseNo)
         Assert.Equal(1, lobjDoc.DocType)
+        Assert.Equal("R. Joshi", lobjUS19.getULCORDERList(lobjUlc.ULCID).Tables(0).Rows(0)("OwnerName"))
 
         ' Section 84: the US84 detail is written and loaded back; Update writes only the groups flagged as changed.
         Dim lobjUS84 As New NTULCORDER With {.ULCID = 32, .UnderSection = NTULCORDER.ULCUnderSection.US84Order, .OrderNo = "ULC/84/5", .Remarks = ""}
@@ -103,7 +110,7 @@ Public Class UlcTests
 
         ' Section 19 update and delete go through the loaded detail.
         Dim lobjRead19 As New NTULCORDER
-        lobjRead19.GetULCOrderByID(31)
+        lobjRead19.GetULCOrderByID(lobjUlc.ULCID)
         Dim lobj19 As ULCUS19Detail = lobjRead19.ULCUS19(0)
         Assert.Equal(420.25, lobj19.Area)
         lobj19.Exemptions = 4
