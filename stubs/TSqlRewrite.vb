@@ -28,7 +28,7 @@ Namespace RALNETEC.DataAccess
             {"\bAS\s+MONEY\b", "AS numeric"},
             {"\bAS\s+FLOAT\b", "AS float8"},
             {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
-            {"(?<=[0-9\x01)])\s+(?=DELETE\s)", "; "},
+            {"(?<=[\w)\x01])(?<!\b(?:BEGIN|ELSE|THEN))\s+(?=DELETE\s+FROM\b)", "; "},
             {"\bLIKE\b", "ILIKE"},
             {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"},
             {"(?<=\bUNION\b[\s\S]*\bORDER\s+BY\b[^()\x01]*)\b[A-Za-z_]\w*\.(?=[A-Za-z_])", ""}
