@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,22 +7,9 @@ Imports Xunit
 Public Class AllocationTests
 
     Public Sub New()
-        For Each lsTable As String In {"BPM_FlowAlotPolicy", "BPM_FlowPolicyGroup", "BPM_PolicyGrpAllocation", "B_PropAllotment",
-                                       "B_PropAllotmentDetails", "Mst_Holiday", "Mst_Post", "Person", "Designation"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("BPM_FlowAlotPolicy", "BPM_FlowPolicyGroup", "BPM_PolicyGrpAllocation", "B_PropAllotment",
+              "B_PropAllotmentDetails", "Mst_Holiday", "Mst_Post", "Person", "Designation")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...; returns its first row.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As DataRow
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        Dim lobjTable As DataTable = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0)
-        Return If(lobjTable.Rows.Count > 0, lobjTable.Rows(0), Nothing)
-    End Function
 
     Private Shared Function NewPolicy() As BPM_FlowAlotPolicy
         Dim lobjPolicy As New BPM_FlowAlotPolicy With {.SerCls = 1, .SerType = 2, .SerSubType = 3, .PName = "Building plans",
@@ -40,14 +26,14 @@ Public Class AllocationTests
     End Function
 
     Private Shared Function Member(ByVal piID As Integer) As DataRow
-        Return Run("SELECT IsAlloted, TotalReceived FROM BPM_FlowPolicyGroup WHERE ID = @p0", piID)
+        Return Row("SELECT IsAlloted, TotalReceived FROM BPM_FlowPolicyGroup WHERE ID = @p0", piID)
     End Function
 
     <Fact>
     Public Sub PolicyGroupMemberIsCheckedSavedListedAndDeactivated()
-        Dim liDesignation As Integer = Run("INSERT INTO Designation (DesignationName) VALUES (@p0) RETURNING DesignationID", "Junior Engineer")(0)
-        Dim liPerson As Integer = Run("INSERT INTO Person (Name) VALUES (@p0) RETURNING PersonId", "Asha$Rao")(0)
-        Dim liPost As Integer = Run("INSERT INTO Mst_Post (PostName) VALUES (@p0) RETURNING ID", "JE Ward 2")(0)
+        Dim liDesignation As Integer = Run("INSERT INTO Designation (DesignationName) VALUES (@p0) RETURNING DesignationID", "Junior Engineer")
+        Dim liPerson As Integer = Run("INSERT INTO Person (Name) VALUES (@p0) RETURNING PersonId", "Asha$Rao")
+        Dim liPost As Integer = Run("INSERT INTO Mst_Post (PostName) VALUES (@p0) RETURNING ID", "JE Ward 2")
         Dim lobjMember As New BPM_FlowPolicyGroup With {.PolicyID = 7, .DesignationID = liDesignation, .AuthID = liPerson,
             .AuthPostID = liPost, .IsAlloted = True, .IsActive = True, .TotalReceived = 0, .Priority = 2}
         Assert.False(lobjMember.Check(7, liDesignation, liPerson, liPost))
@@ -83,7 +69,7 @@ Public Class AllocationTests
         Assert.True(lobjPolicy.Allocate(liMember, 501, 601, 701))
         Assert.True(lobjPolicy.CheckAndUpdateForNewIteration(lobjPolicy.ID))
 
-        Dim lobjAllocation As DataRow = Run("SELECT * FROM BPM_PolicyGrpAllocation WHERE PGroupID = @p0", liMember)
+        Dim lobjAllocation As DataRow = Row("SELECT * FROM BPM_PolicyGrpAllocation WHERE PGroupID = @p0", liMember)
         Assert.Equal(501, CInt(lobjAllocation("ProposalID")))
         Assert.Equal(701, CInt(lobjAllocation("FlowID")))
         Assert.Equal(1, CInt(lobjAllocation("IterationNum")))
@@ -120,7 +106,7 @@ Public Class AllocationTests
             Assert.Equal(1, CInt(Member(liID)("IsAlloted")))
         Next
         Assert.Equal(2, CInt(lobjPolicy.GetList(4).Rows(0)("CurIterNum")))
-        Assert.Equal(2L, Run("SELECT COUNT(*) FROM BPM_PolicyGrpAllocation WHERE IterationNum = 1")(0))
+        Assert.Equal(2L, Run("SELECT COUNT(*) FROM BPM_PolicyGrpAllocation WHERE IterationNum = 1"))
     End Sub
 
     <Fact>
@@ -140,12 +126,12 @@ Public Class AllocationTests
 
     <Fact>
     Public Sub PostAllotmentIsPickedByLoadLoadedAndUpdated()
-        Dim liDesignation As Integer = Run("INSERT INTO Designation (DesignationName) VALUES (@p0) RETURNING DesignationID", "Draftsman")(0)
+        Dim liDesignation As Integer = Run("INSERT INTO Designation (DesignationName) VALUES (@p0) RETURNING DesignationID", "Draftsman")
         Dim lsInsert As String = "INSERT INTO B_PropAllotment (DesignId, PostId, Priority, Status, TotalFileReceived, TotalFileInHand, TotalFileClear, TotalFileOnHold)" &
             " VALUES (@p0, @p1, @p2, @p3, 0, @p4, 0, @p5) RETURNING Id"
-        Dim liBusy As Integer = Run(lsInsert, liDesignation, 11, 1, 0, 4, 2)(0)
-        Dim liLowPriority As Integer = Run(lsInsert, liDesignation, 12, 2, 0, 3, 1)(0)
-        Dim liHighPriority As Integer = Run(lsInsert, liDesignation, 13, 1, 1, 1, 3)(0)
+        Dim liBusy As Integer = Run(lsInsert, liDesignation, 11, 1, 0, 4, 2)
+        Dim liLowPriority As Integer = Run(lsInsert, liDesignation, 12, 2, 0, 3, 1)
+        Dim liHighPriority As Integer = Run(lsInsert, liDesignation, 13, 1, 1, 1, 3)
         Run("INSERT INTO Person (Name, PostID) VALUES (@p0, @p1) RETURNING PersonId", "Ravi$Kumar", 12)
 
         ' 4 in hand and on hold at posts 12 and 13: the lower Priority wins the tie.
@@ -183,7 +169,7 @@ Public Class AllocationTests
     <Fact>
     Public Sub FileStayIsSavedClosedAndListed()
         Dim liParent As Integer = Run("INSERT INTO B_PropAllotment (DesignId, PostId, Priority, Status, TotalFileReceived, TotalFileInHand, TotalFileClear, TotalFileOnHold)" &
-                                      " VALUES (5, 12, 1, 0, 0, 0, 0, 0) RETURNING Id")(0)
+                                      " VALUES (5, 12, 1, 0, 0, 0, 0, 0) RETURNING Id")
         NewStay(liParent, #3/1/2024 9:00:00 AM#)
         Dim lobjStay As New B_PropAllotmentDetails
         lobjStay.GetDetailByProposalId(501, liParent, 12, 1)
@@ -225,7 +211,7 @@ Public Class AllocationTests
         lobjStay.OutwardDate = #3/1/2024 2:15:00 PM#
         lobjStay.Update()
         Assert.Equal({0, 5, 15}, {lobjStay.TotalDays, lobjStay.TotalHrs, lobjStay.TotalMinutes})
-        Dim lobjRow As DataRow = Run("SELECT TotalDays, TotalHrs, TotalMinutes FROM B_PropAllotmentDetails WHERE Id = @p0", lobjStay.Id)
+        Dim lobjRow As DataRow = Row("SELECT TotalDays, TotalHrs, TotalMinutes FROM B_PropAllotmentDetails WHERE Id = @p0", lobjStay.Id)
         Assert.Equal({0, 5, 15}, {CInt(lobjRow(0)), CInt(lobjRow(1)), CInt(lobjRow(2))})
     End Sub
 

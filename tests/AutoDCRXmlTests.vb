@@ -10,7 +10,7 @@ Imports Xunit
 Public Class AutoDCRXmlTests
 
     Public Sub New()
-        clsDataAccessFunctions.DeleteData("DELETE FROM Mst_ProposalMaster", "TCDataSource")
+        Empty("Mst_ProposalMaster")
     End Sub
 
     ''' <summary>The path of a drawing in tests/Data, or of a fresh copy of it for a test that edits it.</summary>

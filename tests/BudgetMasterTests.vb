@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,9 +7,7 @@ Imports Xunit
 Public Class BudgetMasterTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_MstBudgetHeads", "BPTMC_BudgetMaster", "B_MstBudHeadOfficeCodes", "BPMST_BankMaster"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_MstBudgetHeads", "BPTMC_BudgetMaster", "B_MstBudHeadOfficeCodes", "BPMST_BankMaster")
     End Sub
 
     Private Shared Function AddHead(ByVal psHead As String, ByVal psType As String, Optional ByVal plParentID As Integer = 0,

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,11 +7,9 @@ Imports Xunit
 Public Class BuildingTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ProjectBuildings", "B_ProjectBuildingFloors", "B_FloorWiseBuildDetails", "BP_FlatDetails",
-                                       "BP_MahadaDetails", "BPTMC_BuildingHead", "BPTMC_BuildingDetails", "B_PowerReqBuilding",
-                                       "B_DcsReqBuilding", "B_UtilityStatementBuilding"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ProjectBuildings", "B_ProjectBuildingFloors", "B_FloorWiseBuildDetails", "BP_FlatDetails",
+              "BP_MahadaDetails", "BPTMC_BuildingHead", "BPTMC_BuildingDetails", "B_PowerReqBuilding",
+              "B_DcsReqBuilding", "B_UtilityStatementBuilding")
     End Sub
 
     Private Shared Function SaveBuilding(ByVal piProposalId As Integer, ByVal psName As String, ByVal pdHeight As Double,

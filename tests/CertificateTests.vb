@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -13,24 +11,10 @@ Public Class CertificateTests
     Private Const Floor As LORRETORSanctBuildingFloor.enUnitType = LORRETORSanctBuildingFloor.enUnitType.Floor
 
     Public Sub New()
-        For Each lsTable As String In {"BP_SanctionDetails", "ELLANO_TemplateSanctions", "ELLANO_PrevSanctionData", "ELLANO_SANCTIONBUILDINGFLR",
-                                       "ELLANO_PlintCertificate", "ELLANO_TemplateProposals", "Message", "BP_Proposal_AnnexureA2",
-                                       "B_ProjectDetails", "B_SanctionPlots", "B_SanctionBuildings", "B_SanctionBuildingUse", "B_SanctionFloors", "B_SanctionUnits"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("BP_SanctionDetails", "ELLANO_TemplateSanctions", "ELLANO_PrevSanctionData", "ELLANO_SANCTIONBUILDINGFLR",
+              "ELLANO_PlintCertificate", "ELLANO_TemplateProposals", "Message", "BP_Proposal_AnnexureA2",
+              "B_ProjectDetails", "B_SanctionPlots", "B_SanctionBuildings", "B_SanctionBuildingUse", "B_SanctionFloors", "B_SanctionUnits")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... and returns its first value.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Object
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        Dim lobjTable As DataTable = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0)
-        Return If(lobjTable.Rows.Count > 0, lobjTable.Rows(0)(0), Nothing)
-    End Function
 
     ''' <summary>A legacy proposal (made outside these classes).</summary>
     Private Shared Function AddProposal(ByVal psTempNo As String, Optional ByVal psStatus As String = "A") As Integer

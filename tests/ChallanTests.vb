@@ -8,11 +8,9 @@ Imports Xunit
 Public Class ChallanTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ProposalChallans", "B_ProposalChallansHistory", "B_ProposalChallanHeads", "B_ChallanReceiptHeads",
-                                       "B_MstBudgetHeads", "B_ProposalChallanReceipt", "B_ProposalChPaySch", "B_ProposalChPaySchItems",
-                                       "BP_Proposal_Status", "B_ProjectDetails", "ELLANO_TemplateProposals", "Message", "Record$Location"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ProposalChallans", "B_ProposalChallansHistory", "B_ProposalChallanHeads", "B_ChallanReceiptHeads",
+              "B_MstBudgetHeads", "B_ProposalChallanReceipt", "B_ProposalChPaySch", "B_ProposalChPaySchItems",
+              "BP_Proposal_Status", "B_ProjectDetails", "ELLANO_TemplateProposals", "Message", "Record$Location")
     End Sub
 
     ''' <summary>The proposal row is made outside this library; a test makes it as that caller does.</summary>

@@ -13,24 +13,14 @@ Public Class ChargesTests
             "ELLANO_ChargesCalculation, B_VELLETIXRateDescription, B_ChallanAreaCalculation", "TCDataSource")
     End Sub
 
-    ''' <summary>Inserts one row, the values bound as @p0, @p1, ...</summary>
-    Private Shared Sub AddRow(ByVal psSQL As String, ByVal ParamArray pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is Integer, DbType.Int32, DbType.String)
-            lobjParams.Add("@p" & liIndex, New RALNETEC.DataAccess.DBParameter("@p" & liIndex, lenType, pobjValues(liIndex)))
-        Next
-        RALNETEC.DataAccess.clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
-    End Sub
-
     Private Shared Sub AddHead(ByVal psPrefix As String, ByVal piId As Integer, ByVal psType As String, ByVal psDescription As String)
-        AddRow("INSERT INTO " & psPrefix & "_BudgetMaster (ID, BudgetCode, Type, Description) VALUES (@p0, @p0, @p1, @p2)", piId, psType, psDescription)
+        Run("INSERT INTO " & psPrefix & "_BudgetMaster (ID, BudgetCode, Type, Description) VALUES (@p0, @p0, @p1, @p2)", piId, psType, psDescription)
     End Sub
 
     Private Shared Sub AddRule(ByVal psPrefix As String, ByVal piType As Integer, ByVal psCondition As String, ByVal psArea As String, _
                                ByVal psRate As String, ByVal psDefault As String, Optional ByVal psMin As String = "0", Optional ByVal psMax As String = "0")
-        AddRow("INSERT INTO " & psPrefix & "_ChargesCalculation (ChargesType, Condition, Area, Rate, DefaultAmt, MINimum, MAXimum) " & _
-               "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6)", piType, psCondition, psArea, psRate, psDefault, psMin, psMax)
+        Run("INSERT INTO " & psPrefix & "_ChargesCalculation (ChargesType, Condition, Area, Rate, DefaultAmt, MINimum, MAXimum) " & _
+            "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6)", piType, psCondition, psArea, psRate, psDefault, psMin, psMax)
     End Sub
 
     <Fact>

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,9 +7,7 @@ Imports Xunit
 Public Class CitizenTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ComplainRegister", "BP_ProposalFeedback", "BP_ProposalNotice", "MeetingDetails", "tbl_Events"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ComplainRegister", "BP_ProposalFeedback", "BP_ProposalNotice", "MeetingDetails", "tbl_Events")
     End Sub
 
     Private Shared Function AddComplaint(ByVal psCity As String, ByVal piStatus As Integer) As B_ComplainRegister

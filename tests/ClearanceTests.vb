@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,10 +8,8 @@ Imports Xunit
 Public Class ClearanceTests
 
     Public Sub New()
-        For Each lsTable As String In {"FR_AppHead", "WR_AppHead", "WR_AppChildDetails", "TR_AppHead", "PT_AppHead", "LQ_AppHead",
-                                       "ELLANO_NOCFormDetails", "ELLANO_SubNocDetails"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("FR_AppHead", "WR_AppHead", "WR_AppChildDetails", "TR_AppHead", "PT_AppHead", "LQ_AppHead",
+              "ELLANO_NOCFormDetails", "ELLANO_SubNocDetails")
     End Sub
 
     <Fact>

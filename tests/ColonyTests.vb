@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,20 +7,8 @@ Imports Xunit
 Public Class ColonyTests
 
     Public Sub New()
-        For Each lsTable As String In {"BP_ColonyMaster", "BP_Colony_Plots", "BP_Colony_PlotsHistory", "BP_ColonyRateMaster", "Person", "Record$Location"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("BP_ColonyMaster", "BP_Colony_Plots", "BP_Colony_PlotsHistory", "BP_ColonyRateMaster", "Person", "Record$Location")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... and returns its first value.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Object
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        Return clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0).Rows(0)(0)
-    End Function
 
     Private Shared Function AddColony(ByVal psName As String, ByVal piWardId As Integer, Optional ByVal penType As BP_ColonyMaster.enColonyType = BP_ColonyMaster.enColonyType.Approved_Layout,
                                       Optional ByVal penSubType As BP_ColonyMaster.enColonySubType = BP_ColonyMaster.enColonySubType.Gramkanta) As BP_ColonyMaster

@@ -9,21 +9,8 @@ Imports Xunit
 Public Class ConditionTests
 
     Public Sub New()
-        For Each lsTable As String In {"BPMST_Conditions", "BP_ProposalConditions", "BP_DiscretionConditions", "BP_DiscretionGroup", "ELLANO_Discretion",
-                                       "BPTMC_DescretionDetails", "BPTMC_Discr_RuleStatus", "BPTMC_DiscretionMaster", "ELLANO_TemplateProposals", "Message"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs an INSERT whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Insert(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("BPMST_Conditions", "BP_ProposalConditions", "BP_DiscretionConditions", "BP_DiscretionGroup", "ELLANO_Discretion",
+              "BPTMC_DescretionDetails", "BPTMC_Discr_RuleStatus", "BPTMC_DiscretionMaster", "ELLANO_TemplateProposals", "Message")
     End Sub
 
     Private Shared Function NewCondition(ByVal penCategory As MSTConditions.CategoryTypeEnum, ByVal penSub As MSTConditions.CategorySubTypeEnum,
@@ -182,7 +169,7 @@ Public Class ConditionTests
 
     <Fact>
     Public Sub DiscretionConcessionsAreCreatedListedUpdatedAndDeleted()
-        Insert("INSERT INTO BP_DiscretionGroup (ProposalId, Version, DiscretionDate) VALUES (905, 1, @p0)", #5/1/2024#)
+        Run("INSERT INTO BP_DiscretionGroup (ProposalId, Version, DiscretionDate) VALUES (905, 1, @p0)", #5/1/2024#)
         Dim liGroup As Integer = clsDataAccessFunctions.GetValue("SELECT ID FROM BP_DiscretionGroup", "TCDataSource")
         Dim lobjDiscretion As New LORRETORDiscretion With {.ProposalID = 905, .DiscretionName = "Side margin", .RemarkName = "Margin", .Description = "3 m side margin",
             .Required = "3.0", .Proposed = "2.5", .Remarks = "corner plot", .Concessionby = 31, .Status = 1, .ApprovedBy = 32, .AutoDCRID = "A7", .Flag = 0,
@@ -215,7 +202,7 @@ Public Class ConditionTests
 
     <Fact>
     Public Sub DiscretionRuleDetailsAndStatusAreKeptPerRule()
-        Insert("INSERT INTO BPTMC_DiscretionMaster (RuleID, RuleDescription, Type) VALUES (1, @p0, 'FSI'), (2, @p1, 'MARGIN')", "Extra FSI", "Side margin")
+        Run("INSERT INTO BPTMC_DiscretionMaster (RuleID, RuleDescription, Type) VALUES (1, @p0, 'FSI'), (2, @p1, 'MARGIN')", "Extra FSI", "Side margin")
         Dim lobjDetails As New CALRERADiscretionDetails With {.ProposalID = 906, .DesignationID = 3, .RuleID = 2, .PersonID = 41, .CreatedOn = #6/1/2024#,
             .LastModified = #6/1/2024#, .DiscretionRemarks = "allowed", .ApprovalStatus = True}
         Assert.Equal(906L, lobjDetails.CreateDiscretionDetails())
@@ -235,8 +222,8 @@ Public Class ConditionTests
         Assert.Equal("Side margin", lobjDetails.GetDiscretionMaster(psType:="MARGIN").Tables(0).Rows(0)("RuleDescription"))
         Assert.Equal(2, lobjDetails.GetDiscretionMaster().Tables(0).Rows.Count)
 
-        Insert("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (61, 3, 0)")
-        Insert("INSERT INTO ELLANO_TemplateProposals (ProposalID, DocID, BCPNO, InwardDate, ApplicantName) VALUES (906, 61, 'BCP/9', @p0, @p1)", #6/3/2024#, "S. Patil")
+        Run("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (61, 3, 0)")
+        Run("INSERT INTO ELLANO_TemplateProposals (ProposalID, DocID, BCPNO, InwardDate, ApplicantName) VALUES (906, 61, 'BCP/9', @p0, @p1)", #6/3/2024#, "S. Patil")
         Dim lobjProposals As DataTable = lobjDetails.GetProposalDiscretion(#6/1/2024#, #6/30/2024#, "BCP/9", "3, 4", "0").Tables(0)
         Assert.Equal("S. Patil", lobjProposals.Rows(0)("ApplicantName"))
         Assert.Equal(0, lobjDetails.GetProposalDiscretion(#7/1/2024#, #7/30/2024#).Tables(0).Rows.Count)
@@ -244,8 +231,8 @@ Public Class ConditionTests
 
     <Fact>
     Public Sub MessageTypeListsMustBeValueLists()
-        Insert("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (62, 3, 0)")
-        Insert("INSERT INTO ELLANO_TemplateProposals (ProposalID, DocID, InwardDate) VALUES (907, 62, @p0)", #6/3/2024#)
+        Run("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (62, 3, 0)")
+        Run("INSERT INTO ELLANO_TemplateProposals (ProposalID, DocID, InwardDate) VALUES (907, 62, @p0)", #6/3/2024#)
         Call New CALRERADiscretionDetails With {.ProposalID = 907, .DiscretionRemarks = "allowed"}.CreateDiscretionDetails()
         Dim lobjDetails As New CALRERADiscretionDetails
 

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,22 +8,9 @@ Imports Xunit
 Public Class DashboardTests
 
     Public Sub New()
-        For Each lsTable As String In {"Message", "Message$Document", "Message_Flow", "Message_Flow_Target", "B_ProjectDetails",
-                                       "ELLANO_TemplateProposals", "BP_Proposal_Status", "Person", "OrgPerson__Info", "Designation",
-                                       "Org_Config", "Mst_Holiday", "BP_Proposal_AnnexureA1", "ELLANO_PrevSanctionData", "GlobalFSI_GARRATEC"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.GetData(psSQL & " RETURNING 1", "", Nothing, "TCDataSource", lobjParams)
+        Empty("Message", "Message$Document", "Message_Flow", "Message_Flow_Target", "B_ProjectDetails",
+              "ELLANO_TemplateProposals", "BP_Proposal_Status", "Person", "OrgPerson__Info", "Designation",
+              "Org_Config", "Mst_Holiday", "BP_Proposal_AnnexureA1", "ELLANO_PrevSanctionData", "GlobalFSI_GARRATEC")
     End Sub
 
     ''' <summary>The named columns of a row, joined by commas.</summary>

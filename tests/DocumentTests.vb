@@ -10,21 +10,10 @@ Public Class DocumentTests
     Private Const NewCase As Integer = NT_DocumentMaster.CaseType.NewCase
 
     Public Sub New()
-        For Each lsTable As String In {"NT_Document_Master", "NT_Document_Process", "NT_Document_CheckList", "NT_DocumentAttachment",
-                                       "NT_Document_VerifyList", "Misc_DocumentHead", "Misc_DocumentProcess", "Mst_MiscDocument_Master",
-                                       "B_Document_GeneralForm", "B_ProjectAffidavits", "ELLANO_TemplateProposals", "Message",
-                                       "Mst_PostArea", "Record_Attachments"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... (all whole numbers).</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            lobjParams.Add("@p" & liIndex, New DBParameter("@p" & liIndex, DbType.Int32, pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("NT_Document_Master", "NT_Document_Process", "NT_Document_CheckList", "NT_DocumentAttachment",
+              "NT_Document_VerifyList", "Misc_DocumentHead", "Misc_DocumentProcess", "Mst_MiscDocument_Master",
+              "B_Document_GeneralForm", "B_ProjectAffidavits", "ELLANO_TemplateProposals", "Message",
+              "Mst_PostArea", "Record_Attachments")
     End Sub
 
     ''' <summary>Adds a required document of process NewCase through the master, and returns its id.</summary>

@@ -4,7 +4,7 @@ Imports RALNETEC.DataAccess
 Public Class HelpersTests
 
     Public Sub New()
-        clsDataAccessFunctions.DeleteData("DELETE FROM Record$Location", "TCDataSource")
+        Empty("Record$Location")
     End Sub
 
     Private Function AddLocation() As Long

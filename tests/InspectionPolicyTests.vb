@@ -1,4 +1,3 @@
-Imports System.Collections
 Imports RALNETEC.DataAccess
 Imports Xunit
 
@@ -9,20 +8,8 @@ Imports Xunit
 Public Class InspectionPolicyTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_SiteInspection_Policy", "B_SiteInspection_Policystages", "B_SiteInspection_PolicyAllocation",
-                                       "BP_Misc", "Config_OrgEnumConfig", "Person"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("B_SiteInspection_Policy", "B_SiteInspection_Policystages", "B_SiteInspection_PolicyAllocation",
+              "BP_Misc", "Config_OrgEnumConfig", "Person")
     End Sub
 
     ''' <summary>Persons of a designation holding the posts given; the post flagged is the last one a visit went to.</summary>
@@ -50,9 +37,7 @@ Public Class InspectionPolicyTests
 
     ''' <summary>The allocation rows of a proposal, in stage order.</summary>
     Private Shared Function Allocations(ByVal piProposalId As Integer) As DataTable
-        Dim lobjParams As New SortedList From {{"@p0", New DBParameter("@p0", DbType.Int32, piProposalId)}}
-        Return clsDataAccessFunctions.GetData("SELECT * FROM B_SiteInspection_PolicyAllocation WHERE ProposalID = @p0 ORDER BY StageID",
-                                              "", Nothing, "TCDataSource", lobjParams).Tables(0)
+        Return Table("SELECT * FROM B_SiteInspection_PolicyAllocation WHERE ProposalID = @p0 ORDER BY StageID", piProposalId)
     End Function
 
     <Fact>

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,12 +7,10 @@ Imports Xunit
 Public Class LandRecordTests
 
     Public Sub New()
-        For Each lsTable As String In {"NT_ExtractHead", "NT_ExtractDetails", "NT_ExtrctOwnerDetails", "NT_ExtractOwnerGrpDetails", "NT_ExtrctAttorGrpDetails",
-                                       "NT_ExtrctAttorDetails", "NT_PropCardHead", "NT_PropCardDetails", "NT_PrpCrdOwnerDetails", "NT_PrpCrdInfoDetails",
-                                       "NT_PrpCrdOwnerGrpDetails", "NT_PrpCrdAttorGrpDetails", "NT_PrpCrdAttorDetails", "NT_FerfarHead", "NT_FerfarDetails",
-                                       "NT_TaxClearanceHead", "NT_TaxClearanceDetails", "NT_PlotExtractHead", "NT_PlotExtractDetails", "NT_ULC"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("NT_ExtractHead", "NT_ExtractDetails", "NT_ExtrctOwnerDetails", "NT_ExtractOwnerGrpDetails", "NT_ExtrctAttorGrpDetails",
+              "NT_ExtrctAttorDetails", "NT_PropCardHead", "NT_PropCardDetails", "NT_PrpCrdOwnerDetails", "NT_PrpCrdInfoDetails",
+              "NT_PrpCrdOwnerGrpDetails", "NT_PrpCrdAttorGrpDetails", "NT_PrpCrdAttorDetails", "NT_FerfarHead", "NT_FerfarDetails",
+              "NT_TaxClearanceHead", "NT_TaxClearanceDetails", "NT_PlotExtractHead", "NT_PlotExtractDetails", "NT_ULC")
     End Sub
 
     ''' <summary>A 7/12 extract detail under pobjExtract with owners given as "name:group"; returns the detail's ID.</summary>

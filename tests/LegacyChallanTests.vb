@@ -1,4 +1,3 @@
-Imports System.Collections
 Imports RALNETEC.DataAccess
 Imports Xunit
 
@@ -13,24 +12,10 @@ Public Class LegacyChallanTests
     Private Const Paid As CALRERAChallan.ChallanStatusEnum = CALRERAChallan.ChallanStatusEnum.Paid
 
     Public Sub New()
-        For Each lsTable As String In {"BPTMC_TemplateChallan", "BPTMC_ChallanBudgetDetails", "BPTMC_ReconcilChallan", "BPTMC_ChallanHistory",
-                                       "BPTMC_BudgetMaster", "TempChallan_Log", "BP_Proposal_Status", "ELLANO_TemplateChallan",
-                                       "ELLANO_CHALLANBUDGETDETAIL", "ELLANO_BudgetMaster", "ELLANO_TemplateProposals"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("BPTMC_TemplateChallan", "BPTMC_ChallanBudgetDetails", "BPTMC_ReconcilChallan", "BPTMC_ChallanHistory",
+              "BPTMC_BudgetMaster", "TempChallan_Log", "BP_Proposal_Status", "ELLANO_TemplateChallan",
+              "ELLANO_CHALLANBUDGETDETAIL", "ELLANO_BudgetMaster", "ELLANO_TemplateProposals")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... and returns its first value.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Object
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        Dim lobjTable As DataTable = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0)
-        Return If(lobjTable.Rows.Count > 0, lobjTable.Rows(0)(0), Nothing)
-    End Function
 
     ''' <summary>A legacy proposal (made outside these classes).</summary>
     Private Shared Function AddProposal(ByVal psBCPNo As String) As Integer

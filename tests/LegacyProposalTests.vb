@@ -1,4 +1,3 @@
-Imports System.Collections
 Imports RALNETEC.DataAccess
 Imports Xunit
 
@@ -10,11 +9,9 @@ Imports Xunit
 Public Class LegacyProposalTests
 
     Public Sub New()
-        For Each lsTable As String In {"ELLANO_TemplateProposals", "BP_Proposal_AnnexureA1", "BP_Proposal_AnnexureA2", "BP_ProposalMessages",
-                                       "BP_Proposal_AnnexureB", "BP_Project_AnnexureC", "B_Project_AnnexureA1", "B_Project_AnnexureA2",
-                                       "B_Project_AnnexureB", "LORRETOR_NonTechnicaldetails1", "LORRETOR_NonTechnicaldetails2", "Message"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("ELLANO_TemplateProposals", "BP_Proposal_AnnexureA1", "BP_Proposal_AnnexureA2", "BP_ProposalMessages",
+              "BP_Proposal_AnnexureB", "BP_Project_AnnexureC", "B_Project_AnnexureA1", "B_Project_AnnexureA2",
+              "B_Project_AnnexureB", "LORRETOR_NonTechnicaldetails1", "LORRETOR_NonTechnicaldetails2", "Message")
     End Sub
 
     ''' <summary>Gives every writable text, number, date and enum property its own value, counting up from piSeed.</summary>
@@ -47,9 +44,7 @@ Public Class LegacyProposalTests
     End Function
 
     Private Shared Sub AddMessage(ByVal piMsgId As Integer, ByVal piType As Integer, ByVal piSubType As Integer)
-        Dim lobjParams As New SortedList From {{"@i", New DBParameter("@i", DbType.Int32, piMsgId)}, {"@t", New DBParameter("@t", DbType.Int32, piType)},
-                                               {"@s", New DBParameter("@s", DbType.Int32, piSubType)}}
-        clsDataAccessFunctions.UpdateData("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (@i, @t, @s)", "TCDataSource", lobjParams)
+        Run("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (@p0, @p1, @p2)", piMsgId, piType, piSubType)
     End Sub
 
     ''' <summary>A proposal created through the library with the keys the where-condition flags look for.</summary>

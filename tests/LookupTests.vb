@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,21 +7,8 @@ Imports Xunit
 Public Class LookupTests
 
     Public Sub New()
-        For Each lsTable As String In {"BP_Misc", "BP_ProposalMaster", "Mst_ProposalMaster", "Mst_Circular", "Mst_SurveyMaster",
-                                       "Config_OrgEnumConfig", "LocationEnumMapping", "LocationMapping"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim liType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, liType, pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("BP_Misc", "BP_ProposalMaster", "Mst_ProposalMaster", "Mst_Circular", "Mst_SurveyMaster",
+              "Config_OrgEnumConfig", "LocationEnumMapping", "LocationMapping")
     End Sub
 
     Private Shared Function AddMisc(ByVal penType As BP_Misc.enUseType, ByVal piParentID As Integer, ByVal psCode As String, ByVal psDescription As String) As BP_Misc

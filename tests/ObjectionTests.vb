@@ -9,29 +9,14 @@ Imports Xunit
 Public Class ObjectionTests
 
     Public Sub New()
-        For Each lsTable As String In {"NT_ObjectionMaster", "NT_ObjectionHead", "NT_ObjectionDetails", "NT_Document_Master",
-                                       "NT_Document_Process", "NT_Document_CheckList", "ELLANO_TemplateProposals", "ELLANO_PlotCheckList",
-                                       "NT_FireNOC", "NT_ExtractHead", "NT_ExtractDetails", "NT_ExtrctOwnerDetails", "NT_AllotmentLetterSociety",
-                                       "BP_SiteVisitCheckList", "BPTMC_PlotDetails", "PELNETIX_OBJECTIONCHECKLIST", "CN_PermitIssue",
-                                       "Organisation", "Record$Location"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("NT_ObjectionMaster", "NT_ObjectionHead", "NT_ObjectionDetails", "NT_Document_Master",
+              "NT_Document_Process", "NT_Document_CheckList", "ELLANO_TemplateProposals", "ELLANO_PlotCheckList",
+              "NT_FireNOC", "NT_ExtractHead", "NT_ExtractDetails", "NT_ExtrctOwnerDetails", "NT_AllotmentLetterSociety",
+              "BP_SiteVisitCheckList", "BPTMC_PlotDetails", "PELNETIX_OBJECTIONCHECKLIST", "CN_PermitIssue",
+              "Organisation", "Record$Location")
     End Sub
 
 #Region "Helpers"
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Insert(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lenType As DbType = DbType.Int32
-            If TypeOf pobjValues(liIndex) Is String Then lenType = DbType.String
-            If TypeOf pobjValues(liIndex) Is Date Then lenType = DbType.DateTime
-            If TypeOf pobjValues(liIndex) Is Double Then lenType = DbType.Double
-            lobjParams.Add("@p" & liIndex, New DBParameter("@p" & liIndex, lenType, pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
-    End Sub
-
     ''' <summary>A proposal with every column ProposalAppendixA reads: the given ones, the rest empty or 0.</summary>
     Private Shared Sub AddProposal(ByVal piId As Integer, ByVal pdtInward As Date, Optional ByVal psCaseDept As String = "BP",
                                    Optional ByVal pdPlotArea As Double = 0, Optional ByVal psOtherType As String = "")
@@ -42,17 +27,17 @@ Public Class ObjectionTests
             "OfficeNm2,ProposalSubType"
         Const lsNumbers As String = "DocID,RevNo,DEID,EEID,ArchitectID,ActionID,WardID,TotalFSI,PrintingFlag,ReservationID," &
             "ParentProposalID,CurrentStageID,ApprovedById,IsThisForSelfUse,ProjectID"
-        Insert("INSERT INTO ELLANO_TemplateProposals (ProposalID, InwardDate, ApprovalDate, CaseType, CaseDept, PlotArea, ProposalOtherType, " &
-               lsText & ", " & lsNumbers & ") VALUES (@p0, @p1, @p1, '1', @p2, @p3, @p4, " &
-               String.Join(", ", lsText.Split(","c).Select(Function(s) "''")) & ", " & String.Join(", ", lsNumbers.Split(","c).Select(Function(s) "0")) & ")",
-               piId, pdtInward, psCaseDept, pdPlotArea, psOtherType)
+        Run("INSERT INTO ELLANO_TemplateProposals (ProposalID, InwardDate, ApprovalDate, CaseType, CaseDept, PlotArea, ProposalOtherType, " &
+            lsText & ", " & lsNumbers & ") VALUES (@p0, @p1, @p1, '1', @p2, @p3, @p4, " &
+            String.Join(", ", lsText.Split(","c).Select(Function(s) "''")) & ", " & String.Join(", ", lsNumbers.Split(","c).Select(Function(s) "0")) & ")",
+            piId, pdtInward, psCaseDept, pdPlotArea, psOtherType)
     End Sub
 
     ''' <summary>A document of the master and of checklist process 1 (all departments, -1).</summary>
     Private Shared Sub AddDocuments(ParamArray ByVal piIds() As Integer)
         For Each liId As Integer In piIds
-            Insert("INSERT INTO NT_Document_Master (DocumentID, DocumentName, DocumentGroupID, SortID, Status) VALUES (@p0, @p1, 1, @p0, 1)", liId, "Document " & liId)
-            Insert("INSERT INTO NT_Document_Process (DocumentID, DocumentProcessID, DeptID) VALUES (@p0, 1, -1)", liId)
+            Run("INSERT INTO NT_Document_Master (DocumentID, DocumentName, DocumentGroupID, SortID, Status) VALUES (@p0, @p1, 1, @p0, 1)", liId, "Document " & liId)
+            Run("INSERT INTO NT_Document_Process (DocumentID, DocumentProcessID, DeptID) VALUES (@p0, 1, -1)", liId)
         Next
     End Sub
 
@@ -67,7 +52,7 @@ Public Class ObjectionTests
         For Each lobjRow As Object() In {New Object() {1, "Extract is older than six months", 1},
                                          New Object() {39, "Allottee is not an owner on the extract", 16},
                                          New Object() {43, "Fire NOC date is not valid", 24}}
-            Insert("INSERT INTO NT_ObjectionMaster (ObjectionID, ObjectionDesciption, DocumentID, DocumentName) VALUES (@p0, @p1, @p2, '')", lobjRow)
+            Run("INSERT INTO NT_ObjectionMaster (ObjectionID, ObjectionDesciption, DocumentID, DocumentName) VALUES (@p0, @p1, @p2, '')", lobjRow)
         Next
     End Sub
 
@@ -303,9 +288,9 @@ Public Class ObjectionTests
     <Fact>
     Public Sub PublicObjectionIsSavedUpdatedAndListed()
         For Each lobjPlace As Object() In {New Object() {11, "Mandal A"}, New Object() {12, "Village B"}, New Object() {13, "District C"}}
-            Insert("INSERT INTO Record$Location (LocationID, LocationName) VALUES (@p0, @p1)", lobjPlace)
+            Run("INSERT INTO Record$Location (LocationID, LocationName) VALUES (@p0, @p1)", lobjPlace)
         Next
-        Insert("INSERT INTO Organisation (OrgID, OrgNm) VALUES (3, @p0)", "City Council")
+        Run("INSERT INTO Organisation (OrgID, OrgNm) VALUES (3, @p0)", "City Council")
         Dim lobjIssue As New CN_PermitIssue With {.ProposalID = 901, .Name = "A. Citizen", .Address = "12 Main Road", .Mandal = 11,
             .Village = 12, .District = 13, .Objection = "Blocks the lane", .CreatedOn = #5/2/2024#, .SubType = 4, .OrgId = 3,
             .Type = CN_PermitIssue.enObjectionStatus.CitizenObjection, .Field1 = "F1", .Field2 = "7"}

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,24 +8,12 @@ Imports Xunit
 Public Class OwnershipDocumentTests
 
     Public Sub New()
-        For Each lsTable As String In {"NT_SocietyNOC", "NT_TenementNOC", "NT_TitleSearchReport", "NT_TPOpinion", "NT_DPOpinion", "NT_NAOrder",
-                                       "NT_MAHADALeaseDeed", "NT_CharityRegistration", "NT_BForm", "NT_AuthorityLetter", "NT_AllotmentLetterSociety",
-                                       "NT_LandAquisition", "NT_DemarcationHead", "NT_DemarcationDetails", "NT_DevelopmentZoneHead",
-                                       "NT_DevelopmentZoneDetails", "NT_DevelopmentLayout", "NT_DevelopmentAgreement", "NT_PlotSubdivision",
-                                       "NT_PlotAmalgamation"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("NT_SocietyNOC", "NT_TenementNOC", "NT_TitleSearchReport", "NT_TPOpinion", "NT_DPOpinion", "NT_NAOrder",
+              "NT_MAHADALeaseDeed", "NT_CharityRegistration", "NT_BForm", "NT_AuthorityLetter", "NT_AllotmentLetterSociety",
+              "NT_LandAquisition", "NT_DemarcationHead", "NT_DemarcationDetails", "NT_DevelopmentZoneHead",
+              "NT_DevelopmentZoneDetails", "NT_DevelopmentLayout", "NT_DevelopmentAgreement", "NT_PlotSubdivision",
+              "NT_PlotAmalgamation")
     End Sub
-
-    ''' <summary>Saves a new record (insert: a key comes back), loads it, changes the loaded copy and saves it
-    ''' (update: UpdateData's True comes back), then loads it again.</summary>
-    Private Shared Function RoundTrip(Of T)(ByVal pobjNew As T, ByVal pfnLoad As Func(Of T), ByVal pfnChange As Action(Of T)) As T
-        Assert.True(CLng(CObj(pobjNew).Save()) > 0)
-        Dim lobjLoaded As T = pfnLoad()
-        pfnChange(lobjLoaded)
-        Assert.IsType(Of Boolean)(CObj(lobjLoaded).Save())
-        Return pfnLoad()
-    End Function
 
     <Fact>
     Public Sub SocietyNOCIsSavedLoadedAndUpdated()

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,11 +7,9 @@ Imports Xunit
 Public Class PlotTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_Colony_Plots", "B_Colony_Plots2", "B_ProjectPlotExtras", "B_PlotRoadDetails", "BPTMC_PlotDetails",
-                                       "ELLANO_PlotDetails", "BPTMC_AreaDetails", "NT_PlotExtractHead", "NT_PlotExtractDetails",
-                                       "ELLANO_PlotAreaDetails", "B_ProposalGEOCordinates", "B_ProposalGEODistance"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_Colony_Plots", "B_Colony_Plots2", "B_ProjectPlotExtras", "B_PlotRoadDetails", "BPTMC_PlotDetails",
+              "ELLANO_PlotDetails", "BPTMC_AreaDetails", "NT_PlotExtractHead", "NT_PlotExtractDetails",
+              "ELLANO_PlotAreaDetails", "B_ProposalGEOCordinates", "B_ProposalGEODistance")
     End Sub
 
     Private Shared Function SavePlot(ByVal psName As String, Optional ByVal piColonyId As Integer = 0, Optional ByVal piProposalId As Integer = 0) As Integer

@@ -8,22 +8,9 @@ Imports Xunit
 Public Class ProposalStatusTests
 
     Public Sub New()
-        For Each lsTable As String In {"BP_Proposal_Status", "BP_ProposalStages", "BP_ProposalActions", "BP_ProposalActionDetails",
-                                       "BP_InwardOutward", "BP_PrintingDetails", "BP_BackupHistory", "ELLANO_TemplateProposals",
-                                       "Message", "Message$Document", "Message_Flow", "Message_Flow_Target", "Person", "Mst_Holiday"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... (text, date or whole number).</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("BP_Proposal_Status", "BP_ProposalStages", "BP_ProposalActions", "BP_ProposalActionDetails",
+              "BP_InwardOutward", "BP_PrintingDetails", "BP_BackupHistory", "ELLANO_TemplateProposals",
+              "Message", "Message$Document", "Message_Flow", "Message_Flow_Target", "Person", "Mst_Holiday")
     End Sub
 
     ''' <summary>A proposal of case sub-type piCaseSubType with its message (state, start date) and status row.</summary>

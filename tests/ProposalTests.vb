@@ -8,11 +8,9 @@ Imports Xunit
 Public Class ProposalTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ProjectDetails", "B_SiteInformation", "B_ConsultantDetails", "B_ProjectPriorApprovals",
-                                       "B_PropertyDetails", "B_PAH_PlotOwnerDetails", "B_CLUTemplate", "B_ProjectPlotGISInfo",
-                                       "Record$Location", "B_ProjectSiteVisits", "Person"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ProjectDetails", "B_SiteInformation", "B_ConsultantDetails", "B_ProjectPriorApprovals",
+              "B_PropertyDetails", "B_PAH_PlotOwnerDetails", "B_CLUTemplate", "B_ProjectPlotGISInfo",
+              "Record$Location", "B_ProjectSiteVisits", "Person")
     End Sub
 
     ''' <summary>The proposal row is made outside this library; a test makes it as that caller does.</summary>

@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -10,23 +8,10 @@ Imports Xunit
 Public Class ReceiptTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ProposalChallans", "B_ProposalChallanReceipt", "B_ProposalChallanHeads", "B_MstBudgetHeads",
-                                       "Receipts_PaySummary", "B_OnlinePaymentDetails", "BPTMC_ReconcilChallan", "ELLANO_RECONCILCHALLAN",
-                                       "ELLANO_TemplateProposals", "Record$Location", "Department"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ProposalChallans", "B_ProposalChallanReceipt", "B_ProposalChallanHeads", "B_MstBudgetHeads",
+              "Receipts_PaySummary", "B_OnlinePaymentDetails", "BPTMC_ReconcilChallan", "ELLANO_RECONCILCHALLAN",
+              "ELLANO_TemplateProposals", "Record$Location", "Department")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... and returns its first value.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Object
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        Dim lobjTable As DataTable = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0)
-        Return If(lobjTable.Rows.Count > 0, lobjTable.Rows(0)(0), Nothing)
-    End Function
 
     ''' <summary>A proposal (made outside this library) in a location of its own.</summary>
     Private Shared Function AddProposal(ByVal psFileNo As String) As Integer

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,23 +7,9 @@ Imports Xunit
 Public Class RegistrationTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_FirmDetails", "B_DeveloperDetails", "B_Firm_DeveloperMapping", "B_Draftman", "BP_Misc", "BP_ArchitectHistory",
-                                       "Person", "ELLANO_TemplateProposals", "RS_FirmDetail", "RS_Applications", "RS_UserRegHistory", "Record_Attachments"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_FirmDetails", "B_DeveloperDetails", "B_Firm_DeveloperMapping", "B_Draftman", "BP_Misc", "BP_ArchitectHistory",
+              "Person", "ELLANO_TemplateProposals", "RS_FirmDetail", "RS_Applications", "RS_UserRegHistory", "Record_Attachments")
     End Sub
-
-    ''' <summary>Runs SQL whose values are the parameters @p0, @p1, ...; returns the first column of its first row, if any.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Object
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        Dim lobjTable As DataTable = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0)
-        Return If(lobjTable.Rows.Count > 0, lobjTable.Rows(0)(0), Nothing)
-    End Function
 
     Private Shared Function NewFirm(ByVal psName As String, ByVal psPAN As String) As B_FirmDetails
         Return New B_FirmDetails With {.FirmName = psName, .FirmType = clsEnums.enFirmType.Partnership_Firm, .MobileNo = "9844444444",

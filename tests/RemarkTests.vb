@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,27 +7,13 @@ Imports Xunit
 Public Class RemarkTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ScrutinyRemarks", "B_DepartmentRemarks", "B_DocumentRemarks", "B_RemarkHistory", "B_PropRejection",
-                                       "B_PropRejectionDetails", "B_GIFT_UtilityRemarks", "Person", "Message", "Message$Document", "Message_Flow",
-                                       "Message_Flow_Target", "OrgPerson__Info", "B_ProjectDetails", "BP_Proposal_Status"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ScrutinyRemarks", "B_DepartmentRemarks", "B_DocumentRemarks", "B_RemarkHistory", "B_PropRejection",
+              "B_PropRejectionDetails", "B_GIFT_UtilityRemarks", "Person", "Message", "Message$Document", "Message_Flow",
+              "Message_Flow_Target", "OrgPerson__Info", "B_ProjectDetails", "BP_Proposal_Status")
     End Sub
 
-    ''' <summary>Runs an INSERT whose values are the parameters @p0, @p1, ... and returns its first column.</summary>
-    Private Shared Function Insert(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Integer
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        Return clsDataAccessFunctions.GetData(psSQL & " RETURNING 1", "", Nothing, "TCDataSource", lobjParams).Tables(0).Rows.Count
-    End Function
-
     Private Shared Function AddPerson(ByVal psName As String) As Integer
-        Dim lobjParams As New SortedList From {{"@Name", New DBParameter("@Name", DbType.String, psName)}}
-        Return clsDataAccessFunctions.GetData("INSERT INTO Person (Name) VALUES (@Name) RETURNING PersonId", "", Nothing, "TCDataSource", lobjParams).Tables(0).Rows(0)(0)
+        Return Run("INSERT INTO Person (Name) VALUES (@p0) RETURNING PersonId", psName)
     End Function
 
     Private Shared Function NewNote(ByVal piAuthority As Integer, ByVal penType As clsEnums.enRemarksType, ByVal piMessage As Integer, ByVal psRemarks As String) As B_ScrutinyRemarks
@@ -110,16 +95,16 @@ Public Class RemarkTests
     Public Sub DepartmentRemarkInboxListsProposalsAwaitingADepartment()
         Dim liApplicant As Integer = AddPerson("Ravi Kumar")
         For Each liMsg As Integer In {901, 902}
-            Insert("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID, State, StartDate, MsgSrcId, MsgSrcClsId, MsgClsId, MsgSubClsId, MsgCreateDt, MessageMode) " &
-                   "VALUES (@p0, 3, 0, 2, @p1, 40, 5, 6, 1, @p1, 1)", liMsg, #6/10/2024 9:00:00 AM#)
-            Insert("INSERT INTO Message$Document (DocId, Remarks) VALUES (@p0, 'inward')", liMsg)
-            Insert("INSERT INTO Message_Flow (FlowID, MsgID, FlowStatus, MsgFlowSrcId) VALUES (@p0, @p0, 1, 40)", liMsg)
-            Insert("INSERT INTO Message_Flow_Target (FlowID, MsgID, TargetId, TargetPostId, SentDate, ResponderActive) VALUES (@p0, @p0, 77, 70, @p1, 'Y')", liMsg, #6/11/2024#)
-            Insert("INSERT INTO B_ProjectDetails (ProposalId, DocId, FileNo, TempNo, ApplicantId, ProposalDate, OwnerName) VALUES (@p0, @p1, '', @p2, @p3, @p4, 'S. Patil')",
-                   liMsg - 100, liMsg, "T-" & liMsg, liApplicant, #6/1/2024#)
-            Insert("INSERT INTO BP_Proposal_Status (ProposalID, DwgStatus, DwgSubStatus) VALUES (@p0, 1, 3)", liMsg - 100)
+            Run("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID, State, StartDate, MsgSrcId, MsgSrcClsId, MsgClsId, MsgSubClsId, MsgCreateDt, MessageMode) " &
+                "VALUES (@p0, 3, 0, 2, @p1, 40, 5, 6, 1, @p1, 1)", liMsg, #6/10/2024 9:00:00 AM#)
+            Run("INSERT INTO Message$Document (DocId, Remarks) VALUES (@p0, 'inward')", liMsg)
+            Run("INSERT INTO Message_Flow (FlowID, MsgID, FlowStatus, MsgFlowSrcId) VALUES (@p0, @p0, 1, 40)", liMsg)
+            Run("INSERT INTO Message_Flow_Target (FlowID, MsgID, TargetId, TargetPostId, SentDate, ResponderActive) VALUES (@p0, @p0, 77, 70, @p1, 'Y')", liMsg, #6/11/2024#)
+            Run("INSERT INTO B_ProjectDetails (ProposalId, DocId, FileNo, TempNo, ApplicantId, ProposalDate, OwnerName) VALUES (@p0, @p1, '', @p2, @p3, @p4, 'S. Patil')",
+                liMsg - 100, liMsg, "T-" & liMsg, liApplicant, #6/1/2024#)
+            Run("INSERT INTO BP_Proposal_Status (ProposalID, DwgStatus, DwgSubStatus) VALUES (@p0, 1, 3)", liMsg - 100)
         Next
-        Insert("INSERT INTO OrgPerson__Info (Id, ClsId, Name) VALUES (40, 5, @p0)", "Arch. Mehta")
+        Run("INSERT INTO OrgPerson__Info (Id, ClsId, Name) VALUES (40, 5, @p0)", "Arch. Mehta")
         Call New B_DepartmentRemarks With {.ProposalId = 801, .Status = 1, .PostID = 70, .Remark = "pending"}.Save()
         Call New B_DepartmentRemarks With {.ProposalId = 802, .Status = 2, .PostID = 70, .Remark = "done"}.Save()
 

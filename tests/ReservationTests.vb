@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,9 +7,7 @@ Imports Xunit
 Public Class ReservationTests
 
     Public Sub New()
-        For Each lsTable As String In {"BPMST_Reservation", "BP_Reservation_Details"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("BPMST_Reservation", "BP_Reservation_Details")
     End Sub
 
     Private Shared Function AddType(ByVal psName As String, ByVal psShortName As String) As BPTMC_Reservation_Master

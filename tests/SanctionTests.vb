@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -11,22 +9,10 @@ Public Class SanctionTests
     Private Const Final As clsEnums.enPlotDetails = clsEnums.enPlotDetails.Final
 
     Public Sub New()
-        For Each lsTable As String In {"B_SanctionPlots", "B_SanctionBuildings", "B_SanctionBuildingUse", "B_SanctionFloors", "B_SanctionUnits",
-                                       "B_SanctionUnitRooms", "B_SanctionPlottedArea", "B_SancUnitStruct", "B_SancUnitSerTrack",
-                                       "B_GlobalSanctionData", "B_GIFTSanctionedParking", "B_GIFTSanctionedFloors", "BPTMC_PlotDetails",
-                                       "B_Colony_Plots", "B_ProjectDetails", "ELLANO_TemplateProposals", "BP_Misc"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("B_SanctionPlots", "B_SanctionBuildings", "B_SanctionBuildingUse", "B_SanctionFloors", "B_SanctionUnits",
+              "B_SanctionUnitRooms", "B_SanctionPlottedArea", "B_SancUnitStruct", "B_SancUnitSerTrack",
+              "B_GlobalSanctionData", "B_GIFTSanctionedParking", "B_GIFTSanctionedFloors", "BPTMC_PlotDetails",
+              "B_Colony_Plots", "B_ProjectDetails", "ELLANO_TemplateProposals", "BP_Misc")
     End Sub
 
     Private Shared Function AddPlot(ByVal piProposalId As Integer, Optional ByVal penCheckBy As clsEnums.enPlotDetails = Final) As B_SanctionPlots

@@ -1,4 +1,3 @@
-Imports System.Collections
 Imports RALNETEC.DataAccess
 Imports Xunit
 
@@ -10,9 +9,7 @@ Imports Xunit
 Public Class SerialNumberTests
 
     Public Sub New()
-        For Each lsTable As String In {"Proposal_Config", "ClassIdentity", "Record$Location", "Department", "BPMST_Reservation", "B_TokenAssignment"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("Proposal_Config", "ClassIdentity", "Record$Location", "Department", "BPMST_Reservation", "B_TokenAssignment")
     End Sub
 
     Private Shared Function AddConfig(ByVal piType As Integer, ByVal psPrefix As String, ByVal plCount As Long, ByVal pdtFrom As Date, ByVal pdtTo As Date, Optional ByVal plLocId As Long = 0) As Long
@@ -21,11 +18,8 @@ Public Class SerialNumberTests
     End Function
 
     Private Shared Function AddLocation(ByVal psShortName As String, Optional ByVal psName As String = "", Optional ByVal psOfficeCode As String = "") As Long
-        Dim lobjParams As New SortedList From {{"@s", New DBParameter("@s", DbType.String, psShortName)},
-                                               {"@n", New DBParameter("@n", DbType.String, psName)},
-                                               {"@o", New DBParameter("@o", DbType.String, psOfficeCode)}}
-        Return CLng(clsDataAccessFunctions.GetData("INSERT INTO Record$Location (LocationShortName, LocationName, OfficeCode) VALUES (@s, @n, @o) RETURNING LocationID",
-                                                   "", Nothing, "TCDataSource", lobjParams).Tables(0).Rows(0)(0))
+        Return CLng(Run("INSERT INTO Record$Location (LocationShortName, LocationName, OfficeCode) VALUES (@p0, @p1, @p2) RETURNING LocationID",
+                        psShortName, psName, psOfficeCode))
     End Function
 
     Private Shared Function StoredCount(ByVal piType As Integer, ByVal psWhere As String) As Object

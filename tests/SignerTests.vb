@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,9 +7,7 @@ Imports Xunit
 Public Class SignerTests
 
     Public Sub New()
-        For Each lsTable As String In {"Mst_Signer", "B_Signer"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("Mst_Signer", "B_Signer")
     End Sub
 
     Private Shared Function AddMaster(ByVal piCertificateType As Integer, ByVal piDesignId As Integer, ByVal penBoxType As Mst_Signer.enBoxType, ByVal psFieldName As String) As Mst_Signer

@@ -8,35 +8,17 @@ Imports Xunit
 Public Class SiteVisitTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_ProjectSiteVisits", "BP_SiteVisitCheckList", "NT_Document_CheckList", "B_SiteProgress",
-                                       "B_SiteProgressLibrary", "Person", "Designation", "BP_SiteSurveyReport", "BP_SubSiteSurveyReport",
-                                       "B_FireSurveyDetails", "BPTMC_MAForm", "ELLANO_TemplateProposals", "B_TitleSurvey", "B_TitleSurveyDetails"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_ProjectSiteVisits", "BP_SiteVisitCheckList", "NT_Document_CheckList", "B_SiteProgress",
+              "B_SiteProgressLibrary", "Person", "Designation", "BP_SiteSurveyReport", "BP_SubSiteSurveyReport",
+              "B_FireSurveyDetails", "BPTMC_MAForm", "ELLANO_TemplateProposals", "B_TitleSurvey", "B_TitleSurveyDetails")
         ' Checklist items of the master that the tests add themselves (the master's own rows stay).
         clsDataAccessFunctions.DeleteData("DELETE FROM BPMST_SiteVisitCheckList WHERE CheckListID >= 900", "TCDataSource")
     End Sub
 
-    ''' <summary>Runs an INSERT whose values are the parameters @p0, @p1, ...</summary>
-    Private Shared Sub Insert(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
-    End Sub
-
-    ''' <summary>The key of a row inserted with one text value, read from its RETURNING clause.</summary>
-    Private Shared Function InsertKey(ByVal psSQL As String, ByVal psName As String, ByVal psValue As String) As Integer
-        Dim lobjParams As New SortedList From {{psName, New DBParameter(psName, DbType.String, psValue)}}
-        Return clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0).Rows(0)(0)
-    End Function
-
     Private Shared Function AddInspector(ByVal psName As String) As Integer
-        Dim liDesignation As Integer = InsertKey("INSERT INTO Designation (DesignationName) VALUES (@Name) RETURNING DesignationID", "@Name", "Sub Engineer")
-        Dim liPerson As Integer = InsertKey("INSERT INTO Person (Name) VALUES (@Name) RETURNING PersonId", "@Name", psName)
-        Insert("UPDATE Person SET DesignID = @p0 WHERE PersonId = @p1", liDesignation, liPerson)
+        Dim liDesignation As Integer = Run("INSERT INTO Designation (DesignationName) VALUES (@p0) RETURNING DesignationID", "Sub Engineer")
+        Dim liPerson As Integer = Run("INSERT INTO Person (Name) VALUES (@p0) RETURNING PersonId", psName)
+        Run("UPDATE Person SET DesignID = @p0 WHERE PersonId = @p1", liDesignation, liPerson)
         Return liPerson
     End Function
 
@@ -122,10 +104,10 @@ Public Class SiteVisitTests
     <Fact>
     Public Sub ConditionalDocumentListsFollowTheAnswers()
         ' Type 9 items name one document each; type 8 items name a document per answer ("answer$document#...").
-        Insert("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 9, @p0, @p1)", 901, "11")
-        Insert("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 9, @p0, @p1)", 902, "12")
-        Insert("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 8, @p0, @p1)", 903, "1$21#0$22")
-        Insert("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 8, @p0, @p1)", 904, "1$23#0$24")
+        Run("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 9, @p0, @p1)", 901, "11")
+        Run("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 9, @p0, @p1)", 902, "12")
+        Run("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 8, @p0, @p1)", 903, "1$21#0$22")
+        Run("INSERT INTO BPMST_SiteVisitCheckList (CheckListID, MainType, Type, SortID, DocumentId) VALUES (@p0, 1, 8, @p0, @p1)", 904, "1$23#0$24")
         Dim lobjDetails As New BP_SiteVisitDetails
         lobjDetails.SaveSitevistCheckList(601, 901, 1)
         lobjDetails.SaveSitevistCheckList(601, 902, 0)
@@ -138,7 +120,7 @@ Public Class SiteVisitTests
 
         ' The checked item's document must be attached before the checklist passes.
         Assert.False(lobjDetails.CheckConditionalsDocument(601, "1"))
-        Insert("INSERT INTO NT_Document_CheckList (DocumentId, ProposalId, AttachedFlag) VALUES (@p0, @p1, 0)", 11, 601)
+        Run("INSERT INTO NT_Document_CheckList (DocumentId, ProposalId, AttachedFlag) VALUES (@p0, @p1, 0)", 11, 601)
         Assert.False(lobjDetails.CheckConditionalsDocument(601, "1"))
         lobjDetails.UpdateNTDocumentChecklistAttachFlag(601, 11, 1)
         Assert.True(lobjDetails.CheckConditionalsDocument(601, "1"))
@@ -246,7 +228,7 @@ Public Class SiteVisitTests
 
     <Fact>
     Public Sub MAFormIsCreatedReadListedUpdatedAndDeleted()
-        Dim liProposal As Integer = InsertKey("INSERT INTO ELLANO_TemplateProposals (BCPNO) VALUES (@BCPNO) RETURNING ProposalID", "@BCPNO", "BCP/1")
+        Dim liProposal As Integer = Run("INSERT INTO ELLANO_TemplateProposals (BCPNO) VALUES (@p0) RETURNING ProposalID", "BCP/1")
         Dim lobjForm As New BPTMC_MAForm With {.ProposalID = liProposal, .Sector = 4, .ReservationNo = "12", .InspectionDate = #5/6/2024#,
             .AreaOfLand = 450.75, .NoOfFloor = 3, .Village = "Ward C", .Verified = 1}
         Dim llId As Long = lobjForm.Create()

@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -10,23 +8,9 @@ Imports Xunit
 Public Class TdrTests
 
     Public Sub New()
-        For Each lsTable As String In {"TDR_TransactionSummary", "TDR_Advertisement", "BP_TDROwnerDetails", "BP_TDRSurveyReport",
-                                       "B_FirmDetails", "BP_SanctionDetails", "ELLANO_TemplateProposals"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("TDR_TransactionSummary", "TDR_Advertisement", "BP_TDROwnerDetails", "BP_TDRSurveyReport",
+              "B_FirmDetails", "BP_SanctionDetails", "ELLANO_TemplateProposals")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... and returns its first value.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As Object
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            Dim lenType As DbType = If(TypeOf pobjValues(liIndex) Is String, DbType.String, If(TypeOf pobjValues(liIndex) Is Date, DbType.DateTime, DbType.Int32))
-            lobjParams.Add(lsName, New DBParameter(lsName, lenType, pobjValues(liIndex)))
-        Next
-        Dim lobjTable As DataTable = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams).Tables(0)
-        Return If(lobjTable.Rows.Count > 0, lobjTable.Rows(0)(0), Nothing)
-    End Function
 
     ''' <summary>A proposal (made outside this library) whose sanction issued DRC psDRCNo of type Reservation.</summary>
     Private Shared Function AddSanctionedProposal(ByVal psFileNo As String, ByVal psDRCNo As String, ByVal pdtIssued As Date) As Integer

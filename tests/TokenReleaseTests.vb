@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,20 +8,8 @@ Imports Xunit
 Public Class TokenReleaseTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_TokenAssignment", "B_AutoDCRRelease", "B_AutoDCRMapping", "ELLANO_TemplateProposals",
-                                       "BP_Proposal_Status", "B_ProjectDetails", "Organisation"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
-    End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ... (text or whole number).</summary>
-    Private Shared Sub Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object)
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        clsDataAccessFunctions.UpdateData(psSQL, "TCDataSource", lobjParams)
+        Empty("B_TokenAssignment", "B_AutoDCRRelease", "B_AutoDCRMapping", "ELLANO_TemplateProposals",
+              "BP_Proposal_Status", "B_ProjectDetails", "Organisation")
     End Sub
 
     ''' <summary>A proposal (run key "K/id", folder "F id") with its status row for automatic scrutiny.</summary>

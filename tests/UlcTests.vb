@@ -9,11 +9,9 @@ Imports Xunit
 Public Class UlcTests
 
     Public Sub New()
-        For Each lsTable As String In {"NT_ULC", "NT_ULCOrder", "NT_US19Detail", "NT_US84Details", "NT_ULCUnderSection84", "NT_ULCUS84Details",
-                                       "NT_ULCUnderSection20a1", "NT_ULCUS20a1TableScheme", "NT_US20TableScheme_Master", "NT_ULCNOC",
-                                       "NT_IndenmitAff", "NT_ULDDATA", "NT_ExtractDetails"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("NT_ULC", "NT_ULCOrder", "NT_US19Detail", "NT_US84Details", "NT_ULCUnderSection84", "NT_ULCUS84Details",
+              "NT_ULCUnderSection20a1", "NT_ULCUS20a1TableScheme", "NT_US20TableScheme_Master", "NT_ULCNOC",
+              "NT_IndenmitAff", "NT_ULDDATA", "NT_ExtractDetails")
     End Sub
 
     ''' <summary>A ULC record with one order, saved through NTULCTMC.Create.</summary>
@@ -148,9 +146,7 @@ Public Class UlcTests
     <Fact>
     Public Sub Section20a1SchemeLinesFeedTheAutoDcrTenementList()
         For Each lobjRow As Object() In {New Object() {7, "Tenements", "B"}, New Object() {10, "Tenements to sell", "B"}, New Object() {3, "Land", "S"}}
-            Dim lobjParams As New SortedList From {{"@p0", New DBParameter("@p0", DbType.Int32, lobjRow(0))},
-                {"@p1", New DBParameter("@p1", DbType.String, lobjRow(1))}, {"@p2", New DBParameter("@p2", DbType.String, lobjRow(2))}}
-            clsDataAccessFunctions.UpdateData("INSERT INTO NT_US20TableScheme_Master (ID, Description, Type) VALUES (@p0, @p1, @p2)", "TCDataSource", lobjParams)
+            Run("INSERT INTO NT_US20TableScheme_Master (ID, Description, Type) VALUES (@p0, @p1, @p2)", lobjRow)
         Next
         Dim lobjOrder As New NTULCORDERTMC With {.UnderSection = NTULCORDERTMC.ULCUnderSection.US20a1, .OrderNo = "ULC/20/3", .Remarks = ""}
         NewUlc(601, 81, lobjOrder)

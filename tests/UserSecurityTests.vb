@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -8,17 +7,12 @@ Imports Xunit
 Public Class UserSecurityTests
 
     Public Sub New()
-        For Each lsTable As String In {"B_User_OTP", "Person", "B_FirmDetails", "Person_Security", "Person_RateCard"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("B_User_OTP", "Person", "B_FirmDetails", "Person_Security", "Person_RateCard")
     End Sub
 
     ''' <summary>A Person row (the library has no Save for it), its key read from the RETURNING clause.</summary>
     Private Shared Function AddPerson(ByVal psRegistrationNo As String, ByVal psMobile As String) As Integer
-        Dim lobjParams As New SortedList From {{"@Reg", New DBParameter("@Reg", DbType.String, psRegistrationNo)},
-                                               {"@Mobile", New DBParameter("@Mobile", DbType.String, psMobile)}}
-        Return clsDataAccessFunctions.GetData("INSERT INTO Person (Name, RegistrationNo, Mobile) VALUES ('Architect', @Reg, @Mobile) RETURNING PersonId",
-                                              "", Nothing, "TCDataSource", lobjParams).Tables(0).Rows(0)(0)
+        Return Run("INSERT INTO Person (Name, RegistrationNo, Mobile) VALUES ('Architect', @p0, @p1) RETURNING PersonId", psRegistrationNo, psMobile)
     End Function
 
     Private Shared Function SaveOtp(ByVal piUserId As Integer, ByVal psUniqueNo As String, ByVal psIMEI As String, ByVal penDevice As B_User_OTP.enDeviceType,

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,22 +8,10 @@ Imports Xunit
 Public Class UtilityNocTests
 
     Public Sub New()
-        For Each lsTable As String In {"NT_FireNOC", "NT_FireNOCDetails", "NT_JointChiefNOC", "NT_FireBuildingDetails", "NT_WaterNOC",
-                                       "NT_DrainageNOC", "NT_WaterPortabilityReport", "NT_WaterYieldReport", "NT_OwnerPAHAffdvtWater",
-                                       "NT_StructuralStability", "NT_SEAppointLetter", "NT_ArchOrLERegistration"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("NT_FireNOC", "NT_FireNOCDetails", "NT_JointChiefNOC", "NT_FireBuildingDetails", "NT_WaterNOC",
+              "NT_DrainageNOC", "NT_WaterPortabilityReport", "NT_WaterYieldReport", "NT_OwnerPAHAffdvtWater",
+              "NT_StructuralStability", "NT_SEAppointLetter", "NT_ArchOrLERegistration")
     End Sub
-
-    ''' <summary>Saves a new record (insert: a key comes back), loads it, changes the loaded copy and saves it
-    ''' (update: UpdateData's True comes back), then loads it again.</summary>
-    Private Shared Function RoundTrip(Of T)(ByVal pobjNew As T, ByVal pfnLoad As Func(Of T), ByVal pfnChange As Action(Of T)) As T
-        Assert.True(CLng(CObj(pobjNew).Save()) > 0)
-        Dim lobjLoaded As T = pfnLoad()
-        pfnChange(lobjLoaded)
-        Assert.IsType(Of Boolean)(CObj(lobjLoaded).Save())
-        Return pfnLoad()
-    End Function
 
     <Fact>
     Public Sub FireNOCIsSavedLoadedUpdatedAndListed()

@@ -1,4 +1,3 @@
-Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -9,24 +8,11 @@ Imports Xunit
 Public Class WorkflowTests
 
     Public Sub New()
-        For Each lsTable As String In {"BP_WorkFlow_Template", "BP_Flow_TemplateDetails", "Mst_ScrutinyFlowTemplate", "Mst_ScrutinyFlowMapping",
-                                       "Post_Condition_Mapping", "BP_Misc", "Department", "Record$Location", "Designation", "Mst_Post", "Person",
-                                       "ELLANO_TemplateProposals", "BP_ProposalMessages", "BP_Proposal_AnnexureA1", "Message", "Message_Flow",
-                                       "Message_Flow_Target", "Message$Document", "Record_Flow", "Record_Flow_Target"}
-            clsDataAccessFunctions.DeleteData("DELETE FROM " & lsTable, "TCDataSource")
-        Next
+        Empty("BP_WorkFlow_Template", "BP_Flow_TemplateDetails", "Mst_ScrutinyFlowTemplate", "Mst_ScrutinyFlowMapping",
+              "Post_Condition_Mapping", "BP_Misc", "Department", "Record$Location", "Designation", "Mst_Post", "Person",
+              "ELLANO_TemplateProposals", "BP_ProposalMessages", "BP_Proposal_AnnexureA1", "Message", "Message_Flow",
+              "Message_Flow_Target", "Message$Document", "Record_Flow", "Record_Flow_Target")
     End Sub
-
-    ''' <summary>Runs a statement whose values are the parameters @p0, @p1, ...; returns its first row.</summary>
-    Private Shared Function Run(ByVal psSQL As String, ParamArray ByVal pobjValues() As Object) As DataRow
-        Dim lobjParams As New SortedList
-        For liIndex As Integer = 0 To pobjValues.Length - 1
-            Dim lsName As String = "@p" & liIndex
-            lobjParams.Add(lsName, New DBParameter(lsName, If(TypeOf pobjValues(liIndex) Is String, DbType.String, DbType.Int32), pobjValues(liIndex)))
-        Next
-        Dim lobjData As DataSet = clsDataAccessFunctions.GetData(psSQL, "", Nothing, "TCDataSource", lobjParams)
-        Return If(lobjData.Tables.Count > 0 AndAlso lobjData.Tables(0).Rows.Count > 0, lobjData.Tables(0).Rows(0), Nothing)
-    End Function
 
     ''' <summary>An active template of department 1, zone 10, ward 20, area 30 for the plot area range given.</summary>
     Private Shared Function NewTemplate(ByVal pdFrom As Integer, ByVal pdTo As Integer, ByVal piFlowType As Integer,
@@ -62,7 +48,7 @@ Public Class WorkflowTests
         Run("INSERT INTO BP_Proposal_AnnexureA1 (ProposalID) VALUES (@p0)", piProposalID)
         Dim liFlowID As Integer = Run("INSERT INTO Message_Flow (MsgID, FlowOrder, FlowSequenceNo, InwardNo, InwardDate, OutwardDate, FlowStatus, Remarks," &
             " MsgFlowSrcClsId, MsgFlowSrcId, MsgFlowSrcPostId, PrevFlowId, TargetDesignationID) VALUES (@p0, 1, 1, 'IN-1', '2024-03-01', '1900-01-01', 1, ''," &
-            " 5, 1, 100, 0, 7) RETURNING FlowID", liMsgID)(0)
+            " 5, 1, 100, 0, 7) RETURNING FlowID", liMsgID)
         Run("INSERT INTO Message_Flow_Target (FlowID, MsgID, TargetClsId, TargetSubClsId, TargetId, TargetPostId, TargetType, SentDate, ResponderActive)" &
             " VALUES (@p0, @p1, 5, 2, @p2, @p3, 1, '2024-03-01', '1')", liFlowID, liMsgID, piTargetID, piTargetPostID)
     End Sub
@@ -184,8 +170,8 @@ Public Class WorkflowTests
 
     <Fact>
     Public Sub ScrutinyFlowGivesTheCurrentAndNextStageOfAnOffice()
-        Dim liStage1 As Integer = Run("INSERT INTO BP_Misc (Type, Code) VALUES (50, '1') RETURNING ID")(0)
-        Dim liStage2 As Integer = Run("INSERT INTO BP_Misc (Type, Code) VALUES (50, '2') RETURNING ID")(0)
+        Dim liStage1 As Integer = Run("INSERT INTO BP_Misc (Type, Code) VALUES (50, '1') RETURNING ID")
+        Dim liStage2 As Integer = Run("INSERT INTO BP_Misc (Type, Code) VALUES (50, '2') RETURNING ID")
         AddPerson(11, "Asha$Rao", 7, 111)
         AddPerson(12, "Ravi$Kumar", 8, 112)
         Dim liStatus As Integer = BP_Proposal_Status.enDrawingState.Scrutiny_Done
@@ -226,7 +212,7 @@ Public Class WorkflowTests
         For Each liMsgID As Integer In {501, 502}
             Run("UPDATE Message SET MsgClsId = 6, MsgSubClsId = 1 WHERE MsgID = @p0", liMsgID)
             Run("INSERT INTO Message$Document (DocId) VALUES (@p0)", liMsgID)
-            Dim liFlowID As Integer = Run("INSERT INTO Record_Flow (RecId, FlowType, FlowStatus) VALUES (@p0, 2, 1) RETURNING FlowId", liMsgID)(0)
+            Dim liFlowID As Integer = Run("INSERT INTO Record_Flow (RecId, FlowType, FlowStatus) VALUES (@p0, 2, 1) RETURNING FlowId", liMsgID)
             Run("INSERT INTO Record_Flow_Target (FlowId, TargetId, TargetPostID, ResponderActive) VALUES (@p0, 11, @p1, @p2)",
                 liFlowID, If(liMsgID = 501, 111, 112), If(liMsgID = 501, "1", "4"))
         Next
