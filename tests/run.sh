@@ -1,10 +1,11 @@
 #!/usr/bin/env bash
-# Builds everything, loads the database stand-in (src/Database/load.sh) and runs the xunit tests under Mono.
+# Builds everything (library, stand-ins, tests, example), loads the database stand-in (src/Database/load.sh) and runs the xunit tests under Mono.
 # -noload skips the database load; other arguments go to xunit.console (e.g. -class NAME).
 set -euo pipefail
 root=$(cd "$(dirname "$0")/.." && pwd)
 load=1; [ "${1:-}" = -noload ] && { load=0; shift; }
 dotnet build "$root/tests/RALNETECBPAMS.Tests.vbproj" -nologo -v q
+dotnet build "$root/example/Example.vbproj" -nologo -v q
 [ $load = 1 ] && bash "$root/src/Database/load.sh"
 export MONO_IOMAP=all
 unset DISPLAY
