@@ -636,10 +636,9 @@ Public Class NT_Objections
             mlDocumentID = CLng(clsDataAccessFunctions.GetValue(strSql.ToString))
 
             dsDataSet = objNTDocumentMaster.GetDocumentCheckList(miCaseType, NT_DocumentMaster.DocumentType.All, lProposalId, False, 0, NT_DocumentMaster.DocumentGroup.All, mlDocumentID, "  NTDM.DocumentID, DocumentGroupID, SortID ", Windows.Forms.SortOrder.Ascending)
-            ' Only the first checklist row is used, and only its VerifiedFlag. The checklist
-            ' query must return at least one row for this document, or indexing Rows(0)
-            ' throws.
-            iIsVerified = CInt(dsDataSet.Tables(0).Rows(0).Item("VerifiedFlag"))
+            ' Only the first checklist row is used, and only its VerifiedFlag. A document the
+            ' proposal's checklist does not hold counts as not verified.
+            If dsDataSet.Tables(0).Rows.Count > 0 Then iIsVerified = CInt(dsDataSet.Tables(0).Rows(0).Item("VerifiedFlag"))
             ' The objection row is stored only for a document whose VerifiedFlag is 1. Any
             ' other value leaves without storing anything and without clearing the flags at
             ' the end of this method.

@@ -297,6 +297,17 @@ Public Class DocumentTests
     End Sub
 
     <Fact>
+    Public Sub GeneralFormChecklistShowsOnlyTheProposalsOwnForm()
+        Dim liOrder As Integer = AddDocument("Government order", DocumentMaster.enDocumentType.MandatoryDocuments, 3)
+        Call New NT_DocumentMaster().SaveDocmentCheckList(31, liOrder, 1, 0, 0, NewCase, plDepartmentID:=3)
+        Call New NT_DocumentMaster().SaveDocmentCheckList(32, liOrder, 1, 0, 0, NewCase, plDepartmentID:=3)
+        Call New B_Document_GeneralForm With {.ProposalId = 31, .OrderNo = "GO-17A", .OrderDate = #7/1/2024#, .Type = "1", .DocumentId = liOrder}.Save()
+
+        Dim lobjList As DataTable = New B_Document_GeneralForm().GetDocumentCheckList(32, B_Document_GeneralForm.CaseType.NewCase).Tables(0)
+        Assert.Equal("", lobjList.Rows.Cast(Of DataRow)().Single()("OrderNo"))
+    End Sub
+
+    <Fact>
     Public Sub AffidavitsAreSavedCheckedAndListedAsPending()
         ' Proposal 1 is the approved parent (type 1); 2 is the type 3 / 2 proposal under it, 3 a retention case with none.
         Run("INSERT INTO Message (MsgID, MsgTypID, MsgSubTypID) VALUES (11, 1, 0), (12, 3, 2), (13, 3, 0)")

@@ -11,7 +11,7 @@ Public Class ObjectionTests
     Public Sub New()
         Empty("NT_ObjectionMaster", "NT_ObjectionHead", "NT_ObjectionDetails", "NT_Document_Master",
               "NT_Document_Process", "NT_Document_CheckList", "ELLANO_TemplateProposals", "ELLANO_PlotCheckList",
-              "NT_FireNOC", "NT_ExtractHead", "NT_ExtractDetails", "NT_ExtrctOwnerDetails", "NT_AllotmentLetterSociety",
+              "NT_FireNOC", "NT_WaterPortabilityReport", "NT_ExtractHead", "NT_ExtractDetails", "NT_ExtrctOwnerDetails", "NT_AllotmentLetterSociety",
               "BP_SiteVisitCheckList", "BPTMC_PlotDetails", "PELNETIX_OBJECTIONCHECKLIST", "CN_PermitIssue",
               "Organisation", "Record$Location")
     End Sub
@@ -187,6 +187,21 @@ Public Class ObjectionTests
         Assert.Empty(Raise(404))
         Assert.Equal({39}, Raise(405))
         Assert.Empty(Raise(406))
+    End Sub
+
+    <Fact>
+    Public Sub ObjectionOnADocumentOutsideTheChecklistDoesNotStopTheRun()
+        AddObjectionMasters()
+        AddDocuments(55)
+        Run("INSERT INTO NT_ObjectionMaster (ObjectionID, ObjectionDesciption, DocumentID, DocumentName) VALUES (54, 'Water report date is not valid', 55, '')")
+        ' No allotment letter (document 16) in the checklist, so objection 39 finds no checklist row.
+        AddProposal(407, #1/20/2024#)
+        Attach(407, 24)
+        Attach(407, 55)
+        Call New NTFireNOC With {.ProposalID = 407, .FireNOCDate = #10/1/2024#}.Save()
+        Call New NTWaterPortabilityReport With {.ProposalID = 407, .ReportDate = #10/1/2024#}.Save()
+
+        Assert.Equal({43, 54}, Raise(407))
     End Sub
 
     <Fact>
