@@ -1151,6 +1151,7 @@ Public Class B_SanctionBuildings
         ElseIf menBuldingValue = enBuldingValue.BuildingHeight Then
             lsSql = lsSql & menCalcType.ToString & "(BD.BuildingHeight) as BuildingHeight From B_SanctionBuildings BD "
             lsSql = lsSql & " Inner Join B_SanctionPlots PD On PD.PlotID=BD.PlotID "
+            lsSql = lsSql & " Inner Join B_SanctionBuildingUse BU On BU.BuildingId=BD.BuildingId "
             lsSql = lsSql & " Where PD.ProposalID=" & plProposalID
             lsSql = lsSql & " And BU.BuildingUse=" & penBuildingUse.GetHashCode
             If psIscheckBy <> clsEnums.enPlotDetails.None Then
@@ -1325,6 +1326,7 @@ Public Class B_SanctionBuildings
         ElseIf menBuldingValue = enBuldingValue.BuildingHeight Then
             lsSql = lsSql & menCalcType.ToString & "(BD.BuildingHeight) as BuildingHeight From B_SanctionBuildings BD "
             lsSql = lsSql & " Inner Join B_SanctionPlots PD On PD.PlotID=BD.PlotID "
+            lsSql = lsSql & " Inner Join B_SanctionBuildingUse BU On BU.BuildingId=BD.BuildingId "
             lsSql = lsSql & " Where PD.ProposalID=" & plProposalID
             lsSql = lsSql & " And BU.BuildingSubUse In (" & penBuildingSubUse & ")"
             If psIscheckBy <> clsEnums.enPlotDetails.None Then

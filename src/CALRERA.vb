@@ -152,6 +152,7 @@ Public Class CALRERABuildingHead
         Dim loDetails As CALRERABuildingDetails
         For Each loDetails In Me.mAlBuildingDetails
             loDetails.BuildingHeadID = Me.BuildingHeadID
+            loDetails.BuildingID = 0
             loDetails.Save()
         Next loDetails
 

@@ -391,7 +391,7 @@ Public Class LORRETORPlintCertificate
             & " CertificateType =  " & CertificateType
 
             sSQL = lsSQL
-            sSQL = sSQL & " WHERE ProposalID  = " & mlProposalID
+            sSQL = sSQL & " WHERE PlinthCertificateID  = " & mlPlinthCertificateID
 
             UpdateData(sSQL, "TCDataSource")
 

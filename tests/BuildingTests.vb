@@ -182,6 +182,18 @@ Public Class BuildingTests
     End Sub
 
     <Fact>
+    Public Sub LoadedBuildingHeadIsSavedAgainWithAllItsLines()
+        Dim lobjHead As New CALRERABuildingHead With {.ProposalID = 709}
+        lobjHead.objBuildingDetails.Add(New CALRERABuildingDetails With {.BuildingName = "Wing 1"})
+        lobjHead.objBuildingDetails.Add(New CALRERABuildingDetails With {.BuildingName = "Wing 2"})
+        lobjHead.Save()
+        Dim lobjRead As New CALRERABuildingHead
+        lobjRead.GetBuildingHead(709)
+        lobjRead.Save()
+        Assert.Equal(2, lobjRead.GetAllBuildingHead(709).Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub PowerRequirementIsSavedReadUpdatedAndDeleted()
         Dim lobjPower As New B_PowerReqBuilding With {.ProposalID = 707, .LightLoad = 12, .PowerLoad = 30, .TotalpowerReq = 42, .BuiltUpArea = 900, .CarpetArea = 750}
         Dim llId As Long = lobjPower.SavePowerReqBuilding()

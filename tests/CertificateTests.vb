@@ -179,6 +179,19 @@ Public Class CertificateTests
     End Sub
 
     <Fact>
+    Public Sub UpdatingAPlinthCertificateLeavesTheProposalsOccupancyCertificate()
+        Dim liProposal As Integer = AddProposal("T/36")
+        For Each lenType As LORRETORPlintCertificate.CertificateTypeEnum In {LORRETORPlintCertificate.CertificateTypeEnum.Plinth, LORRETORPlintCertificate.CertificateTypeEnum.Occupancy}
+            Call New LORRETORPlintCertificate With {.ProposalID = liProposal, .PCCNo = lenType.ToString, .CertificateType = lenType}.CreatePlinthDetails()
+        Next
+        Dim lobjRead As New LORRETORPlintCertificate
+        lobjRead.GetPlotDetailsRecord(liProposal)
+        lobjRead.PCCNo = "PCC/6" : lobjRead.UpdatePllinthDetails()
+        lobjRead.GetPlotDetailsRecord(liProposal, LORRETORPlintCertificate.CertificateTypeEnum.Occupancy)
+        Assert.Equal("Occupancy", lobjRead.PCCNo)
+    End Sub
+
+    <Fact>
     Public Sub SanctionAreaListFiltersOnApprovalDateOnlyWhenADateIsGivenAndKeepsTheWholeLastDay()
         For Each ldtApproved As Date In {#1/5/2024#, #1/31/2024 10:00:00 PM#, #2/1/2024#}
             Dim liMsg As Integer = CInt(Run("INSERT INTO Message (Subject, BillStatus) VALUES ('inward', 1) RETURNING MsgID"))

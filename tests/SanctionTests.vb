@@ -345,6 +345,14 @@ Public Class SanctionTests
     End Sub
 
     <Fact>
+    Public Sub BuildingHeightByUseOrSubUseTakesOnlyBuildingsOfThatUse()
+        AddProposal501()
+        Dim lobjBuilding As New B_SanctionBuildings
+        Assert.Equal(12.0, CDbl(lobjBuilding.GetBuildingvalueByUseLORRETOR(501, B_SanctionBuildings.enBuldingValue.BuildingHeight, B_SanctionBuildings.enCalcType.Max, clsEnums.enBuildingUseLORRETOR.Residential)))
+        Assert.Equal(12.0, CDbl(lobjBuilding.GetBuildingvalueBySubUseLORRETOR(501, B_SanctionBuildings.enBuldingValue.BuildingHeight, B_SanctionBuildings.enCalcType.Max, "12")))
+    End Sub
+
+    <Fact>
     Public Sub SanctionDataAvailabilityFollowsPlotBuildingsAndFloors()
         Dim lobjPlot As New B_SanctionPlots
         Assert.Equal(B_SanctionPlots.enCheckSanctionData.None, lobjPlot.CheckSanctionDataAvailability(701, Final))
