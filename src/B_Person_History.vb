@@ -195,7 +195,7 @@ Public Class B_Person_History
                 ' HistoryDate". Quotes, semicolons and parentheses are rejected.
                 If Not Regex.IsMatch(psSortBy, "^[\w\.\[\]\s,]+$") Then Throw New ArgumentException("Invalid sort expression.", "psSortBy")
                 mySql.Append(" Order By ").Append(psSortBy)
-                If pbSortAscending = True Then
+                If pbSortAscending = False Then
                     mySql.Append(" DESC ")
                 End If
             Else

@@ -104,7 +104,7 @@ Public Class LocationEnumMapping
             lsSQL = lsSQL & ",FlagValue=" & miFlagValue
             lsSQL = lsSQL & " WHERE ID=" & mlId & vbCrLf
 
-            mlId = clsDataAccessFunctions.AddData(lsSQL, "LocationEnumMapping", "TCDataSource", Nothing)
+            clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource")
             Return True
         Catch ex As Exception
             Return False

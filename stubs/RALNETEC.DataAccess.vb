@@ -166,11 +166,12 @@ Namespace RALNETEC.DataAccess
                 End Function)
         End Function
 
-        ''' <summary>Runs an INSERT and returns the key (first column) of the row it inserted.</summary>
+        ''' <summary>Runs an INSERT and returns the key (first column) of the row it inserted. Only a ';' outside
+        ''' quoted literals separates statements.</summary>
         Public Shared Function AddData(ByVal psSQL As String, Optional ByVal psTableName As String = "", _
                                        Optional ByVal psDataSource As String = "", Optional ByVal pobjUnused As Object = Nothing) As Long
             Dim lsSQL As String = psSQL.Trim().TrimEnd(";"c)
-            If Not lsSQL.StartsWith("INSERT", StringComparison.OrdinalIgnoreCase) OrElse lsSQL.IndexOf(";"c) >= 0 Then
+            If Not lsSQL.StartsWith("INSERT", StringComparison.OrdinalIgnoreCase) OrElse TSqlRewrite.mobjLiteral.Replace(lsSQL, "''").IndexOf(";"c) >= 0 Then
                 Run(lsSQL, psDataSource, Nothing, Function(lobjCommand) lobjCommand.ExecuteNonQuery())
                 Return 0
             End If

@@ -41,10 +41,13 @@ Namespace RALNETEC.DataAccess
             {"108", "HH24:MI:SS"}, {"110", "MM-DD-YYYY"}, {"111", "YYYY/MM/DD"}, {"112", "YYYYMMDD"},
             {"120", "YYYY-MM-DD HH24:MI:SS"}, {"121", "YYYY-MM-DD HH24:MI:SS.MS"}}
 
+        ''' <summary>A quoted literal, N'..' or '..' (group 1 without its N).</summary>
+        Friend ReadOnly mobjLiteral As New Regex("(?:(?<![A-Za-z0-9_])[Nn])?('(?:[^']|'')*')")
+
         Public Function Rewrite(ByVal psSQL As String) As String
             Dim lobjLiterals As New List(Of String)
             ' Every literal is set aside as \x01n\x01, N'..' as the plain '..' (a literal 'N' keeps its N).
-            Dim lsSQL As String = Regex.Replace(psSQL, "(?:(?<![A-Za-z0-9_])[Nn])?('(?:[^']|'')*')", Function(m)
+            Dim lsSQL As String = mobjLiteral.Replace(psSQL, Function(m)
                                                               lobjLiterals.Add(m.Groups(1).Value)
                                                               Return ChrW(1) & (lobjLiterals.Count - 1) & ChrW(1)
                                                           End Function)

@@ -4,7 +4,7 @@ Imports RALNETEC.DataAccess
 Public Class HelpersTests
 
     Public Sub New()
-        Empty("Record$Location")
+        Empty("Record$Location", "BP_CallingHistory")
     End Sub
 
     Private Function AddLocation() As Long
@@ -31,6 +31,14 @@ Public Class HelpersTests
         Assert.Equal(4, CInt(ldtRow.Rows(0)("LocationFlag")))
         Dim ldtItems As DataTable = lobjCommon.ExecuteStoreProcedure("FN_Split", "'3,5'")
         Assert.Equal({"3", "5"}, ldtItems.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub CommonSqlFunctionsMakesCallingHistory()
+        Assert.True(New CommonSqlFunctions().Make_BP_CallingHistory(12, 3, 4, 5, 6, 7, 1, #1/10/2024#))
+        Dim lobjRow As DataRow = Row("SELECT * FROM BP_CallingHistory WHERE ProposalID = @p0", 12)
+        Assert.Equal(6, CInt(lobjRow("DesignationID")))
+        Assert.Equal(#1/10/2024#, CDate(lobjRow("CallingDate")))
     End Sub
 
     <Fact>

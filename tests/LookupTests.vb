@@ -231,6 +231,28 @@ Public Class LookupTests
     End Sub
 
     <Fact>
+    Public Sub LocationEnumMappingKeepsItsRowAcrossUpdates()
+        Dim lobjMap As New LocationEnumMapping With {.OrgID = 3, .LocationID = 6, .FlagType = 1, .FlagValue = 40}
+        lobjMap.Save()
+        Dim llId As Long = lobjMap.ID
+        lobjMap.FlagValue = 45
+        lobjMap.Update()
+        lobjMap.FlagValue = 46
+        lobjMap.Update()
+        Dim lobjRead As New LocationEnumMapping
+        lobjRead.GetMyDetail(llId)
+        Assert.Equal(46, lobjRead.FlagValue)
+    End Sub
+
+    <Fact>
+    Public Sub MiscEntryWithSemicolonInTextGetsItsId()
+        Dim lobjMisc As BP_Misc = AddMisc(BP_Misc.enUseType.LandUse, 0, "M", "Mixed; use")
+        Dim lobjRead As New BP_Misc
+        lobjRead.GetMyDetail(lobjMisc.ID)
+        Assert.Equal("Mixed; use", lobjRead.Description)
+    End Sub
+
+    <Fact>
     Public Sub LocationMappingIsSavedListedJoinedAndDeleted()
         Dim lobjMisc As BP_Misc = AddMisc(BP_Misc.enUseType.LocationType, 0, "W", "Ward")
         Dim lobjEnumMap As New LocationEnumMapping With {.OrgID = 3, .LocationID = 8, .FlagType = 6, .FlagValue = lobjMisc.ID}

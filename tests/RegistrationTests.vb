@@ -211,7 +211,7 @@ Public Class RegistrationTests
         Assert.Equal("CA/2020/17", lobjRead.RegistrationNo)
         Dim lobjList As DataTable = lobjRead.GetPersonHistory(70, , , "1", "3").Tables(0)
         Assert.Equal(2, lobjList.Rows.Count)
-        Assert.Equal(3, lobjList.Rows(0)("Version"))
+        Assert.Equal(2, lobjList.Rows(0)("Version"))
 
         lobjRead.VerifiedBy = "checker"
         lobjRead.Flag = 2
@@ -225,5 +225,14 @@ Public Class RegistrationTests
         Dim lobjFiles As DataTable = lobjRead.GetPersonAttachmentHistory(70)
         Assert.Equal(1, lobjFiles.Rows.Count)
         Assert.Equal("licence.pdf", lobjFiles.Rows(0)("AttachedFileName"))
+    End Sub
+
+    <Fact>
+    Public Sub PersonHistorySortsAscendingByDefault()
+        Dim lobjHistory As New B_Person_History With {.PersonId = 71, .DesignID = 3, .HistoryDate = #1/10/2024#, .RegistrationNo = "CA/2021/5", .Flag = 1}
+        lobjHistory.Save()
+        lobjHistory.Save()
+        Dim lobjList As DataTable = lobjHistory.GetPersonHistory(71, psSortBy:="Version").Tables(0)
+        Assert.Equal({2, 3}, lobjList.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("Version"))).ToArray())
     End Sub
 End Class
