@@ -35,7 +35,7 @@ Public Class BP_ProposalAction
     Private mlDetailID As Long = 0
     Private mlIterations As Int32 = 0
     Private msFileNo As String
-    Private miGenerateFlag As String
+    Private miGenerateFlag As Int32
     Private mdtValidTillDate As Date = #1/1/1900#
 
     Public Property ProposalActionID() As Long
@@ -144,8 +144,7 @@ Public Class BP_ProposalAction
         End Set
     End Property
     ''' <summary>
-    ''' The value is held as a string and written into SQL as is. The getter converts it back with
-    ''' CInt.
+    ''' The value is held as a whole number, 0 until set, and written into SQL as is.
     ''' </summary>
     Public Property GenerateFlag() As Int32
         Get

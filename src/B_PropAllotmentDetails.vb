@@ -186,10 +186,13 @@ Public Class B_PropAllotmentDetails
             TotalHrs = total.Hours
             Dim liHoliday As Integer
 
-            lsSQL = "Select DBO.getHoliday(GetDate(), GetDate()) as Holidays "
-            ldsHoliday = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", Nothing)
+            Dim loParams As New SortedList
+            loParams.Add("@InwardDate", New DBParameter("@InwardDate", DbType.DateTime, InwardDate))
+            loParams.Add("@OutwardDate", New DBParameter("@OutwardDate", DbType.DateTime, OutwardDate))
+            lsSQL = "Select DBO.getHoliday(@InwardDate, @OutwardDate) as Holidays "
+            ldsHoliday = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", loParams)
             If ldsHoliday.Tables(0).Rows.Count > 0 Then
-                liHoliday = clsDataAccessFunctions.GetData(lsSQL.ToString(), "", Nothing, "DataSource", Nothing).Tables(0).Rows(0)("Holidays")
+                liHoliday = clsDataAccessFunctions.GetData(lsSQL.ToString(), "", Nothing, "DataSource", loParams).Tables(0).Rows(0)("Holidays")
             Else
                 liHoliday = 0
             End If

@@ -182,6 +182,7 @@ Partial Public Class B_ProposalChallans
                 clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.Client", "B_ProposalChallans", "updateChallanWithNoTransaction- RS application Status", ex.Message)
 
             End Try
+            updateChallanWithNoTransaction = lsResponse
 
 
         Catch ex As Exception

@@ -196,19 +196,22 @@ Public Class AllocationTests
     End Sub
 
     <Fact>
-    Public Sub ElapsedTimeIsDaysHoursMinutesLessTodaysHolidays()
-        Dim lobjStay As B_PropAllotmentDetails = NewStay(1, #3/1/2024 9:00:00 AM#)
-        lobjStay.OutwardDate = #3/4/2024 11:30:00 AM#
+    Public Sub ElapsedTimeIsDaysHoursMinutesLessTheStaysHolidays()
+        Dim lobjStay As B_PropAllotmentDetails = NewStay(1, #3/14/2024 10:00:00 AM#)
+        lobjStay.OutwardDate = #3/18/2024 12:45:00 PM#
         lobjStay.Update()
-        Assert.Equal({3, 2, 30}, {lobjStay.TotalDays, lobjStay.TotalHrs, lobjStay.TotalMinutes})
+        Assert.Equal({4, 2, 45}, {lobjStay.TotalDays, lobjStay.TotalHrs, lobjStay.TotalMinutes})
 
-        ' Update counts the holidays of today (getHoliday(GetDate(), GetDate())).
-        Run("INSERT INTO Mst_Holiday (HolidayDate, HolidayName) VALUES (CURRENT_DATE, @p0) RETURNING ID", "Test holiday")
+        ' Update counts the holidays from InwardDate to OutwardDate: 15 and 16 March, not today's.
+        For Each ldtHoliday As Date In {#3/15/2024#, #3/16/2024#, Today}
+            Run("INSERT INTO Mst_Holiday (HolidayDate, HolidayName) VALUES (@p0, 'Holiday') RETURNING ID", ldtHoliday)
+        Next
         lobjStay.Update()
-        Assert.Equal({2, 2, 30}, {lobjStay.TotalDays, lobjStay.TotalHrs, lobjStay.TotalMinutes})
+        Assert.Equal({2, 2, 45}, {lobjStay.TotalDays, lobjStay.TotalHrs, lobjStay.TotalMinutes})
 
         ' Fewer days than holidays: the day count stops at zero.
-        lobjStay.OutwardDate = #3/1/2024 2:15:00 PM#
+        lobjStay.InwardDate = #3/15/2024 9:00:00 AM#
+        lobjStay.OutwardDate = #3/16/2024 2:15:00 PM#
         lobjStay.Update()
         Assert.Equal({0, 5, 15}, {lobjStay.TotalDays, lobjStay.TotalHrs, lobjStay.TotalMinutes})
         Dim lobjRow As DataRow = Row("SELECT TotalDays, TotalHrs, TotalMinutes FROM B_PropAllotmentDetails WHERE Id = @p0", lobjStay.Id)

@@ -246,6 +246,14 @@ Public Class ChallanTests
     End Sub
 
     <Fact>
+    Public Sub UpdateOfPublishedChallanAnswersSuccess()
+        Dim lobjChallan As B_ProposalChallans = NewChallan(20, "CH/11", 2500, clsEnums.enChallanStatus.Publish)
+        lobjChallan.CreateChallan()
+        lobjChallan.PaymentStatus = clsEnums.enPaymentStatus.Paid
+        Assert.Equal("Update Successfully.", lobjChallan.updateChallan())
+    End Sub
+
+    <Fact>
     Public Sub ChallanIsPaidWhenReceiptsOrInstallmentsCoverIt()
         Dim liProposal As Integer = AddProposal("F-16")
         Dim lobjChallan As B_ProposalChallans = NewChallan(liProposal, "CH/7", 1000)

@@ -163,6 +163,17 @@ Public Class ProposalStatusTests
     End Sub
 
     <Fact>
+    Public Sub ProposalActionWithNoGenerateFlagIsSavedWithFlagZero()
+        Dim lobjAction As New BP_ProposalAction With {.ProposalID = 2, .MsgType = 3, .StageType = BP_ProposalAction.ProposalAction.TimeExtension}
+        lobjAction.Create()
+        Assert.True(lobjAction.ProposalActionID > 0)
+        Dim lobjRead As New BP_ProposalAction With {.GenerateFlag = 1}
+        lobjRead.GetDetailByID(2, BP_ProposalAction.ProposalAction.TimeExtension, 3)
+        Assert.Equal(lobjAction.ProposalActionID, lobjRead.ProposalActionID)
+        Assert.Equal(0, lobjRead.GenerateFlag)
+    End Sub
+
+    <Fact>
     Public Sub InwardOutwardEntriesAreVersionedListedAndUpdated()
         Run("INSERT INTO Person (PersonId, Name) VALUES (5, 'Clerk One')")
         Dim lobjEntry As New BP_InwardOutward With {.ProposalId = 301, .NoType = clsEnums.enInwardOutwardType.Inward,
