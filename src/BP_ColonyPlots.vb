@@ -1145,8 +1145,8 @@ Public Class BP_ColonyPlots
     ''' Copies the current plot row into BP_Colony_PlotsHistory and stamps plPersonId, that person's
     ''' name and GETDATE() as the approval. The INSERT has no column list, so this select list must
     ''' match the history table's column order exactly, with the three stamped values between
-    ''' IsApprovedPlot and NarmadaRate. IsUnfreezed, BlockNo and the creation and modified dates are
-    ''' not copied. An unknown plPlotID writes no row. A failure is logged and returns 0.
+    ''' IsApprovedPlot and NarmadaRate. IsUnfreezed is not copied. An unknown plPlotID writes no
+    ''' row. A failure is logged and returns 0.
     ''' </summary>
     Public Function SavePlotHistory(ByVal plPlotID As Long, ByVal plPersonId As Long) As Integer
         Dim llngInserted As Boolean = False
@@ -1161,7 +1161,7 @@ Public Class BP_ColonyPlots
             lstrSQL = " Insert Into BP_Colony_PlotsHistory Select PlotId, ColonyID, PlotName, FloorAreaRatio, FAR, BuiltupArea, Rear, Side1, Side2, GroundCoverage,"
             lstrSQL = lstrSQL & " HeightOfbuildings, AreaOfRoad, GroundArea, AmenityArea, LandUse, MeansofAccess, NetPlotArea, ExistingBuiltUpArea, LandSubUse,PlotType , VerifiedFlag, VerifiedOn, VerifiedByID, ActivePlot, IsTypeDesignPlot, IsAdditionalParkingCheckReq, IsStaircaseChkreq, PlotSantioned,IsPlotCheckByArea, IsIrregularPlot, PlotStatus, IsApprovedPlot, "
             lstrSQL = lstrSQL & plPersonId & "," & GetQuote(lstrApprovedBy) & ",GETDATE(), NarmadaRate,EwsLig,PlotDepth,PlotWidth,GrossPlotArea,FrontageArea,Controlled_Area,Mortgaged,PlotZone,"
-            lstrSQL = lstrSQL & "IsMixedUseAllowed,PlotRoadId,CreatedBy,ModifiedBy,VerifiedByName,Remarks,UniqueNo,LPNO,RSNO,WardNo,NTSNo "
+            lstrSQL = lstrSQL & "IsMixedUseAllowed,PlotRoadId,CreatedBy,ModifiedBy,VerifiedByName,Remarks,UniqueNo,LPNO,RSNO,WardNo,NTSNo,PlotCreationDate,PlotModifedDate,BlockNo "
             lstrSQL = lstrSQL & " From BP_Colony_Plots Where PlotID=" & plPlotID
 
 
@@ -1214,7 +1214,8 @@ Public Class BP_ColonyPlots
                             "LandSubUse,PlotType ," & _
                             "VerifiedFlag, VerifiedOn, VerifiedByID, ActivePlot, IsTypeDesignPlot, IsAdditionalParkingCheckReq, " & _
                             "IsStaircaseChkreq, PlotSantioned,IsPlotCheckByArea, IsIrregularPlot, PlotStatus, IsApprovedPlot, " & _
-                            "0 as IsUnfreezed  From BP_Colony_PlotsHistory Where Id =" & piID
+                            "0 as IsUnfreezed, PlotCreationDate, PlotModifedDate, NarmadaRate, EwsLig, PlotDepth, PlotWidth, GrossPlotArea, FrontageArea, Controlled_Area, " & _
+                            "Mortgaged, PlotZone, IsMixedUseAllowed, PlotRoadId, CreatedBy, ModifiedBy, VerifiedByName, Remarks, UniqueNo, LPNO, RSNO, WardNo, NTSNo, BlockNo  From BP_Colony_PlotsHistory Where Id =" & piID
 
             lds = GetData(strSQL, , Nothing, "TCDataSource")
             If lds.Tables(0).Rows.Count > 0 Then

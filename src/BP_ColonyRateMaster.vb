@@ -236,7 +236,7 @@ Public Class BP_ColonyRateMaster
     ''' <summary>
     ''' Looks for a rate row for the colony, optionally narrowed by land use and challan type. If
     ''' none exists, it inserts one using the ColonyID and Rate properties. Otherwise it updates
-    ''' every rate row of the colony, because the update filters only on ColonyId. The ColonyID
+    ''' only the first matched row, found by its CrId, as Insert does. The ColonyID
     ''' property must be set to the same colony as the ColonyId argument. Errors are logged and not
     ''' rethrown.
     ''' </summary>
@@ -270,7 +270,7 @@ Public Class BP_ColonyRateMaster
                 lsSQL = lsSQL & " )"
             Else
                 lsSQL = " Update BP_ColonyRateMaster Set Rate= " & mdRate & " , LandUse = " & LandUse & " , ChallanType=" & ChallanType
-                lsSQL = lsSQL & " where ColonyId=" & ColonyId
+                lsSQL = lsSQL & " where ColonyId=" & ColonyId & " and CrId=" & Val(ldtstTable.Tables(0).Rows(0).Item("CrId"))
             End If
 
             miColonyRateId = clsDataAccessFunctions.AddData(lsSQL, "BP_ColonyMaster", "TCDataSource", Nothing)

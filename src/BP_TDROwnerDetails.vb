@@ -206,10 +206,10 @@ Public Class BP_TDROwnerDetails
         Try
             Dim lsSQL As String
 
-            lsSQL = " Select * From BP_TDROwnerDetails where "
+            lsSQL = " Select * From BP_TDROwnerDetails where 1=1 "
 
             If plOwnerGroupID <> -1 Then
-                lsSQL = lsSQL & " OwnerGroupID = " & plOwnerGroupID
+                lsSQL = lsSQL & " And OwnerGroupID = " & plOwnerGroupID
             End If
 
             If plProposalID <> -1 Then

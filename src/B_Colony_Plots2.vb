@@ -301,7 +301,7 @@ Public Class B_Colony_Plots2
                 .Append(Me.MarginSide2Front & ",")
                 .Append(Me.MarginProjections).Append(") ")
                 lblnTxn = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
-                Me.Plot2ID = RALNETEC.DataAccess.clsDataAccessFunctions.AddData(lsSql.ToString, "B_Colony_Plots", "TCDataSource", Nothing)
+                Me.Plot2ID = RALNETEC.DataAccess.clsDataAccessFunctions.AddData(lsSql.ToString, "B_Colony_Plots2", "TCDataSource", Nothing)
                 RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(lblnTxn, "TCDataSource")
                 Return miPlotID
             End With
@@ -337,7 +337,7 @@ Public Class B_Colony_Plots2
                 If lDS.Tables(0).Rows.Count <> 0 Then
                     Ini_PlotDetails(lDS.Tables(0).Rows(0))
                 Else
-                    miPlotID = 0
+                    Me.miPlotID = 0
                 End If
             End With
         Catch ex As Exception

@@ -565,7 +565,7 @@ Public Class B_ProjectPlotExtras
             If loDataSet.Tables(0).Rows.Count Then
                 Ini_ExtraPlotDetails(loDataSet.Tables(0).Rows(0))
             Else
-                miPlotID = 0
+                Me.miPlotID = 0
             End If
 
         Catch loError As Exception

@@ -96,6 +96,7 @@ Public Class B_ProposalGEODistance
             Save = True
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProposalGEODistance", "Save", ex.Message)
             RollBackTrans(Save, "TCDataSource")
+            Save = False
         Finally
             lsSQL = Nothing
         End Try

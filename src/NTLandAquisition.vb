@@ -508,7 +508,7 @@ Public Class NTLandAquisition
             If ldtTable.Rows.Count <> 0 Then
                 InitializeL(ldtTable.Rows(0))
             End If
-            Return lclsNTLandAquisition
+            Return Me
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTLandAquisition", "GetNTLandAquisitionByID", ex.Message)
@@ -525,7 +525,7 @@ Public Class NTLandAquisition
             If ldtTable.Rows.Count <> 0 Then
                 InitializeL(ldtTable.Rows(0))
             End If
-            Return lclsNTLandAquisition
+            Return Me
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTLandAquisition", "GetNTLandAquisitionByID", ex.Message)
         End Try

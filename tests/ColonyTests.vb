@@ -156,4 +156,28 @@ Public Class ColonyTests
         Assert.Equal(2, New BP_ColonyPlots().GetListOfPlotswithColony("0").Tables(0).Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub RateUpdateChangesOnlyTheRowOfItsLandUse()
+        Dim liColony As Integer = AddColony("Green Park", 7).ColonyID
+        Dim lobjRate As New BP_ColonyRateMaster With {.ColonyID = liColony, .Rate = 100}
+        lobjRate.MixedInsertUpdate(liColony, BP_ColonyRateMaster.enLandUse.Residencial)
+        lobjRate.Rate = 200
+        lobjRate.MixedInsertUpdate(liColony, BP_ColonyRateMaster.enLandUse.Commercial)
+        lobjRate.Rate = 150
+        lobjRate.MixedInsertUpdate(liColony, BP_ColonyRateMaster.enLandUse.Residencial)
+        Assert.Equal(150.0, lobjRate.GetListOfColonyRate(liColony, BP_ColonyRateMaster.enLandUse.Residencial))
+        Assert.Equal(200.0, lobjRate.GetListOfColonyRate(liColony, BP_ColonyRateMaster.enLandUse.Commercial))
+    End Sub
+
+    <Fact>
+    Public Sub PlotHistoryRowLoadsEveryField()
+        Dim liClerk As Integer = CInt(Run("INSERT INTO Person (Name) VALUES (@p0) RETURNING PersonId", "R. Shah"))
+        Dim lobjPlot As BP_ColonyPlots = AddPlot(AddColony("Green Park", 7).ColonyID, "A-1", liClerk)
+        lobjPlot.SavePlotHistory(lobjPlot.PlotID, liClerk)
+        Dim lobjRead As New BP_ColonyPlots
+        lobjRead.GetPlotDetailsHistory(lobjPlot.GetPlotHistory(lobjPlot.PlotID).Tables(0).Rows(0)("ID"))
+        Assert.Equal("LP-1", lobjRead.LPNO)
+        Assert.Equal("B1", lobjRead.BlockNo)
+    End Sub
+
 End Class

@@ -207,4 +207,12 @@ Public Class OwnershipDocumentTests
         Assert.Null(New NTBform().GetNTBFormByID(819, psDataSource:="NoSuchSource"))
     End Sub
 
+    <Fact>
+    Public Sub LandAcquisitionLoadersAnswerTheLoadedObject()
+        Dim lobjLand As New NTLandAquisition With {.ProposalID = 815, .OutwardNo = "LA/2", .NodeId = 4}
+        lobjLand.Save()
+        Assert.Equal("LA/2", New NTLandAquisition().GetNTLandAquisitionByPropID(815).OutwardNo)
+        Assert.Equal("LA/2", New NTLandAquisition().GetNTLandAquisitionByPropNodeID("4").OutwardNo)
+    End Sub
+
 End Class

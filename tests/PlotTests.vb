@@ -308,4 +308,24 @@ Public Class PlotTests
         Assert.Equal(1, lobjPoint.GetProposalCordinates(811).Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub PlotLoadOfAnUnknownIdClearsPlotID()
+        Dim liPlot As Integer = SavePlot("Plot 12")
+        Dim lobjExt As New B_Colony_Plots2 With {.PlotID = liPlot}
+        lobjExt.Save()
+        lobjExt.GetPlot2DetailByPlotId(liPlot + 1)
+        Assert.Equal(0, lobjExt.PlotID)
+        Dim lobjExtras As New B_ProjectPlotExtras With {.PlotID = liPlot}
+        lobjExtras.Save()
+        lobjExtras.GetExtraPlotDetails(liPlot + 1)
+        Assert.Equal(0, lobjExtras.PlotID)
+    End Sub
+
+    <Fact>
+    Public Sub GeoDistanceSaveAnswersFalseWhenTheInsertFails()
+        Dim lobjDistance As New B_ProposalGEODistance With {.ProposalID = 812, .DisplayText = New String("x"c, 250)}
+        Assert.False(lobjDistance.Save())
+        Assert.Equal(0, lobjDistance.ID)
+    End Sub
+
 End Class

@@ -205,4 +205,13 @@ Public Class TdrTests
         Assert.Null(lobjLedger.GetTransactionSummary(liFirm, psDCRType:="Reservation"))
     End Sub
 
+    <Fact>
+    Public Sub OwnerGroupLoadsByProposalAlone()
+        Dim lobjOwner As New BP_TDROwnerDetails With {.ProposalID = 901, .OwnerNames = "S. Patil", .Owneraddress = "Pune", .DCRNo = "DRC/7"}
+        lobjOwner.Create()
+        Dim lobjRead As New BP_TDROwnerDetails
+        lobjRead.GetTDROwnerDetails(-1, 901)
+        Assert.Equal("S. Patil", lobjRead.OwnerNames)
+    End Sub
+
 End Class

@@ -12,4 +12,5 @@ CREATE TABLE dbo.BP_Colony_PlotsHistory (PlotId int, ColonyID int, PlotName varc
   PlotDepth numeric(18,4), PlotWidth numeric(18,4), GrossPlotArea numeric(18,4), FrontageArea numeric(18,4),
   Controlled_Area numeric(18,4), Mortgaged int, PlotZone varchar(50), IsMixedUseAllowed smallint, PlotRoadId int,
   CreatedBy int, ModifiedBy int, VerifiedByName varchar(200), Remarks varchar(1000), UniqueNo varchar(50),
-  LPNO varchar(50), RSNO varchar(50), WardNo varchar(50), NTSNo varchar(50), ID serial PRIMARY KEY);
+  LPNO varchar(50), RSNO varchar(50), WardNo varchar(50), NTSNo varchar(50), PlotCreationDate timestamp,
+  PlotModifedDate timestamp, BlockNo varchar(50), ID serial PRIMARY KEY);
