@@ -145,12 +145,12 @@ Partial Public Class ProposalAppendixA
         lsSQL = lsSQL & " AND LocId = " & pyLocId
         ldtData = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
 
-        ' For year Y, a financial year runs from 1 April Y to 31 March Y+1. Otherwise the range
-        ' runs from 1 January Y to 31 December Y+1. These dates are used only when a new config
-        ' row is inserted.
+        ' The financial year holding today runs from 1 April Y to 31 March Y+1. Otherwise, for this
+        ' year Y, the range runs from 1 January Y to 31 December Y+1. These dates are used only
+        ' when a new config row is inserted.
         If pbFinYear Then
-            ldtFinFromDate = CDate("04/01/" & CStr(Year(Now)))
-            ldtFinToDate = CDate("03/31/" & CStr(Year(Now) + 1))
+            ldtFinFromDate = CDate("04/01/" & CStr(Year(Now) - IIf(Month(Now) < 4, 1, 0)))
+            ldtFinToDate = CDate("03/31/" & CStr(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0)))
         Else
             ldtFinFromDate = CDate("01/01/" & CStr(Year(Now)))
             ldtFinToDate = CDate("12/31/" & CStr(Year(Now) + 1))

@@ -182,6 +182,7 @@ Partial Public Class ProposalAppendixA
             Else
                 sSQlstring = " EXEC DBO.DeleteProposal " & iProposalId & "," & iMsgId
                 clsDataAccessFunctions.GetValue(sSQlstring, "DataSource", Nothing)
+                DeleteFiles = True
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ProposalAppendixA", "DeleteFiles", ex.Message)
@@ -215,6 +216,7 @@ Partial Public Class ProposalAppendixA
             Else
                 sSQlstring = " EXEC DBO.DeleteProcess " & iMsgId
                 clsDataAccessFunctions.GetValue(sSQlstring, "DataSource", Nothing)
+                DeleteProcess = True
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ProposalAppendixA", "DeleteFiles", ex.Message)

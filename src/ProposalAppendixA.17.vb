@@ -259,11 +259,11 @@ Partial Public Class ProposalAppendixA
 
             'for financial year
             If pbIsFinYear = True Then
-                ' With pbIsFinYear the period runs from 1 April of the current year to 31 March of
-                ' the next; otherwise it is the calendar year. These bounds are stored only when a
+                ' With pbIsFinYear the period is the financial year (1 April to 31 March) holding
+                ' today; otherwise it is the calendar year. These bounds are stored only when a
                 ' new config row is inserted. An existing row supplies its own dates below.
-                sCurrentFinYear = CDate("04/01/" & Year(Now))
-                sCurrentFinYearTo = CDate("03/31/" & Year(Now) + 1)
+                sCurrentFinYear = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+                sCurrentFinYearTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
             Else
                 sCurrentFinYear = CDate("01/01/" & Year(Now))
                 sCurrentFinYearTo = CDate("12/31/" & Year(Now))

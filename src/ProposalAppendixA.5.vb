@@ -259,8 +259,8 @@ Partial Public Class ProposalAppendixA
         End If
         sSQL &= " AND LocId = 0"
         dtblTemp = GetData(sSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
-        dtFromDate = "04/01/" & Year(Now())
-        dtToDate = "03/31/" & Year(Now()) + 1
+        dtFromDate = "04/01/" & Year(Now()) - IIf(Month(Now()) < 4, 1, 0)
+        dtToDate = "03/31/" & Year(Now()) + 1 - IIf(Month(Now()) < 4, 1, 0)
 
         Try
             If dtblTemp.Rows.Count = 0 Then

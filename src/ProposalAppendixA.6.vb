@@ -63,8 +63,8 @@ Partial Public Class ProposalAppendixA
         ' These periods are stored only when a new counter row is created. The financial year runs
         ' from 1 April to 31 March of the next year.
         If pbFinYear Then
-            ldtFrom = CDate("04/01/" & Year(Now))
-            ldtTo = CDate("03/31/" & Year(Now) + 1)
+            ldtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+            ldtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
         Else
             ldtFrom = CDate("01/01/" & Year(Now))
             ldtTo = CDate("12/31/" & Year(Now) + 1)
@@ -88,7 +88,7 @@ Partial Public Class ProposalAppendixA
                 ldtFrom = ldt.Rows(0)(2)
                 ldtTo = ldt.Rows(0)(3)
                 lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewID & " WHERE LocId = " & pyLocId & " AND Type = " & piCategoryID
-                lsSQL &= " AND DeptID = " & plDepartmentID & ""
+                If plDepartmentID <> -1 Then lsSQL &= " AND DeptID = " & plDepartmentID & ""
                 Dim ityp2 As String
                 ityp2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
                 If ityp2 = "ORACLE" Then
@@ -167,11 +167,11 @@ Partial Public Class ProposalAppendixA
         Dim llLocID As Long
         If abCheckForOLDCase Then
             psOLDCaseBCP = psOLDCaseBCP.Trim()
-            psOLDCaseBCP = Mid(psOLDCaseBCP, 1, 3)
-            If (psOLDCaseBCP = "ZALVERO") Then
+            If (Mid(psOLDCaseBCP, 1, 7) = "ZALVERO") Then
                 getDocumentSerialNoZALVERO = ""
                 Exit Function
             Else
+                psOLDCaseBCP = Mid(psOLDCaseBCP, 1, 3)
                 llLocID = DataAccess.clsDataAccessFunctions.GetValue("select LocationID from Record$Location where LocationShortName ='" & Replace(psOLDCaseBCP, "'", "''") & "'", "DataSource", Nothing)
                 If llLocID <> 0 Then
                     getDocumentSerialNoZALVERO = ""
@@ -195,8 +195,8 @@ Partial Public Class ProposalAppendixA
         lsSQL &= " AND LocId = " & pyLocId
         ldt = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
         If pbFinYear Then
-            ldtFrom = CDate("04/01/" & Year(Now))
-            ldtTo = CDate("03/31/" & Year(Now) + 1)
+            ldtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+            ldtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
         Else
             ldtFrom = CDate("01/01/" & Year(Now))
             ldtTo = CDate("12/31/" & Year(Now) + 1)
@@ -215,7 +215,7 @@ Partial Public Class ProposalAppendixA
                 ldtFrom = ldt.Rows(0)(2)
                 ldtTo = ldt.Rows(0)(3)
                 lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewID & " WHERE LocId = " & pyLocId & " AND Type = " & piCategoryID
-                lsSQL &= " AND DeptID = " & plDepartmentID & ""
+                If plDepartmentID <> -1 Then lsSQL &= " AND DeptID = " & plDepartmentID & ""
                 Dim ityp2 As String
                 ityp2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
                 If ityp2 = "ORACLE" Then
@@ -300,8 +300,8 @@ Partial Public Class ProposalAppendixA
 
         ldt = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
         ' This variant always uses the April-to-March financial year.
-        ldtFrom = CDate("04/01/" & Year(Now))
-        ldtTo = CDate("03/31/" & Year(Now) + 1)
+        ldtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+        ldtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
         Try
             If ldt.Rows.Count = 0 Then
                 llNewID = 1
@@ -315,7 +315,7 @@ Partial Public Class ProposalAppendixA
                 ldtFrom = ldt.Rows(0)(2)
                 ldtTo = ldt.Rows(0)(3)
                 lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewID & " WHERE Type = " & piCategoryID
-                lsSQL &= " AND DeptID = " & plDepartmentID & ""
+                If plDepartmentID <> -1 Then lsSQL &= " AND DeptID = " & plDepartmentID & ""
                 Dim ityp2 As String
                 ityp2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
                 If ityp2 = "ORACLE" Then

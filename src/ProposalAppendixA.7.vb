@@ -32,11 +32,11 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        ' The default window is the April-to-March financial year starting in the current calendar
-        ' year, e.g. during 2024 it is 04/01/2024 to 03/31/2025; it is stored only when a new
+        ' The default window is the April-to-March financial year that holds today, e.g. from
+        ' April 2024 to March 2025 it is 04/01/2024 to 03/31/2025; it is stored only when a new
         ' counter row is inserted.
-        dtFrom = CDate("04/01/" & Year(Now))
-        dtTo = CDate("03/31/" & Year(Now) + 1)
+        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
         Try
             ' With no row for the current window, a new counter starts at 1 and stores 1, so the
             ' next call returns 2.
@@ -134,8 +134,8 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        dtFrom = CDate("04/01/" & Year(Now))
-        dtTo = CDate("03/31/" & Year(Now) + 1)
+        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
         Try
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
@@ -240,8 +240,8 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        dtFrom = CDate("04/01/" & Year(Now))
-        dtTo = CDate("03/31/" & Year(Now) + 1)
+        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
         Try
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1

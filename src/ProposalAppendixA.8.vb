@@ -200,9 +200,10 @@ Partial Public Class ProposalAppendixA
                ldtTable = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
 
                If pbIsFinYear = True Then
-                   ' Financial-year period, e.g. run in 2024 it covers 04/01/2024 to 03/31/2025.
-                   ldFromDate = CDate("04/01/" & Year(Now))
-                   ldToDate = CDate("03/31/" & Year(Now) + 1)
+                   ' Financial-year period holding today, e.g. run from April 2024 to March 2025 it
+                   ' covers 04/01/2024 to 03/31/2025.
+                   ldFromDate = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
+                   ldToDate = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
                Else
                    ldFromDate = CDate("01/01/" & Year(Now))
                    ldToDate = CDate("12/31/" & Year(Now) + 1)

@@ -130,13 +130,13 @@ Public Class LegacyProposalTests
         AddMessage(21, 4, 1)
         lobjProposal.createBPProposalMessage(llProposal, 21)
 
-        lobjProposal.DeleteProcess(21)
+        Assert.True(lobjProposal.DeleteProcess(21))
         Assert.Equal(1, CInt(clsDataAccessFunctions.GetValue("SELECT COUNT(*) FROM Message", "TCDataSource")))
         Assert.Equal(0, CInt(clsDataAccessFunctions.GetValue("SELECT COUNT(*) FROM BP_ProposalMessages", "TCDataSource")))
         lobjProposal.getProposalAppendixAWithMessage(3, 17, 1, llProposal)
         Assert.Equal(llProposal, lobjProposal.ProposalID)
 
-        lobjProposal.DeleteFiles(CInt(llProposal), 20)
+        Assert.True(lobjProposal.DeleteFiles(CInt(llProposal), 20))
         Dim lobjGone As New ProposalAppendixA
         lobjGone.getCALRERAProposalAppendixA(1, llProposal)
         Assert.Equal(0L, lobjGone.ProposalID)

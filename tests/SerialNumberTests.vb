@@ -103,6 +103,24 @@ Public Class SerialNumberTests
     End Sub
 
     <Fact>
+    Public Sub RowOfDepartmentZeroAdvancesForAnyDepartment()
+        For Each liType As Integer In {11, 12, 13}
+            Assert.True(CLng(New Proposal_Config With {.Type = liType, .Prefix = "BP/", .CurrentIncount = 41, .FromDate = #4/1/2025#, .ToDate = #12/31/2099#}.Create()) > 0)
+        Next
+        Dim lobjProposal As New ProposalAppendixA
+        lobjProposal.getDocumentSerialNo(11) : lobjProposal.getDocumentSerialNoZALVERO(12) : lobjProposal.getDocumentSerialNoVELLETIX(13)
+        Assert.Equal("BP/0043/25", lobjProposal.getDocumentSerialNo(11))
+        Assert.Equal("BP/0043///2025", lobjProposal.getDocumentSerialNoZALVERO(12))
+        Assert.Equal("BP/0043/25", lobjProposal.getDocumentSerialNoVELLETIX(13))
+    End Sub
+
+    <Fact>
+    Public Sub ZalveroOldCaseGetsNoNumber()
+        Dim lobjProposal As New ProposalAppendixA
+        Assert.Equal("", lobjProposal.getDocumentSerialNoZALVERO(70, psOLDCaseBCP:="ZALVERO/1/20", abCheckForOLDCase:=True))
+    End Sub
+
+    <Fact>
     Public Sub NextTokenNoCountsThatDaysTokens()
         For Each ldtToken As Date In {#3/5/2024 9:00:00 AM#, #3/5/2024 11:59:00 PM#, #3/6/2024#}
             Dim lobjToken As New B_TokenAssignment With {.ProposalId = 1, .TokenNo = 1, .TokenDate = ldtToken}
