@@ -275,7 +275,7 @@ Partial Public Class ProposalAppendixA
                 dtFromDate = dtblTemp.Rows(0)(2)
                 dtToDate = dtblTemp.Rows(0)(3)
                 sSQL = "UPDATE Proposal_Config SET CurrentIncount = " & lResult & " WHERE LocId = 0 AND Type = " & piCategoryID
-                sSQL &= " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then sSQL &= " AND DeptID = " & plDepartmentID
                 Dim msDataSourceType1 As String = UCase(GetDataSourceType())
                 'The given date should be between the fiscal year.
                 If msDataSourceType1 = "ORACLE" Then
