@@ -123,7 +123,7 @@ Namespace RALNETEC.DataAccess
         Private Shared Function Run(Of T)(ByVal psSQL As String, ByVal psDataSource As String, ByVal pobjParams As SortedList, _
                                           ByVal pfnWork As Func(Of NpgsqlCommand, T)) As T
             Dim lobjLink As Link = GetLink(psDataSource)
-            Using lobjCommand As New NpgsqlCommand(TSqlRewrite.Rewrite(psSQL), lobjLink.Connection, lobjLink.Transaction)
+            Using lobjCommand As New NpgsqlCommand(TSqlRewrite.Rewrite(psSQL, lobjLink.Connection.Database), lobjLink.Connection, lobjLink.Transaction)
                 If pobjParams IsNot Nothing Then
                     For Each lobjEntry As DictionaryEntry In pobjParams
                         Dim lobjParam = CType(lobjEntry.Value, DBParameter)

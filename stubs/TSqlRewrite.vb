@@ -3,7 +3,9 @@
 ' DATEDIFF/DATEADD, EXEC proc args, N'..', T-SQL type names in casts, DELETE without FROM, a DELETE run on
 ' after a statement, a batch's DECLAREd @variables, a batch IF (cond) BEGIN ... END as a DO block, a number
 ' run into the next word ("5AND"), alias.column in the ORDER BY after a UNION, and LIKE as ILIKE (SQL Server's
-' default collation ignores case). String literals are left alone.
+' default collation ignores case), and Oracle's ROWNUM as row_number() OVER (). String literals are left alone.
+' db..Table names table Table of database db: where db is the database connected to, its own dbo.Table; any other
+' name, the table of a schema of that name in the same database (PostgreSQL reaches no other database).
 ' What PostgreSQL can take as it is (getdate(), len(), a + operator for text, ...) lives in src/Database.
 Imports System.Collections.Generic
 Imports System.Text
@@ -30,8 +32,9 @@ Namespace RALNETEC.DataAccess
             {"\bDELETE\s+(?!FROM\b)(?=[A-Za-z_])", "DELETE FROM "},
             {"(?<=[\w)\x01])(?<!\b(?:BEGIN|ELSE|THEN))\s+(?=DELETE\s+FROM\b)", "; "},
             {"\bLIKE\b", "ILIKE"},
+            {"\bROWNUM\b", "row_number() OVER ()"},
             {"^\s*IF\b\s*([\s\S]+?)\s+BEGIN\s+([\s\S]+?);?\s*END\s*;?\s*$", "DO $$$$ BEGIN IF $1 THEN $2; END IF; END $$$$"},
-            {"(?<=\bUNION\b[\s\S]*\bORDER\s+BY\b[^()\x01]*)\b[A-Za-z_]\w*\.(?=[A-Za-z_])", ""}
+            {"(?<=\bUNION\b[\s\S]*\bORDER\s+BY\b(?:[^()\x01""]|""[^""]*"")*)\b[A-Za-z_]\w*\.(?=[A-Za-z_])", ""}
         }
 
         ' CONVERT styles as PostgreSQL formats.
@@ -44,7 +47,7 @@ Namespace RALNETEC.DataAccess
         ''' <summary>A quoted literal, N'..' or '..' (group 1 without its N).</summary>
         Friend ReadOnly mobjLiteral As New Regex("(?:(?<![A-Za-z0-9_])[Nn])?('(?:[^']|'')*')")
 
-        Public Function Rewrite(ByVal psSQL As String) As String
+        Public Function Rewrite(ByVal psSQL As String, Optional ByVal psDatabase As String = "") As String
             Dim lobjLiterals As New List(Of String)
             ' Every literal is set aside as \x01n\x01, N'..' as the plain '..' (a literal 'N' keeps its N).
             Dim lsSQL As String = mobjLiteral.Replace(psSQL, Function(m)
@@ -55,6 +58,7 @@ Namespace RALNETEC.DataAccess
             For liRule As Integer = 0 To mobjRules.GetLength(0) - 1
                 lsSQL = Regex.Replace(lsSQL, mobjRules(liRule, 0), mobjRules(liRule, 1), RegexOptions.IgnoreCase)
             Next
+            lsSQL = Regex.Replace(lsSQL, "\b([A-Za-z_]\w*)\.\.(?=[A-Za-z_])", Function(m) If(String.Equals(m.Groups(1).Value, psDatabase, StringComparison.OrdinalIgnoreCase), "dbo.", m.Groups(1).Value & "."))
             lsSQL = RewriteConvert(lsSQL, lobjLiterals)
             lsSQL = RewriteIsNull(lsSQL)
             ' A text literal as a column alias (AS 'ID') is a quoted name.

@@ -1,3 +1,4 @@
+Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
@@ -12,7 +13,7 @@ Public Class CertificateTests
 
     Public Sub New()
         Empty("BP_SanctionDetails", "ELLANO_TemplateSanctions", "ELLANO_PrevSanctionData", "ELLANO_SANCTIONBUILDINGFLR",
-              "ELLANO_PlintCertificate", "ELLANO_TemplateProposals", "Message", "BP_Proposal_AnnexureA2",
+              "ELLANO_PlintCertificate", "ELLANO_TemplateProposals", "BP_FlatDetails", "Message", "BP_Proposal_AnnexureA2",
               "B_ProjectDetails", "B_SanctionPlots", "B_SanctionBuildings", "B_SanctionBuildingUse", "B_SanctionFloors", "B_SanctionUnits")
     End Sub
 
@@ -91,6 +92,29 @@ Public Class CertificateTests
         Assert.Equal(CLng(liNewProposal), lobjCopied.ProposalID)
         Assert.Equal("P-3", lobjCopied.PlotNo)
         Assert.NotEqual(lobjPlot.PlotId, lobjCopied.PlotId)
+    End Sub
+
+    <Fact>
+    Public Sub SanctionDataOfAnotherDatabaseIsCopiedUnderTheNewProposal()
+        ' The proposal's sanction data is made here, then moved to schema olddb, which the stand-in reaches for olddb..Table.
+        Dim liProposal As Integer = AddProposal("T/34")
+        Dim llSanction As Long = AddPrevSanction(liProposal, 640)
+        Dim llFloor As Long = AddUnit(llSanction, Floor, "Ground", AddUnit(llSanction, Building, "Wing C"), 4)
+        Call New BP_FlatDetails With {.ProposalID = liProposal, .BuildingName = "Wing C", .FloorName = "Ground", .FlatNo = "G1", .UnitID = CInt(llFloor)}.Create()
+        For Each lsTable As String In {"ELLANO_PrevSanctionData", "ELLANO_SANCTIONBUILDINGFLR", "BP_FlatDetails"}
+            Run("CREATE SCHEMA IF NOT EXISTS olddb; DROP TABLE IF EXISTS olddb." & lsTable & "; CREATE TABLE olddb." & lsTable & " AS SELECT * FROM " & lsTable)
+            Empty(lsTable)
+        Next
+
+        Dim liNewProposal As Integer = AddProposal("T/34-R1")
+        Assert.True(New LORRETORSanctionDetails().CopySanctionDataFromDB(liProposal, liNewProposal, "olddb", clsFunctions.GetDatabaseName("TCDataSource")))
+        Dim lobjCopied As New LORRETORPreviousSanctionData
+        lobjCopied.GetPreviousSanctionData(liNewProposal)
+        Assert.Equal(640.0, lobjCopied.TotalBuildUpArea)
+        Dim lobjUnits As DataTable = Table("SELECT UnitID, ParentID, UnitName FROM ELLANO_SANCTIONBUILDINGFLR WHERE PrevSanctionID = @p0 ORDER BY UnitID", CInt(lobjCopied.PrevSanctionID))
+        Assert.Equal({"Wing C", "Ground"}, lobjUnits.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("UnitName"))))
+        Assert.Equal(lobjUnits.Rows(0)("UnitID"), lobjUnits.Rows(1)("ParentID"))
+        Assert.Equal(lobjUnits.Rows(1)("UnitID"), Run("SELECT UnitID FROM BP_FlatDetails WHERE ProposalID = @p0 AND FlatNo = 'G1'", liNewProposal))
     End Sub
 
     <Fact>

@@ -202,6 +202,36 @@ Public Class ChallanTests
     End Sub
 
     <Fact>
+    Public Sub InstalmentListGivesEachHeadItsInstalmentsSideBySide()
+        Dim lobjChallan As B_ProposalChallans = NewChallan(21, "CH/12", 1500)
+        lobjChallan.InstallmentStatus = 1
+        lobjChallan.CreateChallan()
+        Dim liChallan As Integer = CInt(lobjChallan.ChallanId)
+        Dim liDevelopment As Integer = AddHead("Development Charge"), liScrutiny As Integer = AddHead("Scrutiny Fee")
+        AddChallanHead(liChallan, liDevelopment, 1000)
+        AddChallanHead(liChallan, liScrutiny, 500)
+        For Each liNo As Integer In {1, 2}
+            Dim lobjSchedule As New B_ProposalChPaySch With {.ProposalID = 21, .ChallanId = liChallan, .InstallmentNo = liNo, .Amount = 500,
+                .DueDate = #4/1/2024#.AddMonths(liNo), .PayStatus = If(liNo = 1, clsEnums.enPayStatus.Paid, clsEnums.enPayStatus.Not_Paid)}
+            lobjSchedule.Save()
+            Call New B_ProposalChPaySchItems With {.SchID = lobjSchedule.ID, .BudgetID = liDevelopment, .Description = "Development Charge",
+                .InstallmentNo = liNo, .Principal = 500, .InterestRate = 2 * liNo}.Save()
+            If liNo = 1 Then Call New B_ProposalChPaySchItems With {.SchID = lobjSchedule.ID, .BudgetID = liScrutiny, .Description = "Scrutiny Fee",
+                .InstallmentNo = 1, .Principal = 500}.Save()
+        Next
+
+        Dim lobjList As DataSet = New B_ProposalChPaySch().GetAllInstallmentList(liChallan)
+        Assert.Equal("Development Charge,Scrutiny Fee", Column(lobjList, "Description"))
+        Dim lobjDevelopment As DataRow = lobjList.Tables(0).Rows(0)
+        Assert.Equal(500.0, CDbl(lobjDevelopment("PrincipleAmt2")))
+        Assert.Equal(4.0, CDbl(lobjDevelopment("InsRate2")))
+        Assert.Equal(#6/1/2024#, CDate(lobjDevelopment("DUEDATE2")))
+        Assert.Equal({1, 0}, {CInt(lobjDevelopment("PAYSTATUS1")), CInt(lobjDevelopment("PAYSTATUS2"))})
+        Assert.True(IsDBNull(lobjDevelopment("PrincipleAmt3")))
+        Assert.True(IsDBNull(lobjList.Tables(0).Rows(1)("DUEDATE2")))
+    End Sub
+
+    <Fact>
     Public Sub PublishedChallanWithNoAmountNeedsAmountCanbe()
         Dim lobjChallan As B_ProposalChallans = NewChallan(14, "CH/4", 0, clsEnums.enChallanStatus.Publish)
         Assert.Equal("Challan Total Amount Should Be Greater Then Zero.", lobjChallan.CreateChallan())

@@ -10,7 +10,7 @@ Public Class ReceiptTests
     Public Sub New()
         Empty("B_ProposalChallans", "B_ProposalChallanReceipt", "B_ProposalChallanHeads", "B_MstBudgetHeads",
               "Receipts_PaySummary", "B_OnlinePaymentDetails", "BPTMC_ReconcilChallan", "ELLANO_RECONCILCHALLAN",
-              "ELLANO_TemplateProposals", "Record$Location", "Department")
+              "ELLANO_TemplateProposals", "Record$Location", "Department", "B_ChallanReceiptHeads")
     End Sub
 
     ''' <summary>A proposal (made outside this library) in a location of its own.</summary>
@@ -221,6 +221,31 @@ Public Class ReceiptTests
         Dim lobjHeads As DataTable = lobjReports.GetHeadCollection(CStr(liLocation), #3/1/2024#, #3/31/2024#)
         Assert.Equal("Scrutiny Fee", Column(lobjHeads, "BudgetHead"))
         Assert.Equal(1500.0, CDbl(lobjHeads.Rows(0)("AmountByAuthority")))
+    End Sub
+
+    <Fact>
+    Public Sub ErpPostingListsBalanceEachReceiptAgainstItsHeads()
+        Dim llChallan As Long = NewChallan(AddProposal("B/8"), "CH/8")
+        Dim llReceipt As Long = NewReceipt(llChallan, "R/8", 1000).ID
+        For Each ldAmount As Double In {600, 300, 0}
+            Dim lobjHead As New B_MstBudgetHeads With {.BudgetHead = "Fee " & ldAmount, .BudgetCode = 300 + CInt(ldAmount / 100), .Description = "Fee " & ldAmount, .Type = "F"}
+            lobjHead.AddBudgetMaster()
+            Call New B_ProposalChallanHeads With {.ChallanID = CInt(llChallan), .BudgetID = lobjHead.ID, .AmountByAuthority = ldAmount, .AmountBySystem = ldAmount}.CreateChallanBudgetHeads()
+            Call New B_ChallanReceiptHeads With {.ReceiptId = llReceipt, .ChallanId = llChallan, .BdHeadId = lobjHead.ID, .PaidAmount = ldAmount}.Save()
+        Next
+        Run("UPDATE B_MstBudgetHeads SET PostingKey = '50'")
+        Dim lobjReports As New B_OnlinePaymentDetails
+        Dim lfnLines As Func(Of DataTable, String) = Function(t) String.Join(",", t.Rows.Cast(Of DataRow)().Select(Function(r) r("POSTING KEY") & ":" & CDbl(r("Amount"))).OrderBy(Function(l) l))
+        For Each lobjLines As DataTable In {lobjReports.GePaymentDetails(0, clsEnums.enReceiptStatus.Paid), lobjReports.GeGenerateCSVReport(0, clsEnums.enReceiptStatus.Paid)}
+            Assert.Equal("40:1000,50:100,50:300,50:600", lfnLines(lobjLines))
+            Dim lobjReceiptLine As DataRow = lobjLines.Select("[POSTING KEY] = '40'")(0)
+            Assert.Equal({100.0, 1.0}, {CDbl(lobjReceiptLine("Difference")), CDbl(lobjReceiptLine("SERIAL N.O."))})
+            Assert.Equal("15.03.2024", lobjReceiptLine("POSTING DATE"))
+        Next
+        ' A receipt paid in April is left out of March's report.
+        NewReceipt(NewChallan(AddProposal("B/9"), "CH/9"), "R/9", 500)
+        Run("UPDATE B_ProposalChallanReceipt SET PaymentDate = '2024-04-02' WHERE ReceiptNo = 'R/9'")
+        Assert.Equal("40:1000,50:100,50:300,50:600", lfnLines(lobjReports.GeGenerateCSVReport(0, clsEnums.enReceiptStatus.Paid, #3/1/2024#, #3/31/2024#)))
     End Sub
 
     <Fact>

@@ -54,3 +54,7 @@ CREATE VIEW dbo.sysobjects AS
 -- FN_Split(list, delimiter): one row per item.
 CREATE FUNCTION dbo.FN_Split(list text, delimiter text DEFAULT ',') RETURNS TABLE (Value varchar) LANGUAGE sql IMMUTABLE AS
   $$ SELECT trim(s)::varchar FROM unnest(string_to_array(list, delimiter)) AS s WHERE trim(s) <> '' $$;
+
+-- DECODE(x, k, v), as Oracle's: v where x equals k, else NULL; it keeps v's type.
+CREATE FUNCTION dbo.decode(x anycompatible, k anycompatible, v anyelement) RETURNS anyelement LANGUAGE sql IMMUTABLE AS
+  $$ SELECT CASE WHEN x = k THEN v END $$;
