@@ -171,7 +171,7 @@ Public Class B_SiteProgressLibrary
               "GetSiteInformationById", _
               lobjException.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsbSQL = Nothing
         End Try
@@ -207,7 +207,7 @@ Public Class B_SiteProgressLibrary
               "GetDetailByParentId", _
               lobjException.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsbSQL = Nothing
         End Try
@@ -597,7 +597,7 @@ Public Class B_SiteProgress
               "GetSiteInformationById", _
               lobjException.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsbSQL = Nothing
         End Try
@@ -630,7 +630,7 @@ Public Class B_SiteProgress
               "GetSiteInformationById", _
               lobjException.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsbSQL = Nothing
         End Try
@@ -727,7 +727,7 @@ Public Class B_SiteProgress
               "GetSiteProgressByPropId", _
               lobjException.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsbSQL = Nothing
         End Try
