@@ -130,9 +130,11 @@ Public Class BPMST_BankMaster
             If objDs.Tables(0).Rows.Count > 0 Then
                 Ini_Process(objDs.Tables(0).Rows(0))
             End If
+            Return 1
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BPMST_BankMaster", "GetMyDetails", ex.Message)
+            Return -1
         Finally
             objDs = Nothing
         End Try
@@ -186,7 +188,7 @@ Public Class BPMST_BankMaster
 
     '   Name of Function    :   UpdateBank()
     '   Input Parameters    :   0
-    '   Return              :   None
+    '   Return              :   1 if updated, -1 if failed
     '   Date                :   12-MAY-2015
     '   Purpose             :   Update record in table "BPMST_BankMaster"
 
@@ -207,12 +209,14 @@ Public Class BPMST_BankMaster
             UpdateData(strSqlQuery, "TCDataSource", Nothing)
             lblnIsSucesfullyExecuted = True
             CommitTrans(lblnIsSucesfullyExecuted, "DataSource")
+            Return 1
 
 
         Catch ex As Exception
             lblnIsSucesfullyExecuted = True
             RollBackTrans(lblnIsSucesfullyExecuted, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BPMST_BankMaster", "UpdateBank", ex.Message)
+            Return -1
 
         Finally
         End Try
