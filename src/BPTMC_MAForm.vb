@@ -305,6 +305,7 @@ Public Class BPTMC_MAForm
 
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BPTMC_MAForm", "GetMyDetail", ex.Message)
+            Throw
         Finally
             laDatatable = Nothing
         End Try
@@ -491,8 +492,8 @@ Public Class BPTMC_MAForm
             DataAccess.clsDataAccessFunctions.DeleteData(lsSQL.ToString, "TCDataSource", Nothing)
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BPTMC_MAForm", "Delete", ex.Message)
-            ' Unlike the other methods, Delete logs and rethrows, so the caller sees the
-            ' failure.
+            ' Like GetMyDetail and unlike the other methods, Delete logs and rethrows, so the
+            ' caller sees the failure.
             Throw ex
         Finally
             lsSQL = Nothing
