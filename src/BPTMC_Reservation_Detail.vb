@@ -470,6 +470,7 @@ Public Class BPTMC_Reservation_Detail
             Return mlReservationID
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
+            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_Reservation_Details", "Create", ex.Message)
             Return 0
         Finally
         End Try
