@@ -139,8 +139,10 @@ Public Class BPTMC_Reservation_Master
             End If
 
             DuplicateName = False
+        Catch ex As IndexOutOfRangeException
+            DuplicateName = False
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     Private Function DuplicateShortName(ByVal psReservationShortName As String) As Boolean
@@ -167,8 +169,10 @@ Public Class BPTMC_Reservation_Master
             End If
 
             DuplicateShortName = False
+        Catch ex As IndexOutOfRangeException
+            DuplicateShortName = False
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     Public Function CreateReservation()
