@@ -874,7 +874,7 @@ Public Class BP_ColonyMaster
     End Function
     ''' <summary>
     ''' Returns 0 in three cases: when the colony is not found, when IsSpecialFlow is NULL, or when
-    ''' the query fails, since the exception is dropped and the Integer default is returned.
+    ''' the query fails, since the exception is logged and the Integer default is returned.
     ''' </summary>
     Public Function CheckFlowTypeForColony(ByVal psColonyId As Integer, Optional ByVal piOrgID As Integer = -1) As Integer
         Try
@@ -891,6 +891,7 @@ Public Class BP_ColonyMaster
                 Return 0
             End If
         Catch loException As Exception
+            ErrorLog(Today, "RALNETEC.BPAMS", "BP_ColonyMaster", "CheckFlowTypeForColony", loException.Message)
         End Try
     End Function
 
