@@ -611,7 +611,7 @@ Public Class BP_ColonyPlots
                 strSQL = strSQL & " And LandUse IN (" & CheckedIdList(psLandUse) & ")"
             End If
             If Trim(psSortBy) <> "" Then
-                strSQL = strSQL & " Order By  " & CheckedSortClause(psSortBy) & " " & CheckedSortOrder(psOrderBy)
+                strSQL = strSQL & " Order By  " & CheckedSortClause(psSortBy) & If(Regex.IsMatch(psSortBy, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase), "", " " & CheckedSortOrder(psOrderBy))
             End If
 
             lds = GetData(strSQL, , Nothing, "TCDataSource")
@@ -724,7 +724,7 @@ Public Class BP_ColonyPlots
                 strSQL = strSQL & " And UniqueNo Like'%" & Replace(psmsUniqueNo, "'", "''") & "%' "
             End If
             If Trim(psSortBy) <> "" Then
-                strSQL = strSQL & " Order By  " & CheckedSortClause(psSortBy) & " " & CheckedSortOrder(psOrderBy)
+                strSQL = strSQL & " Order By  " & CheckedSortClause(psSortBy) & If(Regex.IsMatch(psSortBy, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase), "", " " & CheckedSortOrder(psOrderBy))
             End If
 
             lds = GetData(strSQL, , Nothing, "TCDataSource")
