@@ -67,6 +67,7 @@ Public Class BP_DiscretionGroup
         Catch ex As Exception
             RollBackTrans(bTrans)
             ErrorLog(Today, Me.GetType.FullName, "BP_DiscretionGroup", "Save", ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -137,6 +138,7 @@ Public Class BP_DiscretionGroup
             Return lbFlag
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS", "BP_DiscretionGroup", "ChkDiscretions", ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
