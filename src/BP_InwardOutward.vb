@@ -233,10 +233,11 @@ Public Class BP_InwardOutward
             miId = CInt(clsDataAccessFunctions.AddData(lsSql, "BP_InwardOutward", "TCDataSource", Nothing))  ' to return the last/current/recent added ID
             clsDataAccessFunctions.CommitTrans(True, "DataSource")
         Catch ex As Exception
-            ' Any failure rolls back, is logged and is not rethrown, so a caller cannot tell from
-            ' Save alone that nothing was stored.
+            ' Any failure rolls back, is logged and is rethrown, so the caller learns that nothing
+            ' was stored.
             clsDataAccessFunctions.RollBackTrans(True, "DataSource")
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "BP_InwardOutward", "Save", ex.Message())
+            Throw
         Finally
 
         End Try
@@ -264,10 +265,11 @@ Public Class BP_InwardOutward
             clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
             clsDataAccessFunctions.CommitTrans(True, "DataSource")
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so a failed update looks the same to the caller
-            ' as a successful one.
+            ' Errors are logged and rethrown, so the caller learns that the update did not take
+            ' place.
             clsDataAccessFunctions.RollBackTrans(True, "DataSource")
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "BP_InwardOutward", "Update", ex.Message())
+            Throw
         Finally
             lsSql = Nothing
         End Try
