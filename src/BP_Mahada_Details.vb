@@ -122,6 +122,7 @@ Public Class BP_Mahada_Details
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "BP_MahadaDetails", "GetMyDetail", ex.Message)
+            Throw
         Finally
             dsDataSet = Nothing
         End Try
@@ -159,6 +160,7 @@ Public Class BP_Mahada_Details
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(True, "DataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "BP_MahadaDetails", "Add", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -185,6 +187,7 @@ Public Class BP_Mahada_Details
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(True, "DataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "BP_MahadaDetails", "Update", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -201,6 +204,7 @@ Public Class BP_Mahada_Details
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(True, "DataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "BP_MahadaDetails", "Delete", ex.Message)
+            Throw
         Finally
         End Try
     End Function
