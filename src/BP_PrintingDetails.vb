@@ -103,6 +103,7 @@ Public Class BP_PrintingDetails
             If lDT_Data.Rows.Count > 0 Then Ini_GetValue(lDT_Data.Rows(0))
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_PrintingDetails", "GetPrintingDetails", ex.Message)
+            GetPrintingDetails = Nothing
         Finally
             ' Clearing the local does not clear the return value already assigned.
             lDT_Data = Nothing
