@@ -369,7 +369,7 @@ Public Class BP_ProposalFeedBack
                     ' The start is set to 00:00:00 and the end to 23:59:59, so both end days are
                     ' fully included. TO_DATE uses a mask that matches the MM-dd-yyyy text, so the
                     ' server's own date format does not matter.
-                    lsSQL &= " " & psOperator & psDatabaseFieldName & " " & psRangeOperator & " TO_DATE(" & clsFunctions.GetQuote(IIf(pdtStartDate = lsDateValue, " 1-1-1900", pdtStartDate.ToString("MM-dd-yyyy 00:00:00"))) & ",'mm-dd-yyyy HH24:MI:SS') AND TO_DATE(" & CType(IIf(pdtEndDate = lsDateValue, " Date(GetDate()) ", clsFunctions.GetQuote(pdtEndDate.ToString("MM-dd-yyyy 23:59:59"), False)), String) & ",'mm-dd-yyyy HH24:MI:SS')" & vbNewLine
+                    lsSQL &= " " & psOperator & psDatabaseFieldName & " " & psRangeOperator & " TO_DATE(" & clsFunctions.GetQuote(IIf(pdtStartDate = lsDateValue, " 1-1-1900", pdtStartDate.ToString("MM-dd-yyyy 00:00:00"))) & ",'mm-dd-yyyy HH24:MI:SS') AND TO_DATE(" & CType(IIf(pdtEndDate = lsDateValue Or pdtEndDate = #1/1/1900#, " Date(GetDate()) ", clsFunctions.GetQuote(pdtEndDate.ToString("MM-dd-yyyy 23:59:59"), False)), String) & ",'mm-dd-yyyy HH24:MI:SS')" & vbNewLine
                 End If
             ' Every source type other than ORACLE gets a quoted date literal with milliseconds
             ' instead of TO_DATE.
@@ -381,7 +381,7 @@ Public Class BP_ProposalFeedBack
                 If pdtStartDate <> #1/1/1900# Or pdtEndDate <> #1/1/1900# Then
                     ' A start left at 1/1/1900 with a real end date formats as "01-01-1900
                     ' 00:00:00.000", so the range covers everything up to the end date.
-                    lsSQL &= " " & psOperator & psDatabaseFieldName & " " & psRangeOperator & " " & clsFunctions.GetQuote(IIf(pdtStartDate = lsDateValue, " 1-1-1900", pdtStartDate.ToString("MM-dd-yyyy 00:00:00.000"))) & " AND " & CType(IIf(pdtEndDate = lsDateValue, " Date(GetDate()) ", clsFunctions.GetQuote(pdtEndDate.ToString("MM-dd-yyyy 23:59:59.000"), False)), String) & vbNewLine
+                    lsSQL &= " " & psOperator & psDatabaseFieldName & " " & psRangeOperator & " " & clsFunctions.GetQuote(IIf(pdtStartDate = lsDateValue, " 1-1-1900", pdtStartDate.ToString("MM-dd-yyyy 00:00:00.000"))) & " AND " & CType(IIf(pdtEndDate = lsDateValue Or pdtEndDate = #1/1/1900#, " Date(GetDate()) ", clsFunctions.GetQuote(pdtEndDate.ToString("MM-dd-yyyy 23:59:59.000"), False)), String) & vbNewLine
                 End If
         End Select
 
