@@ -137,7 +137,7 @@ Public Class BP_ProposalMaster
             lsSql = "INSERT INTO BP_ProposalMaster(ID, ParentID, Type, Description, Remarks, Width, SortId "
             lsSql += ")" & vbCrLf & "VALUES("
             lsSql += mlID & "," & mlParentID & "," & GetQuote(msType) & "," & GetQuote(msDescription) & "," & GetQuote(msRemarks) & ","
-            lsSql += mdWidth & "," & miSortId
+            lsSql += mdWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & miSortId
             lsSql += ")"
 
             mlID = CInt(AddData(lsSql, "BP_ProposalMaster", "TCDataSource"))
@@ -148,8 +148,10 @@ Public Class BP_ProposalMaster
             lbReturn = True
             RollBackTrans(lbReturn, "DataSource")
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_ProposalMaster", "Save", ex.Message)
+            lbReturn = False
         Finally
         End Try
+        Return lbReturn
     End Function
 
 
@@ -161,7 +163,7 @@ Public Class BP_ProposalMaster
         Try
             lbTrans = BeginTrans("DataSource")
             lsSql = "UPDATE BP_ProposalMaster SET "
-            lsSql = lsSql & " ParentID = " & mlParentID & "," & vbCrLf & " Type = " & GetQuote(msType) & "," & vbCrLf & " Description = " & GetQuote(msDescription) & "," & vbCrLf & " Remarks = " & GetQuote(msRemarks) & "," & vbCrLf & " Width = " & mdWidth & "," & vbCrLf & " SortId = " & miSortId
+            lsSql = lsSql & " ParentID = " & mlParentID & "," & vbCrLf & " Type = " & GetQuote(msType) & "," & vbCrLf & " Description = " & GetQuote(msDescription) & "," & vbCrLf & " Remarks = " & GetQuote(msRemarks) & "," & vbCrLf & " Width = " & mdWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & vbCrLf & " SortId = " & miSortId
 
             lsSql += " WHERE ID = " & mlID
             UpdateData(lsSql, "TCDataSource")
@@ -172,8 +174,10 @@ Public Class BP_ProposalMaster
             lbReturn = True
             RollBackTrans(lbReturn, "DataSource")
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_ProposalMaster", "Update", ex.Message)
+            lbReturn = False
         Finally
         End Try
+        Return lbReturn
     End Function
 
     'Function to delete the Proposal Master object
@@ -192,8 +196,10 @@ Public Class BP_ProposalMaster
             lbReturn = True
             RollBackTrans(lbReturn, "DataSource")
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_ProposalMaster", "Delete", ex.Message)
+            lbReturn = False
         Finally
         End Try
+        Return lbReturn
     End Function
 
     Public Function CheckForUniqueName(ByVal StrValue As String) As Boolean
