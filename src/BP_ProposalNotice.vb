@@ -123,8 +123,8 @@ Public Class BP_ProposalNotice
 
             miId = CInt(AddData(SqlString.ToString, "BP_ProposalNotice", "DataSource"))
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_ProposalNotice", "Save", ex.Message)
+            Throw
         End Try
     End Function
     Public Function Update()
@@ -152,6 +152,7 @@ Public Class BP_ProposalNotice
         Catch ex As Exception
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_ProposalNotice", "Delete", ex.Message)
             RollBackTrans(lbTrans, "TCDataSource")
+            Throw
         Finally
             lsSql = Nothing
         End Try
@@ -170,6 +171,7 @@ Public Class BP_ProposalNotice
             Return lo_DataSet_G
         Catch ex As Exception
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS.BP_ProposalNotice", "BP_ProposalNotice", "GetDetailsByProposalId", ex.Message)
+            Throw
         Finally
             sSql = Nothing
             lo_DataSet_G = Nothing
@@ -189,9 +191,10 @@ Public Class BP_ProposalNotice
             End If
             lo_DataSet_G = GetData(lsSql_G, , , "TCDataSource")
             If lo_DataSet_G.Tables(0).Rows.Count > 0 Then Call Ini_BP_ProposalNotice(lo_DataSet_G.Tables(0).Rows(0))
-
+            Return lo_DataSet_G
         Catch ex As Exception
             ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_ProposalNotice", "GetDetailsById", ex.Message)
+            Throw
         Finally
             lsSql_G = Nothing
             lo_DataSet_G = Nothing
