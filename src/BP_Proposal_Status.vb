@@ -243,7 +243,7 @@ Public Class BP_Proposal_Status
     End Property
     Public ReadOnly Property DwgStatus() As enProposalScrutiny
         Get
-            Return iDwgStatus = enProposalScrutiny.Drawing
+            Return enProposalScrutiny.Drawing
         End Get
     End Property
 
@@ -274,7 +274,7 @@ Public Class BP_Proposal_Status
     End Property
     Public ReadOnly Property DocStatus() As enProposalScrutiny
         Get
-            Return iDocStatus = enProposalScrutiny.Document
+            Return enProposalScrutiny.Document
         End Get
     End Property
     Public Property DocSubStatus() As Integer
@@ -287,7 +287,7 @@ Public Class BP_Proposal_Status
     End Property
     Public ReadOnly Property SiteStatus() As enProposalScrutiny
         Get
-            Return iSiteStatus = enProposalScrutiny.SiteVisit
+            Return enProposalScrutiny.SiteVisit
         End Get
     End Property
     Public Property SiteSubStatus() As Integer
@@ -300,7 +300,7 @@ Public Class BP_Proposal_Status
     End Property
     Public ReadOnly Property PaymentStatus() As enProposalScrutiny
         Get
-            Return iPaymentStatus = enProposalScrutiny.Payment
+            Return enProposalScrutiny.Payment
         End Get
     End Property
     Public Property PaymentSubStatus() As Integer
@@ -313,12 +313,12 @@ Public Class BP_Proposal_Status
     End Property
     Public ReadOnly Property OtherStatus() As enProposalScrutiny
         Get
-            Return iOtherStatus = enProposalScrutiny.Other
+            Return enProposalScrutiny.Other
         End Get
     End Property
     Public ReadOnly Property MiscRejectionStatus() As enProposalScrutiny
         Get
-            Return iMiscRejectionStatus = enProposalScrutiny.MiscRejection
+            Return enProposalScrutiny.MiscRejection
         End Get
     End Property
     Public Property OtherSubStatus() As Integer
@@ -970,6 +970,7 @@ Public Class BP_Proposal_Status
             clsDataAccessFunctions.RollBackTrans(bTrans, "DataSource")
 
             clsFunctions.ErrorLog(System.DateTime.Today, "RALNETEC.BPAMS", "BP_Proposal_Status", "Add", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -1370,7 +1371,7 @@ Public Class BP_Proposal_Status
                         lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
                     End If
                 ElseIf psSubState = enProposalScrutiny.MiscRejection Then
-                    lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psSubState).Append(") ")
+                    lsSQL.Append(" AND BPS.MiscRejectionStatus IN (").Append(psSubState).Append(") ")
                     If psFinalState <> "" Then
                         lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psFinalState).Append(") ")
                     End If
@@ -1662,7 +1663,7 @@ Public Class BP_Proposal_Status
                     lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
                 End If
             ElseIf psSubState = enProposalScrutiny.MiscRejection Then
-                lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psSubState).Append(") ")
+                lsSQL.Append(" AND BPS.MiscRejectionStatus IN (").Append(psSubState).Append(") ")
                 If psFinalState <> "" Then
                     lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psFinalState).Append(") ")
                 End If
@@ -1813,7 +1814,7 @@ Public Class BP_Proposal_Status
                     lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
                 End If
             ElseIf psSubState = enProposalScrutiny.MiscRejection Then
-                lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psSubState).Append(") ")
+                lsSQL.Append(" AND BPS.MiscRejectionStatus IN (").Append(psSubState).Append(") ")
                 If psFinalState <> "" Then
                     lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psFinalState).Append(") ")
                 End If
@@ -1888,7 +1889,7 @@ Public Class BP_Proposal_Status
 
 
                     strSQL = ""
-                    strSQL = "Select dbo.getHoliday('" & ldDate & "','" & ldtStartDate & "')"
+                    strSQL = "Select dbo.getHoliday('" & ldtStartDate & "','" & ldDate & "')"
                     liNumberOfDaysToAdd = clsDataAccessFunctions.GetValue(strSQL)
                     If liNumberOfDaysToAdd > 0 Then
                         ldtStartDate = DateAdd(DateInterval.Day, -liNumberOfDaysToAdd, ldtStartDate)
