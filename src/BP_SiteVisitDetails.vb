@@ -33,6 +33,7 @@ Public Class BP_SiteVisitDetails
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_SiteVisitDetails", "SaveSitevistCheckList", ex.Message)
             RollBackTrans(IsBeginTrans, DataAccess.DataBaseName)
+            Throw
         Finally
             lsSqlSbmt = Nothing
         End Try
@@ -58,7 +59,7 @@ Public Class BP_SiteVisitDetails
                 liSiteVisitNo = piSiteVisitNo
             End If
             If lbExists = 0 Then
-                SaveSitevistCheckList(pyProposalID, pySiteVisitID, pyChecked, plRemarks, abVerifiedFlag, pyValue, piSiteRecordId, 1, 0, 0, 0, 0, "")
+                SaveSitevistCheckList(pyProposalID, pySiteVisitID, pyChecked, plRemarks, abVerifiedFlag, pyValue, piSiteRecordId, If(piSiteVisitNo > 0, piSiteVisitNo, 1), piPMActivityId, piViolationArea, piViolationRate, piViolationCharges, psDocPath)
                 Exit Function
             End If
 
@@ -475,7 +476,11 @@ Public Class BP_SiteVisitDetails
             Dim lsVal As String
             For Each lsVal In lsType
                 If lsVal <> "" Then
-                    lsDocList = lsDocList.Replace(lsVal, CInt(0))
+                    Dim lsParts() As String = lsDocList.Split(","c)
+                    For j As Integer = 0 To lsParts.Length - 1
+                        If lsParts(j) = lsVal Then lsParts(j) = "0"
+                    Next
+                    lsDocList = String.Join(",", lsParts)
                 End If
             Next
             getNotReqDocListByChkTyp = lsDocList
