@@ -57,6 +57,7 @@ Public Class BP_SiteVisitMaster
             Return clsDataAccessFunctions.GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_SiteVisitMaster", "fillSiteVisitCheckList", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try
