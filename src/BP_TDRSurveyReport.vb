@@ -407,6 +407,7 @@ Public Class BP_TDRSurveyReport
             End If
 
         Catch ex As Exception
+            SurveyID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "GetSurveyDetails", ex.Message)
         Finally
             ldtbList = Nothing
@@ -522,12 +523,14 @@ Public Class BP_TDRSurveyReport
             RALNETEC.DataAccess.clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
 
             lbTransFlag = True
-            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(lbTransFlag, "DataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(lbTransFlag, "TCDataSource")
+            Return True
 
         Catch ex As Exception
             lbTransFlag = True
-            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbTransFlag, "DataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbTransFlag, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "Update", ex.Message)
+            Return False
 
         End Try
 
