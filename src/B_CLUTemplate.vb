@@ -238,8 +238,8 @@ Public Class B_CLUTemplate
             miId = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_CLUTemplate", "DataSource", Nothing)
 
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_CLUTemplate", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
     Public Function Update()
@@ -282,6 +282,7 @@ Public Class B_CLUTemplate
             If loDs.Tables(0).Rows.Count > 0 Then
                 Me.Ini_PlotDetails(loDs.Tables(0).Rows(0))
             End If
+            Return loDs
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_CLUTemplate", "GetDetailsByProposalId", ex.Message)
