@@ -875,7 +875,7 @@ Public Class B_Colony_Plots
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_Colony_Plots", "GetPlotDetailsById", ex.Message)
         Finally
-            lodsPlotDetail.Dispose()
+            If lodsPlotDetail IsNot Nothing Then lodsPlotDetail.Dispose()
             lodsPlotDetail = Nothing
             lsSql = Nothing
         End Try
@@ -912,7 +912,7 @@ Public Class B_Colony_Plots
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_Colony_Plots", "GetPlotDetailByProposalID", ex.Message)
         Finally
-            lodsPlotDetail.Dispose()
+            If lodsPlotDetail IsNot Nothing Then lodsPlotDetail.Dispose()
             lodsPlotDetail = Nothing
             lsSql = Nothing
         End Try
@@ -1230,7 +1230,7 @@ Public Class B_Colony_Plots
             ' square brackets. "PlotName, PlotArea" passes. "PlotName;" fails and the list comes
             ' back unsorted.
             If Trim(psSortBy) <> "" AndAlso System.Text.RegularExpressions.Regex.IsMatch(psSortBy, "^[\w\.\,\s\[\]]+$") Then
-                lsSql = lsSql & " Order By  " & psSortBy & " " & psOrderBy
+                lsSql = lsSql & " Order By  " & psSortBy & If(System.Text.RegularExpressions.Regex.IsMatch(psSortBy, "\s(ASC|DESC)\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase), "", " " & psOrderBy)
             End If
 
             lodsPlotList = GetData(lsSql, , , "TCDataSource")
