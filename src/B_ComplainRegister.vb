@@ -182,11 +182,12 @@ Public Class B_ComplainRegister
                    GetQuote(ResolvedBy, False) & "," & _
                    GetQuote(Remarks, False) & "," & _
                    LocationId & ")"
-            ' Id is set from the value AddData returns. If anything throws, the error is only
-            ' logged and Id keeps its previous value.
+            ' Id is set from the value AddData returns. If anything throws, the error is logged
+            ' and passed on to the caller, and Id keeps its previous value.
             Me.Id = AddData(lsSQL, "B_ComplainRegister", "DataSource", Nothing)
         Catch lopexp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS ", "B_ComplainRegister", "Save", lopexp.Message)
+            Throw
         End Try
     End Function
 
