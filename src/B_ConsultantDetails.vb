@@ -307,7 +307,7 @@ Public Class B_ConsultantDetails
         Catch exc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ConsultantDetails", "GetConsultantDetailsById", exc.Message)
         Finally
-            lodsDataSet.Dispose()
+            If Not lodsDataSet Is Nothing Then lodsDataSet.Dispose()
             lodsDataSet = Nothing
             lsSQL = Nothing
         End Try
@@ -333,7 +333,7 @@ Public Class B_ConsultantDetails
         Catch exc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ConsultantDetails", "GetDetailByConsultantId", exc.Message)
         Finally
-            lodsDataSet.Dispose()
+            If Not lodsDataSet Is Nothing Then lodsDataSet.Dispose()
             lodsDataSet = Nothing
             lsSQL = Nothing
         End Try
@@ -358,7 +358,7 @@ Public Class B_ConsultantDetails
         Catch exc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ConsultantDetails", "GetMyDetails", exc.Message)
         Finally
-            lodsDataSet.Dispose()
+            If Not lodsDataSet Is Nothing Then lodsDataSet.Dispose()
             lodsDataSet = Nothing
             lsSQL = Nothing
         End Try
@@ -387,7 +387,7 @@ Public Class B_ConsultantDetails
         Catch exc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ConsultantDetails", "GetConsultantDetailsByProposalID", exc.Message)
         Finally
-            lodsDataSet.Dispose()
+            If Not lodsDataSet Is Nothing Then lodsDataSet.Dispose()
             lodsDataSet = Nothing
             lsSQL = Nothing
         End Try
@@ -441,6 +441,7 @@ Public Class B_ConsultantDetails
             clsDataAccessFunctions.CommitTrans(lbStartedTrans, "DataSource")
         Catch exc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ConsultantDetails", "Update", exc.Message)
+            clsDataAccessFunctions.RollBackTrans(lbStartedTrans, "DataSource")
             Throw exc
         Finally
             lsSQL = Nothing
