@@ -1,4 +1,5 @@
 Imports System.Text
+Imports System.Globalization
 Imports RALNETEC.DataAccess
 
 ''' <summary>
@@ -87,7 +88,7 @@ Public Class B_DcsReqBuilding
         Dim lbBoolTrans As Boolean
         Try
             lsSql.Append("Insert Into B_DcsReqBuilding ").Append(" ( ProposalID, BuArea, CoolingArea, CoolingVolume, VentiltionVolume, TotlRequirement )").Append(" Values (")
-            lsSql.Append(mlProposalID).Append(",").Append(mlBuArea).Append(",").Append(mlCoolingArea).Append(",").Append(mlCoolingVolume).Append(",").Append(mlVentiltionVolume).Append(",").Append(mlTotlRequirement).Append(")")
+            lsSql.Append(mlProposalID).Append(",").Append(mlBuArea.ToString(CultureInfo.InvariantCulture)).Append(",").Append(mlCoolingArea.ToString(CultureInfo.InvariantCulture)).Append(",").Append(mlCoolingVolume.ToString(CultureInfo.InvariantCulture)).Append(",").Append(mlVentiltionVolume.ToString(CultureInfo.InvariantCulture)).Append(",").Append(mlTotlRequirement.ToString(CultureInfo.InvariantCulture)).Append(")")
             ' The flag from BeginTrans is handed back to CommitTrans or RollBackTrans, so it
             ' must be set before any call that can fail.
             lbBoolTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
@@ -179,7 +180,7 @@ Public Class B_DcsReqBuilding
     Public Function UpdateDcsReqBuilding()
         Dim lsSQl As New StringBuilder
         Try
-            lsSQl.Append(" UPDate B_DcsReqBuilding set  ").Append(" ProposalID  = ").Append(mlProposalID).Append(",").Append(" BuArea = ").Append(BuArea).Append(",").Append(" CoolingArea = ").Append(CoolingArea).Append(",").Append(" CoolingVolume = ").Append(CoolingVolume).Append(",").Append(" VentiltionVolume  = ").Append(VentiltionVolume).Append(",").Append(" TotlRequirement = ").Append(TotlRequirement)
+            lsSQl.Append(" UPDate B_DcsReqBuilding set  ").Append(" ProposalID  = ").Append(mlProposalID).Append(",").Append(" BuArea = ").Append(BuArea.ToString(CultureInfo.InvariantCulture)).Append(",").Append(" CoolingArea = ").Append(CoolingArea.ToString(CultureInfo.InvariantCulture)).Append(",").Append(" CoolingVolume = ").Append(CoolingVolume.ToString(CultureInfo.InvariantCulture)).Append(",").Append(" VentiltionVolume  = ").Append(VentiltionVolume.ToString(CultureInfo.InvariantCulture)).Append(",").Append(" TotlRequirement = ").Append(TotlRequirement.ToString(CultureInfo.InvariantCulture))
             lsSQl.Append(" where Id  = ").Append(Id)
             clsDataAccessFunctions.UpdateData(lsSQl.ToString, "TCDataSource", Nothing)
         Catch ex As Exception
