@@ -150,7 +150,7 @@ Public Class B_DepartmentRemarks
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_DepartmentRemarks", "GetDepartmentRemarkById", ex.Message)
         Finally
-            lds.Dispose()
+            If lds IsNot Nothing Then lds.Dispose()
             lds = Nothing
             lsSql = Nothing
         End Try
@@ -193,7 +193,7 @@ Public Class B_DepartmentRemarks
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_DepartmentRemarks", "GetRemarksByProposalID", ex.Message)
         Finally
-            lds.Dispose()
+            If lds IsNot Nothing Then lds.Dispose()
             lds = Nothing
             lsSql = Nothing
         End Try
@@ -360,6 +360,7 @@ Public Class B_DepartmentRemarks
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_DepartmentRemarks", "DeleteByProposalID", ex.Message)
             RollBackTrans(lbTrans)
+            Throw
         Finally
             lsSql = Nothing
         End Try
