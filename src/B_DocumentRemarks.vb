@@ -127,8 +127,8 @@ Public Class B_DocumentRemarks
 
 
         Catch Excep As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_DocumentRemarks", "Save", Excep.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 #End Region
