@@ -137,8 +137,8 @@ Public Class B_Draftman
 
 
         Catch Excep As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_Draftman", "Save", Excep.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 #End Region
@@ -211,7 +211,8 @@ Public Class B_Draftman
                 Ini_Process(loDataSet.Tables(0).Rows(0))
             End If
         Catch Excep As Exception
-            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_Draftman", "GetAllDraftMan", Excep.Message)
+            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_Draftman", "GetMyDetail", Excep.Message)
+            Throw Excep
         Finally
             lsSql = Nothing
             loDataSet = Nothing
