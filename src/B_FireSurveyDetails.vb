@@ -471,6 +471,7 @@ Public Class B_FireSurveyDetails
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_FirmDetails", "GetFirmDetailById", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
 
@@ -500,6 +501,7 @@ Public Class B_FireSurveyDetails
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_FirmDetails", "GetFirmDetailById", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
 
@@ -527,6 +529,7 @@ Public Class B_FireSurveyDetails
             Return dtFireSurvey
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_FirmDetails", "GetFireSurveyList", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             dtFireSurvey = Nothing
