@@ -442,6 +442,7 @@ Public Class B_FirmDetails
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_FirmDetails", "GetFirmDetailById", ex.Message)
+            Throw
         Finally
             strSQL = Nothing
             dtrData = Nothing
@@ -508,6 +509,7 @@ Public Class B_FirmDetails
             GetAllFirmDetail = dtrData
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_FirmDetails", "GetAllFirmDetail", ex.Message)
+            Throw
         Finally
             strSQL = Nothing
             dtrData = Nothing
@@ -524,6 +526,7 @@ Public Class B_FirmDetails
             Return dtrData
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_FirmDetails", "GetFirmDetailByDeveloperId", ex.Message)
+            Throw
         Finally
             strSQL = Nothing
             dtrData = Nothing
