@@ -59,8 +59,8 @@ Public Class B_Firm_DeveloperMapping
             ' Id is set only here, from the value AddData returns after the insert.
             miId = RALNETEC.DataAccess.clsDataAccessFunctions.AddData(lstrSql.ToString, "B_Firm_DeveloperMapping", "DataSource", Nothing)
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             DataAccess.clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_Firm_DeveloperMapping", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
