@@ -142,6 +142,7 @@ Public Class B_GlobalSanctionData
             lbFlag = True
             clsDataAccessFunctions.RollBackTrans(lbFlag, "DataSource")
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "B_GlobalSanctionData", "Update", ex.Message)
+            Return 0
 
         Finally
 
@@ -304,8 +305,8 @@ Public Class B_GIFTSanctionedParking
 
 #Region " Functions/Methods "
     ''' <summary>
-    ''' Runs without a transaction and only logs errors, so on failure ParkingId keeps its earlier
-    ''' value and the caller is not told.
+    ''' Runs without a transaction; on failure the error is logged, ParkingId keeps its earlier
+    ''' value and 0 is returned.
     ''' </summary>
     Public Function Save()
         Dim lsSql As String
@@ -326,6 +327,7 @@ Public Class B_GIFTSanctionedParking
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_GIFTSanctionedParking", "Save", ex.Message)
+            Return 0
         End Try
 
     End Function
@@ -375,9 +377,11 @@ Public Class B_GIFTSanctionedParking
         Dim lsSql As String
         Dim lods As DataSet
         Try
-            ' The building ids reach the SQL only through SafeIdList, so just integer text goes
-            ' inside the IN list.
-            lsSql = "Select ParkingId, BuildingId, TotalBUArea, Park_ReqArea, Park_ReqNo, Car_Percent, TW_Percent, Basement_PropNo, MLP_PropNo From B_GIFTSanctionedParking Where BuildingId In (" & SafeIdList(msBuildingId) & ")"
+            ' The building ids reach the SQL only through SafeIdList, so just integer text, or NULL
+            ' when no id is valid, goes inside the IN list.
+            Dim lsIds As String = SafeIdList(msBuildingId)
+            If lsIds = "" Then lsIds = "NULL"
+            lsSql = "Select ParkingId, BuildingId, TotalBUArea, Park_ReqArea, Park_ReqNo, Car_Percent, TW_Percent, Basement_PropNo, MLP_PropNo From B_GIFTSanctionedParking Where BuildingId In (" & lsIds & ")"
             lods = clsDataAccessFunctions.GetData(lsSql, , , "TCDataSource")
             Return lods
         Catch ex As Exception
@@ -541,7 +545,8 @@ Public Class B_GIFTSanctionedFloors
 
 #Region " Functions/Methods "
     ''' <summary>
-    ''' Runs without a transaction and only logs errors; on failure FloorID keeps its earlier value.
+    ''' Runs without a transaction; on failure the error is logged, FloorID keeps its earlier value
+    ''' and 0 is returned.
     ''' FloorName goes through GetQuote while the areas are added as plain numbers.
     ''' </summary>
     Public Function Save()
@@ -563,6 +568,7 @@ Public Class B_GIFTSanctionedFloors
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_GIFTSanctionedFloors", "Save", ex.Message)
+            Return 0
         End Try
 
     End Function
@@ -611,7 +617,9 @@ Public Class B_GIFTSanctionedFloors
         Dim lsSql As String
         Dim lods As DataSet
         Try
-            lsSql = "Select FloorId, BuildingId, FloorName, ComArea, ResiArea, InstArea, TotalBUArea, DeductArea, ServiceArea From B_GIFTSanctionedFloors Where BuildingId In (" & SafeIdList(msBuildingId) & ")"
+            Dim lsIds As String = SafeIdList(msBuildingId)
+            If lsIds = "" Then lsIds = "NULL"
+            lsSql = "Select FloorId, BuildingId, FloorName, ComArea, ResiArea, InstArea, TotalBUArea, DeductArea, ServiceArea From B_GIFTSanctionedFloors Where BuildingId In (" & lsIds & ")"
             lods = clsDataAccessFunctions.GetData(lsSql, , , "TCDataSource")
             Return lods
         Catch ex As Exception
