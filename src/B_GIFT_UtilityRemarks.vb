@@ -136,6 +136,7 @@ Public Class B_GIFT_UtilityRemarks
                 miID = 0
             End If
         Catch ex As Exception
+            miID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_GIFT_UtilityRemarks", "GetRemarksByProposalId", ex.Message)
 
         Finally
