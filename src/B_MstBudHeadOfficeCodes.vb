@@ -79,8 +79,8 @@ Public Class B_MstBudHeadOfficeCodes
                     GetQuote(Me.msGLCode, False) & "," & GetQuote(Me.msFundCode, False) & "," & Me.IsActive & ")"
             miId = AddData(lsSQL.ToString, "B_MstBudHeadOfficeCodes", "DataSource", Nothing)
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_MstBudHeadOfficeCodes", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
@@ -96,6 +96,7 @@ Public Class B_MstBudHeadOfficeCodes
                 Me.Id = 0
             End If
         Catch ex As Exception
+            Me.Id = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_MstBudHeadOfficeCodes", "getOfficeHeadsByOfficeID", ex.Message)
         End Try
     End Function
