@@ -208,15 +208,16 @@ Public Class B_MstBudgetHeads
             lsSQL.Append(" Insert Into B_MstBudgetHeads ")
             lsSQL.Append(" ( BUDGETCODE, PARENTID, Iscalculated, SORTID, RATE, BUDGETHEAD, TYPE, DESCRIPTION, BudgetHeadFormula, AltText, Flag, DeptId, IsPartPayAllowed, ProcessId, IsDeposit,OrgID,AdjSeq, InstPercentage ")
             lsSQL.Append(" ) ")
-            lsSQL.Append(" Values (").Append(BudgetCode).Append(",").Append(ParentID).Append(",").Append(Iscalculated.GetHashCode()).Append(",").Append(SortID).Append(",").Append(Rate)
+            lsSQL.Append(" Values (").Append(BudgetCode).Append(",").Append(ParentID).Append(",").Append(Iscalculated.GetHashCode()).Append(",").Append(SortID).Append(",").Append(Rate.ToString(System.Globalization.CultureInfo.InvariantCulture))
             lsSQL.Append(",").Append(GetQuote(BudgetHead, False)).Append(",").Append(GetQuote(Type, False)).Append(",").Append(GetQuote(Description, False)).Append(",").Append(GetQuote(msBudgetHeadFormula, False)).Append(",").Append(GetQuote(msAltText, False))
-            lsSQL.Append(", ").Append(miFlag).Append(", ").Append(miDeptId).Append(", ").Append(miIsPartPayAllowed).Append(", ").Append(GetQuote(msProcessId, False)).Append(", ").Append(miIsDeposit).Append(",").Append(miOrgID).Append(",").Append(miAdjSeq).Append(",").Append(InstPercentage).Append(")")
+            lsSQL.Append(", ").Append(miFlag).Append(", ").Append(miDeptId).Append(", ").Append(miIsPartPayAllowed).Append(", ").Append(GetQuote(msProcessId, False)).Append(", ").Append(miIsDeposit).Append(",").Append(miOrgID).Append(",").Append(miAdjSeq).Append(",").Append(InstPercentage.ToString(System.Globalization.CultureInfo.InvariantCulture)).Append(")")
             ID = AddData(lsSQL.ToString(), "B_MstBudgetHeads", "TCDataSource", Nothing)
             CommitTrans(True, "DataSource")
 
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "B_MstBudgetHeads", "AddBudgetMaster", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -234,6 +235,7 @@ Public Class B_MstBudgetHeads
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "B_MstBudgetHeads", "DeleteBudgetMaster", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -246,8 +248,8 @@ Public Class B_MstBudgetHeads
             lbTrans = BeginTrans("DataSource")
             lsSQL = "UPDATE B_MstBudgetHeads SET "
             lsSQL += " BUDGETCODE = " & BudgetCode & "," & vbCrLf & " BUDGETHEAD = " & GetQuote(BudgetHead, False) & "," & vbCrLf & " TYPE = " & GetQuote(Type, False) & "," & vbCrLf & " DESCRIPTION = " & GetQuote(Description, False) & "," & vbCrLf & " SORTID = " & SortID
-            lsSQL += "," & vbCrLf & " Iscalculated = " & Iscalculated.GetHashCode & "," & vbCrLf & " PARENTID = " & ParentID & "," & vbCrLf & " RATE = " & Rate & "," & vbCrLf & " AltText = " & GetQuote(msAltText, False)
-            lsSQL += "," & vbCrLf & " Flag = " & miFlag & "," & vbCrLf & " DeptId = " & miDeptId & "," & vbCrLf & " ProcessId = " & GetQuote(msProcessId, False) & "," & vbCrLf & " IsDeposit = " & miIsDeposit & "," & vbCrLf & " IsPartPayAllowed = " & miIsPartPayAllowed & "," & vbCrLf & " InstPercentage = " & InstPercentage & "," & vbCrLf & " AdjSeq = " & miAdjSeq & "," & vbCrLf & " BudgetHeadFormula=" & GetQuote(BudgetHeadFormula, False)
+            lsSQL += "," & vbCrLf & " Iscalculated = " & Iscalculated.GetHashCode & "," & vbCrLf & " PARENTID = " & ParentID & "," & vbCrLf & " RATE = " & Rate.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & vbCrLf & " AltText = " & GetQuote(msAltText, False)
+            lsSQL += "," & vbCrLf & " Flag = " & miFlag & "," & vbCrLf & " DeptId = " & miDeptId & "," & vbCrLf & " ProcessId = " & GetQuote(msProcessId, False) & "," & vbCrLf & " IsDeposit = " & miIsDeposit & "," & vbCrLf & " IsPartPayAllowed = " & miIsPartPayAllowed & "," & vbCrLf & " InstPercentage = " & InstPercentage.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & vbCrLf & " AdjSeq = " & miAdjSeq & "," & vbCrLf & " BudgetHeadFormula=" & GetQuote(BudgetHeadFormula, False)
             lsSQL += " WHERE ID = " & ID
 
             UpdateData(lsSQL, "TCDataSource", Nothing)
@@ -256,6 +258,7 @@ Public Class B_MstBudgetHeads
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_MstBudgetHeads", "UpdateBudgetMaster", ex.Message)
+            Throw
         Finally
 
 
@@ -368,6 +371,7 @@ Public Class B_MstBudgetHeads
             If ldaChallanBudgetHeads.Tables(0).Rows.Count > 0 Then
                 Call Ini_BudgetMaster(ldaChallanBudgetHeads.Tables(0).Rows(0))
             End If
+            GetBudgetMasterByID = ldaChallanBudgetHeads
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_MstBudgetHeads", "GetBudgetMasterByID", ex.Message)
