@@ -443,11 +443,13 @@ Public Class B_OnlinePaymentDetails
     ''' </summary>
     Public Function Update()
         Dim sb As New StringBuilder
+        Dim blnIsSuccessful As Boolean
         Try
             sb.Append(" Update B_OnlinePaymentDetails set  ") _
             .Append(" ChallanId = ").Append(ChallanId).Append(",") _
             .Append(" FirstName =").Append(GetQuote(FirstName, False)).Append(",") _
             .Append(" LastName = ").Append(GetQuote(LastName, False)).Append(",") _
+            .Append(" EmailId = ").Append(GetQuote(EmailId, False)).Append(",") _
             .Append(" Address1 = ").Append(GetQuote(Address1, False)).Append(",") _
             .Append(" City = ").Append(GetQuote(City, False)).Append(",") _
             .Append(" mobileNo = ").Append(GetQuote(mobileNo, False)).Append(",") _
@@ -466,12 +468,12 @@ Public Class B_OnlinePaymentDetails
             .Append(" PGIToken = ").Append(GetQuote(PGIToken, False)).Append(",") _
             .Append(" ReceiptId =	 ").Append(GetQuote(ReceiptId, False))
             sb.Append(" where Id= ").Append(ID)
-            Dim blnIsSuccessful As Boolean
             blnIsSuccessful = BeginTrans("DataSource")
             RALNETEC.DataAccess.clsDataAccessFunctions.UpdateData(sb.ToString, "TCDataSource", Nothing)
 
             CommitTrans(blnIsSuccessful, "DataSource")
         Catch ex As Exception
+            RollBackTrans(blnIsSuccessful, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_OnlinePaymentDetails", "Update", ex.Message)
             Throw ex
 
@@ -529,14 +531,14 @@ Public Class B_OnlinePaymentDetails
             & "Where R.IsPostedtoERP=" & iIsPostedtoERP & " And R.ReceiptStatus=" & iReceiptStatus & " And H.PaidAmount >0 "
 
             ' Remainder line with posting key 50. Its Amount is PaymentAmount minus
-            ' GetTotalBudgetAmt for the challan. For example, a 1000 payment where
-            ' GetTotalBudgetAmt returns 900 gives a line of 100.
+            ' GetTotalReceiptBudgetAmt for that receipt. For example, a 1000 payment where
+            ' GetTotalReceiptBudgetAmt returns 900 gives a line of 100.
             sSQL = sSQL & " UNION " _
             & "Select Rownum as ""SERIAL N.O."", C.ChallanId as ChallanId," _
             & "to_char(R.PaymentDate , 'dd.mm.yyyy') as ""POSTING DATE"", to_char(R.PaymentDate, 'dd.mm.yyyy') as ""DOCUMENT DATE"" , 0 as Difference, ' ' as A," _
             & "CASE BP.BCPNO  WHEN ' ' THEN BP.TempNo  ELSE BP.BCPNO END as ""DP File No"" ," _
             & " ' ' as B,'50' as ""POSTING KEY"", ' ' as C, '350119997' as ""G/L Account"" ,'' as ""Vendor Account"", " _
-            & "(R.PaymentAmount - GetTotalBudgetAmt(C.ChallanId)) as ""Amount"", '11' as ""Fund"", " _
+            & "(R.PaymentAmount - GetTotalReceiptBudgetAmt(C.ChallanId, R.ID)) as ""Amount"", '11' as ""Fund"", " _
             & " '1000370000' as ""Fund Center"", '11106000000' as ""Functional Area"", '1000' as ""Business Area"", '' as ""Cost Center"", R.ReceiptNo as ""Assignment"", " _
             & "BP.ArchitectTypeName as ""Text"", BP.ArchitectTypeName as ""Vendor Name 1"", BP.ArchitectTypeName as ""Vendor Name 3"",'' as Address, " _
             & "'accounts@example.com' as City, '400001' as ""Pin Code"", '' as ""Bank Details"", " _
