@@ -78,7 +78,9 @@ Public Class B_PlotRoadDetails
     ''' the new value.
     ''' </summary>
     Public Function Save()
+        Dim lbStartedTrans As Boolean
         Try
+            lbStartedTrans = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             Dim lsSql As String
             lsSql = "INSERT INTO B_PlotRoadDetails(RoadName, RoadWidth, Area, RoadType, RoadCode, RoadFlag "
             lsSql = lsSql & ")" & vbCrLf & "VALUES ("
@@ -94,9 +96,9 @@ Public Class B_PlotRoadDetails
                     miRoadFlag & ")"
             miId = RALNETEC.DataAccess.clsDataAccessFunctions.AddData(lsSql, "B_PlotRoadDetails", "TCDataSource", Nothing)
 
-            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(lbStartedTrans, "TCDataSource")
         Catch loExp As Exception
-            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbStartedTrans, "TCDataSource")
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PlotRoadDetails", "Save", loExp.Message)
         Finally
         End Try
@@ -242,10 +244,10 @@ Public Class B_PlotRoadDetails
             End If
             Return IsDuplicate
         Catch loExp As Exception
-            ' After a logged error the function ends without a Return and yields False, the
-            ' same result as "not a duplicate".
+            ' After a logged error the function returns True, the same result as "duplicate",
+            ' so an unchecked name is not accepted.
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_PlotRoadDetails", "CheckForUniqueRoadName", loExp.Message)
-
+            Return True
         End Try
     End Function
 
