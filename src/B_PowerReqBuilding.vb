@@ -2,6 +2,7 @@ Option Explicit On
 
 Imports System.Data
 Imports System.Data.OracleClient
+Imports System.Globalization
 Imports System.Text
 Imports RALNETEC.DataAccess.clsDataAccessFunctions
 Imports RALNETEC.DataAccess.clsFunctions
@@ -141,10 +142,10 @@ Public Class B_PowerReqBuilding
             lsSQL.Append(" (ProposalID, LightLoad,PowerLoad, WaterpumpLoad, LiftescLoad,VentillationcoLoad,MiscpowerReq,TotalpowerReq,CarpetArea,BuiltUpArea )")
             lsSQL.Append(" Values (")
             ' The values follow the column list above, so CarpetArea comes before BuiltUpArea
-            ' here; reorder both lists together. Each number is written in the current
-            ' culture's format. The list only splits correctly when no value is written with a
-            ' comma, because commas separate the values.
-            lsSQL.Append(mlProposalID & "," & mlLightLoad & "," & mlPowerLoad & "," & mlWaterpumpLoad & "," & mlLiftescLoad & "," & mlVentillationcoLoad & "," & mlMiscpowerReq & "," & mlTotalpowerReq & "," & CarpetArea & "," & BuiltUpArea & ")")
+            ' here; reorder both lists together. Each number is written in the invariant
+            ' culture's format, so no value contains a comma, because commas separate the
+            ' values.
+            lsSQL.Append(mlProposalID & "," & mlLightLoad.ToString(CultureInfo.InvariantCulture) & "," & mlPowerLoad.ToString(CultureInfo.InvariantCulture) & "," & mlWaterpumpLoad.ToString(CultureInfo.InvariantCulture) & "," & mlLiftescLoad.ToString(CultureInfo.InvariantCulture) & "," & mlVentillationcoLoad.ToString(CultureInfo.InvariantCulture) & "," & mlMiscpowerReq.ToString(CultureInfo.InvariantCulture) & "," & mlTotalpowerReq.ToString(CultureInfo.InvariantCulture) & "," & CarpetArea.ToString(CultureInfo.InvariantCulture) & "," & BuiltUpArea.ToString(CultureInfo.InvariantCulture) & ")")
             ' The statement is fully built before the transaction starts, so only the insert
             ' can fail while the transaction is open. The returned flag goes to CommitTrans
             ' and RollBackTrans. If BeginTrans throws, the flag is still False.
@@ -189,7 +190,7 @@ Public Class B_PowerReqBuilding
             ' missing row sets it to 0.
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PowerReqBuilding", "GetPowerReqBuildingById", loExp.Message)
         Finally
-            oDS.Dispose()
+            If oDS IsNot Nothing Then oDS.Dispose()
             oDS = Nothing
             lsSQL = Nothing
         End Try
@@ -228,7 +229,7 @@ Public Class B_PowerReqBuilding
 
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PowerReqBuilding", "GetAllPowerReqBuilding", loExp.Message)
         Finally
-            lsDs.Dispose()
+            If lsDs IsNot Nothing Then lsDs.Dispose()
             lsDs = Nothing
             lsSQL = Nothing
         End Try
@@ -243,15 +244,15 @@ Public Class B_PowerReqBuilding
         Try
             lsSQL.Append(" UPDate B_PowerReqBuilding set  ")
             lsSQL.Append(" ProposalID  = ").Append(mlProposalID).Append(",")
-            lsSQL.Append(" LightLoad = ").Append(LightLoad).Append(",")
-            lsSQL.Append(" PowerLoad  = ").Append(PowerLoad).Append(",")
-            lsSQL.Append(" WaterpumpLoad = ").Append(WaterpumpLoad).Append(",")
-            lsSQL.Append(" LiftescLoad   = ").Append(LiftescLoad).Append(",")
-            lsSQL.Append(" VentillationcoLoad = ").Append(VentillationcoLoad).Append(",")
-            lsSQL.Append(" MiscpowerReq = ").Append(MiscpowerReq).Append(",")
-            lsSQL.Append(" TotalpowerReq = ").Append(TotalpowerReq).Append(",")
-            lsSQL.Append(" BuiltUpArea = ").Append(BuiltUpArea).Append(",")
-            lsSQL.Append(" CarpetArea  = ").Append(CarpetArea)
+            lsSQL.Append(" LightLoad = ").Append(LightLoad.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" PowerLoad  = ").Append(PowerLoad.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" WaterpumpLoad = ").Append(WaterpumpLoad.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" LiftescLoad   = ").Append(LiftescLoad.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" VentillationcoLoad = ").Append(VentillationcoLoad.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" MiscpowerReq = ").Append(MiscpowerReq.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" TotalpowerReq = ").Append(TotalpowerReq.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" BuiltUpArea = ").Append(BuiltUpArea.ToString(CultureInfo.InvariantCulture)).Append(",")
+            lsSQL.Append(" CarpetArea  = ").Append(CarpetArea.ToString(CultureInfo.InvariantCulture))
 
             ' Only the row whose Id matches this object's Id changes. ProposalID is rewritten
             ' as well, so an update can move the row to another proposal.
