@@ -127,7 +127,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetAffedavitList", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -148,7 +148,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetTotalNoOfYearCount", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -165,7 +165,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetTotalNoOfYears", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -188,7 +188,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetDetailsById", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -281,7 +281,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetProposalAffedavitList", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -488,7 +488,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetAffidavitPendingList", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -528,7 +528,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "CheckAffidavit", ex.Message)
         Finally
-            ldtbData.Dispose()
+            If ldtbData IsNot Nothing Then ldtbData.Dispose()
             ldtbData = Nothing
             lsSQL = Nothing
         End Try
@@ -559,7 +559,7 @@ Public Class B_ProjectAffidavits
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetAffidavitByStatus", ex.Message)
         Finally
-            ldtsData.Dispose()
+            If ldtsData IsNot Nothing Then ldtsData.Dispose()
             ldtsData = Nothing
             lsSQL = Nothing
         End Try
