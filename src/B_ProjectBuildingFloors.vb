@@ -329,8 +329,9 @@ Public Class B_ProjectBuildingFloors
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildingFloors", "GetDetailByFloorId", ex.Message)
+            miFloorId = 0
         Finally
-            lDataSet.Dispose()
+            If lDataSet IsNot Nothing Then lDataSet.Dispose()
             lDataSet = Nothing
             lsbSql = Nothing
         End Try
@@ -347,7 +348,7 @@ Public Class B_ProjectBuildingFloors
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildingFloors", "GetBuildingFloorsByBuildingId", ex.Message)
         Finally
-            lDataSet.Dispose()
+            If lDataSet IsNot Nothing Then lDataSet.Dispose()
             lDataSet = Nothing
             lsbSql = Nothing
         End Try
@@ -415,6 +416,7 @@ Public Class B_ProjectBuildingFloors
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildingFloors", "DeleteByFloorID", ex.Message)
             RollBackTrans(lbRetValue, "TCDataSource")
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -454,6 +456,7 @@ Public Class B_ProjectBuildingFloors
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetTotalFloorArea", ex.Message)
+            Throw
 
         End Try
 
@@ -475,6 +478,7 @@ Public Class B_ProjectBuildingFloors
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetTotalFloorArea", ex.Message)
+            Throw
 
         End Try
 
