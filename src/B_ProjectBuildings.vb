@@ -473,7 +473,7 @@ Public Class B_ProjectBuildings
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetProjectBuildingsById", ex.Message)
         Finally
-            DsProjectBuildings.Dispose()
+            If DsProjectBuildings IsNot Nothing Then DsProjectBuildings.Dispose()
             DsProjectBuildings = Nothing
             lsSql = Nothing
         End Try
@@ -512,7 +512,7 @@ Public Class B_ProjectBuildings
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetByColonyID", ex.Message)
 
         Finally
-            DsPlots.Dispose()
+            If DsPlots IsNot Nothing Then DsPlots.Dispose()
             DsPlots = Nothing
             lsSql = Nothing
         End Try
@@ -627,7 +627,7 @@ Public Class B_ProjectBuildings
 
             ' -1 for plot or proposal, and a blank name, each leave that filter out.
             If miPlotId <> -1 Then
-                lsSql.Append(" AND PlotId = ").Append(miPlotId)
+                lsSql.Append(" AND Isnull(PlotId,0) = ").Append(miPlotId)
             End If
             If miProposalID <> -1 Then
                 lsSql.Append(" AND ProposalId = ").Append(miProposalID)
@@ -658,7 +658,7 @@ Public Class B_ProjectBuildings
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetAllProjectBuildings", ex.Message)
         Finally
-            DsProjectBuildings.Dispose()
+            If DsProjectBuildings IsNot Nothing Then DsProjectBuildings.Dispose()
             DsProjectBuildings = Nothing
             lsSql = Nothing
         End Try
@@ -800,7 +800,7 @@ Public Class B_ProjectBuildings
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetMaxBuildingHeight", ex.Message)
         Finally
-            DsBuildings.Dispose()
+            If DsBuildings IsNot Nothing Then DsBuildings.Dispose()
             DsBuildings = Nothing
             lsSql = Nothing
         End Try
@@ -830,7 +830,7 @@ Public Class B_ProjectBuildings
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildings", "GetMaxFloor", ex.Message)
         Finally
-            DsBuildings.Dispose()
+            If DsBuildings IsNot Nothing Then DsBuildings.Dispose()
             DsBuildings = Nothing
             lsSql = Nothing
         End Try
