@@ -65,10 +65,9 @@ Partial Public Class B_ProjectDetails
             sqlparam.Add("@OwnerPincode", New RALNETEC.DataAccess.DBParameter("@OwnerPincode", DbType.String, IIf(IsDBNull(Me.OwnerPincode) Or Me.OwnerPincode = Nothing, "", Me.OwnerPincode)))
             sqlparam.Add("@CaseDept", New RALNETEC.DataAccess.DBParameter("@CaseDept", DbType.String, IIf(IsDBNull(Me.CaseDept) Or Me.CaseDept = Nothing, "", Me.CaseDept)))
             ' Year 1 means the date was never set, and it is saved as 1900-01-01 instead. Any
-            ' other date is sent as a month-first text with the time fixed at midnight, so the
-            ' time of day is always dropped. A date-typed parameter carries this text, so it
-            ' relies on the provider reading month-day-year order.
-            sqlparam.Add("@ApprovedOn", New RALNETEC.DataAccess.DBParameter("@ApprovedOn", DbType.Date, IIf(IsDBNull(Me.mdtApprovedOn) Or Me.mdtApprovedOn = Nothing Or Me.mdtApprovedOn.Year = 1, "1900-01-01", Me.mdtApprovedOn.ToString("MM-dd-yyyy 00:00:00.000"))))
+            ' other date is sent as a date value with the time fixed at midnight, so the
+            ' time of day is always dropped.
+            sqlparam.Add("@ApprovedOn", New RALNETEC.DataAccess.DBParameter("@ApprovedOn", DbType.Date, IIf(IsDBNull(Me.mdtApprovedOn) Or Me.mdtApprovedOn = Nothing Or Me.mdtApprovedOn.Year = 1, New Date(1900, 1, 1), Me.mdtApprovedOn.Date)))
             sqlparam.Add("@NoofSubmission", New RALNETEC.DataAccess.DBParameter("@NoofSubmission", DbType.Int32, Me.NoofSubmission))
             sqlparam.Add("@CaseTrack", New RALNETEC.DataAccess.DBParameter("@CaseTrack", DbType.String, IIf(IsDBNull(Me.CaseTrack) Or Me.CaseTrack = Nothing, "", Me.CaseTrack)))
 
@@ -197,6 +196,8 @@ Partial Public Class B_ProjectDetails
             strSQL.Append(" ,AreaSubZone	= @AreaSubZone")
             strSQL.Append(" ,PlanScrutinyType = @PlanScrutinyType")
             strSQL.Append(" ,CaseTrack = @CaseTrack")
+            strSQL.Append(" ,CaseDept = @CaseDept")
+            strSQL.Append(" ,OrgID = @OrgID")
 
             ' ProposalId alone selects the row. If no row matches, the statement changes nothing
             ' and raises no error here.
