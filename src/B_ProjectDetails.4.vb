@@ -497,7 +497,7 @@ Partial Public Class B_ProjectDetails
                     End If
 
                 ElseIf psSubState = clsEnums.enProposalScrutiny.ConstructionPeriod Then
-                    lsSQL.Append(" AND BPS.OtherStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
+                    lsSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
 
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
                     lsSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
@@ -672,7 +672,7 @@ Partial Public Class B_ProjectDetails
                 ' DESC is appended once, after the whole list. With "BP.ProposalDate,
                 ' Msg.MsgId" only Msg.MsgId sorts descending, and BP.ProposalDate still sorts
                 ' ascending.
-                If Not pbSortAscending Then
+                If Not pbSortAscending AndAlso Not RegularExpressions.Regex.IsMatch(psSortBy, "\s(ASC|DESC)\s*$", RegularExpressions.RegexOptions.IgnoreCase) Then
                     lsSQL.Append(" DESC ")
                 End If
             End If
