@@ -156,7 +156,7 @@ Partial Public Class B_ProjectDetails
                         lsQuery.Append(" AND BPS.OtherSubStatus IN (").Append(psFinalState).Append(") ")
                     End If
                 ElseIf psSubState = clsEnums.enProposalScrutiny.ConstructionPeriod Then
-                    lsQuery.Append(" AND BPS.OtherStatus IN (").Append(psFinalState).Append(") ")
+                    lsQuery.Append(" AND BPS.ConstructionPeriodStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
                     lsQuery.Append(" AND BPS.ConstructionPeriodStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.OwnershipVerification Then
