@@ -20,6 +20,7 @@ Partial Public Class B_ProjectDetails
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "DeleteByProposalID", ex.Message)
             RollBackTrans(lboolBeginTran, "TCDataSource")
+            Throw
         Finally
             strSQL = Nothing
         End Try
@@ -46,7 +47,7 @@ Partial Public Class B_ProjectDetails
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "GetDetailById", ex.Message)
         Finally
-            lDt.Dispose()
+            If lDt IsNot Nothing Then lDt.Dispose()
             lDt = Nothing
             lsbQuery = Nothing
         End Try
@@ -79,7 +80,7 @@ Partial Public Class B_ProjectDetails
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "GetDetailById", ex.Message)
         Finally
-            lDs.Dispose()
+            If lDs IsNot Nothing Then lDs.Dispose()
             lDs = Nothing
             lsbQuery = Nothing
         End Try
@@ -146,6 +147,7 @@ Partial Public Class B_ProjectDetails
             Return d_ds
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         Finally
             strSQL = Nothing
             param = Nothing
@@ -261,6 +263,7 @@ Partial Public Class B_ProjectDetails
             Return d_ds
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "_ProjectDetails", "getProjectMessages", ex.Message)
+            Throw
         Finally
             strSQL = Nothing
         End Try
