@@ -167,6 +167,7 @@ Partial Public Class B_ProjectDetails
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "getDistinctProjectMessages", ex.Message)
+            Throw
         Finally
             sbSQL = Nothing
         End Try
@@ -240,6 +241,7 @@ Partial Public Class B_ProjectDetails
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "getProposalListWithCC", ex.Message)
+            Throw
         Finally
             sbSQL = Nothing
         End Try
@@ -293,6 +295,7 @@ Partial Public Class B_ProjectDetails
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "GetFlowDetailsByDate", ex.Message)
+            Throw
         Finally
             sbSQL = Nothing
         End Try
