@@ -189,7 +189,7 @@ Partial Public Class B_ProjectDetails
                 oSqlBuilder.Append(" Order By ").Append(psSortBy)
                 ' The DESC added here binds only to the last column in the list, so "FileNo,
                 ' ProposalId" sorts FileNo ascending and ProposalId descending.
-                If Not pbSortAscending Then
+                If Not pbSortAscending AndAlso Not Regex.IsMatch(psSortBy, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
                     oSqlBuilder.Append(" DESC ")
                 End If
             End If
@@ -253,11 +253,11 @@ Partial Public Class B_ProjectDetails
             ' is returned.
             sSql = "SELECT BPDetails.FileNo,BPDetails.OwnerName,BPDetails.CaseType,BPDetails.ProposalDate,Msg.State " & _
                 "   FROM Message AS Msg" & _
-                "	INNER JOIN BP_Proposal_Status As BPStatus ON BPStatus.MsgID=Msg.MsgId" & _
-                "	INNER JOIN B_ProjectDetails As BPDetails ON BPDetails.ProposalId=BPStatus.ProposalID " & _
+                "	INNER JOIN " & clsFunctions.GetDatabaseName("TCDataSource") & "." & clsDataAccessFunctions.DBUser & "BP_Proposal_Status As BPStatus ON BPStatus.MsgID=Msg.MsgId" & _
+                "	INNER JOIN " & clsFunctions.GetDatabaseName("TCDataSource") & "." & clsDataAccessFunctions.DBUser & "B_ProjectDetails As BPDetails ON BPDetails.ProposalId=BPStatus.ProposalID " & _
                 "  INNER JOIN" & _
                 "            (SELECT DISTINCT ProposalID FROM " & _
-                "                   B_ProposalChallans WHERE ChallanType IN (" & GetInList(psChallanType) & ") AND PaymentStatus=0) As BPChallans ON BPChallans.ProposalID=BPStatus.ProposalID" & _
+                "                   " & clsFunctions.GetDatabaseName("TCDataSource") & "." & clsDataAccessFunctions.DBUser & "B_ProposalChallans WHERE ChallanType IN (" & GetInList(psChallanType) & ") AND PaymentStatus=0) As BPChallans ON BPChallans.ProposalID=BPStatus.ProposalID" & _
                 "   WHERE Msg.State=1 "
             Return clsDataAccessFunctions.GetData(sSql, "", Nothing, "DataSource", Nothing).Tables(0)
         Catch ex As Exception
@@ -288,7 +288,7 @@ Partial Public Class B_ProjectDetails
             ElseIf penSerarchBy = enSearchBy.TempFileNo Then
                 sSqlBuilder.Append(" AND (PD.TEMPNO Like '%" & psSearchText.Trim().Replace("'", "''") & "%')")
             End If
-            odsData = clsDataAccessFunctions.GetData(sSqlBuilder.ToString(), "", Nothing, "TCDataSource", Nothing)
+            odsData = clsDataAccessFunctions.GetData(sSqlBuilder.ToString(), "", Nothing, psDataSource, Nothing)
             Return odsData
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "GetDetailByFileNo", ex.Message)
