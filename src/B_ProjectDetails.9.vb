@@ -198,7 +198,11 @@ Partial Public Class B_ProjectDetails
             End If
             sSQL.Append(" Inner Join  B_SiteInformation AS A1 ON A1.ProposalID = BP.ProposalId  ")
             sSQL.Append(" INNER JOIN" & vbTab & "PM_ActivitySchedule PM on PM.ProjectID = BP.ProposalId  ")
-            sSQL.Append(" Inner Join  Message AS Msg ON Msg.MsgId = PM.MessageID  AND Msg.IsWorkIntiated=" & IsWorkIntiated.GetHashCode)
+            sSQL.Append(" Inner Join  Message AS Msg ON Msg.MsgId = PM.MessageID ")
+            If IsWorkIntiated <> clsEnums.enStageOfWork.NA Then
+                sSQL.Append(" AND Msg.IsWorkIntiated=" & IsWorkIntiated.GetHashCode)
+            End If
+            sSQL.Append(" AND Msg.MsgTypId= ").Append(psMsgType).Append(" And Msg.MsgSubTypId= ").Append(psMsgSubTypId)
             If IsApplicant = True Then
                 sSQL.Append("    AND Msg.MsgSrcId =  " & piAssignedTo)
             End If
@@ -214,6 +218,7 @@ Partial Public Class B_ProjectDetails
             sSQL.Append(" LEFT OUTER JOIN OrgPerson__Info AS OrgP ON Msg.MsgSrcId = OrgP.Id AND Msg.MsgSrcClsId = OrgP.ClsId   ")
             sSQL.Append(" LEFT OUTER JOIN Record$Location AS RL ON RL.LocationID = BP.CreatedOfficeId   ")
             sSQL.Append(" LEFT OUTER JOIN Person AS P ON P.PersonId = (CASE BP.ConsultantID WHEN 0 THEN BP.ApplicantId ELSE BP.ConsultantID END)   ")
+            sSQL.Append(" WHERE 1=1 ")
 
             If Trim(psActivityCode) <> "" Then
                 sSQL.Append(" And PM.ActivityCode = '").Append(Replace(psActivityCode, "'", "''")).Append("'")
