@@ -915,9 +915,9 @@ Partial Public Class B_ProjectDetails
             ' @FileNo is added a single time even though the query uses it twice.
             htIn.Add("@MobileNo", New DBParameter("@MobileNo", DbType.String, MobileNo))
             htIn.Add("@FileNo", New DBParameter("@FileNo", DbType.String, FileNo))
-            ' CONVERT(varchar(5)) gives each id at most five characters, so this format holds only
-            ' for ids up to 99999.
-            strSQL.Append("SELECT CONVERT(varchar(5),ProposalId)+'#'+CONVERT(varchar(5),DocID)+'#'+CONVERT(varchar(5),ApplicantID)")
+            ' CONVERT(varchar(11)) gives each id up to eleven characters, enough for any int value,
+            ' sign included.
+            strSQL.Append("SELECT CONVERT(varchar(11),ProposalId)+'#'+CONVERT(varchar(11),DocID)+'#'+CONVERT(varchar(11),ApplicantID)")
             ' The file number is compared with both TempNo and FileNo, so either number finds the
             ' case. The mobile number is matched as an exact string against Owner_ContactNo and
             ' must be in the same form as stored. If several rows match, the first one returned is
@@ -939,7 +939,7 @@ Partial Public Class B_ProjectDetails
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectDetails", "GetDetailById", ex.Message)
         Finally
-            dsTemp.Dispose()
+            If dsTemp IsNot Nothing Then dsTemp.Dispose()
             dsTemp = Nothing
             strSQL = Nothing
             htIn = Nothing
