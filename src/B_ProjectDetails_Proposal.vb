@@ -277,7 +277,7 @@ Partial Public Class B_ProjectDetails
                     If psFinalState <> "" Then strSQL.Append(" AND BPS.OtherSubStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
 
                 ElseIf psSubState = clsEnums.enProposalScrutiny.ConstructionPeriod Then
-                    strSQL.Append(" AND BPS.OtherStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
+                    strSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
                     strSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.OwnershipVerification Then
@@ -380,7 +380,7 @@ Partial Public Class B_ProjectDetails
                 strSQL.Append(" Order By ").Append(psSortBy)
                 ' DESC is the default. For example, "ProposalId" with pbSortAscending False
                 ' appends " Order By ProposalId DESC ".
-                If pbSortAscending = False Then strSQL.Append(" DESC ")
+                If pbSortAscending = False AndAlso Not Regex.IsMatch(psSortBy, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then strSQL.Append(" DESC ")
             End If
 
             GetDistinctProposalList = clsDataAccessFunctions.GetData(strSQL.ToString, "", Nothing, psDataSource, objSQLParams).Tables(0)
