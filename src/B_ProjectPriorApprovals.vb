@@ -114,8 +114,8 @@ Public Class B_ProjectPriorApprovals
             lsSQL.Append(" )")
             miAPID = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_ProjectPriorApprovals", "DataSource", Nothing)
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_ProjectPriorApprovals", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
