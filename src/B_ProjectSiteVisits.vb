@@ -200,6 +200,7 @@ Public Class B_ProjectSiteVisits
         Dim liCnt As Integer
         Dim vsVisitedByName As String
         Try
+            lbActiveTrans = BeginTrans()
 
             If isStatusUpdateRequired = True Then
                 lsSQL = "Select * from B_ProjectSiteVisits Where ProposalId=" & miProposalIdValue & " And ActionId=" & miActionId
@@ -208,8 +209,8 @@ Public Class B_ProjectSiteVisits
                 If liCnt > 0 Then
                     ' Rows for the same proposal and action are marked Cancelled before the new
                     ' row goes in, so this path leaves one live row per proposal and action. This
-                    ' runs before BeginTrans, so a failed insert is rolled back while the
-                    ' cancellation stays.
+                    ' runs inside the same transaction as the insert, so a failed insert also
+                    ' rolls back the cancellation.
                     lsSQL = "Update B_ProjectSiteVisits Set Status=" & enStatus.Cancelled & " Where ProposalId=" & miProposalIdValue & " And ActionId=" & miActionId
                     clsDataAccessFunctions.UpdateData(lsSQL.ToString)
                 End If
@@ -226,7 +227,6 @@ Public Class B_ProjectSiteVisits
                                 .Append(menStatus & "," & miVisitedBy & "," & GetQuote(msRemarks) & "," & miSiteVisitNumber & "," & GetQuote(vsVisitedByName) & "," & miVisitedByPostId & "," & miFlowId & "," _
                                  & GetQuote(PublishDate) & "," & miVisitType & "," & Me.Category.GetHashCode & "," & Me.IsArchived & ")")
 
-            lbActiveTrans = BeginTrans()
             ' On success the new row id replaces ID and is returned. Any error is logged, rolled
             ' back and reported as -1 instead of being thrown.
             miIdValue = AddData(lsb.ToString(), "B_ProjectSiteVisits")
@@ -261,7 +261,7 @@ Public Class B_ProjectSiteVisits
             If dsData.Tables(0).Rows.Count <> 0 Then
                 Ini_SiteVisitDetails(dsData.Tables(0).Rows(0))
             Else
-                miProposalId = 0
+                miProposalIdValue = 0
             End If
 
         Catch ex As Exception
@@ -324,7 +324,7 @@ Public Class B_ProjectSiteVisits
             If dsData.Tables(0).Rows.Count <> 0 Then
                 Ini_SiteVisitDetails(dsData.Tables(0).Rows(0))
             Else
-                miProposalId = 0
+                miProposalIdValue = 0
             End If
 
         Catch ex As Exception
@@ -574,13 +574,13 @@ Public Class B_ProjectSiteVisits
             .Append("Inner Join B_ProjectSiteVisits SV on SV.ProposalID=Prop.ProposalID ") _
             .Append("Inner Join Person P On P.PersonId=SV.VisitedBy ") _
             .Append(" Where P.PostID=").Append(piPersonId).Append(" And SV.Status In (").Append(ToIdList(msStatus)).Append(")")
-            ' A year of 1900 or earlier means no bound. The date goes in as text in the current
-            ' culture, with the time part as passed.
+            ' A year of 1900 or earlier means no bound. The date goes in as ISO 8601 text, with
+            ' the time part as passed.
             If pbtFromDate.Year > 1900 Then
-                sbSql.Append(" And SV.DueDate >='").Append(pbtFromDate).Append("'")
+                sbSql.Append(" And SV.DueDate >='").Append(pbtFromDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture)).Append("'")
             End If
             If pbtToDate.Year > 1900 Then
-                sbSql.Append(" And SV.DueDate <='").Append(pbtToDate).Append("'")
+                sbSql.Append(" And SV.DueDate <='").Append(pbtToDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture)).Append("'")
             End If
             If psSortBy <> "" Then
                 sbSql.Append(" Order By ").Append(CheckedSortBy(psSortBy))
