@@ -1035,7 +1035,7 @@ Public Class B_Project_AnnexureB
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_Project_AnnexureB", "GetByProposalID", ex.Message)
         Finally
-            lDataSet.Dispose()
+            If lDataSet IsNot Nothing Then lDataSet.Dispose()
             lDataSet = Nothing
             lsSQL = Nothing
         End Try
