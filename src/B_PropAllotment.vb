@@ -145,8 +145,8 @@ Public Class B_PropAllotment
 
     'Check Added On 3 Dec 2006 
     Public Function GetPriorityList(ByVal piDesignId As Integer) As Object
-        ' If the query or load fails, the error is only logged and the object is left as it
-        ' was or partly filled.
+        ' If the query or load fails, the error is only logged and Id is reset to 0; the other
+        ' properties may be left as they were or partly filled.
         Try
             Dim lsSQL As String
             Dim lDataSet As DataSet
@@ -169,6 +169,7 @@ Public Class B_PropAllotment
             End If
         Catch Exc As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PropAllotment", "GetPriorityList", Exc.Message)
+            Id = 0
         End Try
     End Function
 
@@ -189,6 +190,7 @@ Public Class B_PropAllotment
             End If
         Catch Exc As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PropAllotment", "GetDetailByPostId", Exc.Message)
+            Id = 0
         End Try
     End Function
 
@@ -209,6 +211,7 @@ Public Class B_PropAllotment
             End If
         Catch Exc As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PropAllotment", "GetMyDetails", Exc.Message)
+            Id = 0
         End Try
     End Function
 
