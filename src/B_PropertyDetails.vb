@@ -91,7 +91,7 @@ Public Class B_PropertyDetails
 #Region "Data Access Methods"
 
     ''' <summary>
-    ''' Not wrapped in a transaction. Errors are logged and not rethrown, so after a failure miId
+    ''' Not wrapped in a transaction. Errors are logged and rethrown; after a failure miId
     ''' keeps its earlier value.
     ''' </summary>
     Public Function Save()
@@ -110,6 +110,7 @@ Public Class B_PropertyDetails
             miId = clsDataAccessFunctions.AddData(lsSQL, "B_PropertyDetails", "TCDataSource", Nothing)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PropertyDetails", "Save", ex.Message)
+            Throw
         Finally
 
         End Try
@@ -117,7 +118,7 @@ Public Class B_PropertyDetails
     End Function
     ''' <summary>
     ''' ProposalId is not changed by this statement. Errors roll the transaction back and are
-    ''' logged, not rethrown.
+    ''' logged, then rethrown.
     ''' </summary>
     Public Function Update()
         Dim lbTrans As Boolean
@@ -138,6 +139,7 @@ Public Class B_PropertyDetails
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_PropertyDetails", "Update", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -159,6 +161,7 @@ Public Class B_PropertyDetails
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_PropertyDetails", "GetPropertyList", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             dts = Nothing
@@ -166,7 +169,7 @@ Public Class B_PropertyDetails
     End Function
 
     ''' <summary>
-    ''' With no matching Id the properties keep their previous values. Errors are only logged.
+    ''' With no matching Id the properties keep their previous values. Errors are logged and rethrown.
     ''' </summary>
     Public Function GetPropertyDetail(ByVal piID As Long)
         Dim lsSQL As String
@@ -179,6 +182,7 @@ Public Class B_PropertyDetails
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_PropertyDetails", "GetPropertyDetail", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             dts = Nothing
