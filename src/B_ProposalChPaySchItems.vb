@@ -118,8 +118,8 @@ Public Class B_ProposalChPaySchItems
             miItemID = AddData(lsSQL.ToString, "B_ProposalChPaySchItems")
         Catch ex As Exception
             ' Save, unlike Update, does not rethrow the caught exception object.
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(Today, "RALNETEC.BPAMS", "B_ProposalChPaySchItems", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
     ''' -----------------------------------------------------------------------------
@@ -143,8 +143,8 @@ Public Class B_ProposalChPaySchItems
             lsSQL = lsSQL & " Where ItemID=" & miItemID
             UpdateData(lsSQL.ToString)
         Catch ex As Exception
-            ' Update logs and then rethrows. Delete and the Get methods log and swallow the error,
-            ' so their callers cannot tell that a call failed.
+            ' Update logs and then rethrows. Delete and the Get methods also log and rethrow the
+            ' error, so their callers can tell that a call failed.
             ErrorLog(Today, "RALNETEC.BPAMS", "B_ProposalChPaySchItems", "Update", ex.Message)
             Throw ex
         Finally
@@ -165,6 +165,7 @@ Public Class B_ProposalChPaySchItems
             DeleteData(lsSQL)
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.B_ProposalChPaySch ", "Delete", "Delete", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -210,6 +211,7 @@ Public Class B_ProposalChPaySchItems
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.B_ProposalChPaySch", "B_ProposalChPaySchItems", "GetMyDetail", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             ldsData = Nothing
@@ -222,10 +224,11 @@ Public Class B_ProposalChPaySchItems
             lsSQL = "SELECT ItemID, SchID, BudgetID, Description, InstallmentNo, Principal, InterestRate, Penalty, TotalAmount From B_ProposalChPaySchItems Where SchID=" & miSchID
             ldsData = GetData(lsSQL, , , "TCDataSource")
             ' Clearing ldsData in Finally does not affect the reference already returned. On error
-            ' the function logs and returns Nothing.
+            ' the function logs and rethrows.
             Return ldsData
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.B_ProposalChPaySch", "B_ProposalChPaySchItems", "GetPaySchBySchID", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             ldsData = Nothing
@@ -245,6 +248,7 @@ Public Class B_ProposalChPaySchItems
             Return ldsData
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.B_ProposalChPaySch", "B_ProposalChPaySchItems", "GetTotalPricipalByBudgetId", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             ldsData = Nothing
