@@ -264,7 +264,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.BP_ChallanBudgetHeads", "B_ProposalChallanHeads", "GetAllChallanBudgetHeads", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -286,7 +286,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallanHeads", "GetChallanBudgetHead", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -312,7 +312,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallanHeads", "GetChallanBudgetHead", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -339,6 +339,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             lblnTrans = clsDataAccessFunctions.RollBackTrans(lblnTrans)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.BP_ChallanBudgetHeads", "BP_ChallanBudgetHeads", "RemoveBudgetHeadsFromChallan", exp.Message)
+            Throw
         Finally
             lsSql = Nothing
         End Try
@@ -361,6 +362,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             lblnTrans = clsDataAccessFunctions.RollBackTrans(lblnTrans)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.BP_ChallanBudgetHeads", "BP_ChallanBudgetHeads", "RemoveBudgetHeadsFromChallan", exp.Message)
+            Throw
         Finally
             lsSql = Nothing
         End Try
@@ -474,7 +476,7 @@ Public Class B_ProposalChallanHeads
                 For liCount = 0 To lobjDataTable.Rows.Count - 1
                     If (lobjDataTable.Rows(liCount)("ParentID") = 0 And (lobjDataTable.Rows(liCount)("ChildCount") > 0 Or (lobjDataTable.Rows(liCount)("AmountBySystem") + lobjDataTable.Rows(liCount)("AmountByAuthority")) > 0)) Or (((lobjDataTable.Rows(liCount)("AmountBySystem") + lobjDataTable.Rows(liCount)("AmountByAuthority")) > 0) And (lobjDataTable.Rows(liCount)("ParentID") <> 0)) Then
                         If (lobjDataTable.Rows(liCount)("ParentID") = 0 And lobjDataTable.Rows(liCount)("ChildCount") > 0) Then
-                            If (lobjDataTable.Rows(liCount + 1)("ParentID") = lobjDataTable.Rows(liCount)("ID")) Then
+                            If liCount + 1 < lobjDataTable.Rows.Count AndAlso (lobjDataTable.Rows(liCount + 1)("ParentID") = lobjDataTable.Rows(liCount)("ID")) Then
                                 lobjDataRow = lobjResDataTable.NewRow()
                                 lobjDataRow("ID") = lobjDataTable.Rows(liCount)("ID")
                                 lobjDataRow("BudgetHead") = lobjDataTable.Rows(liCount)("BudgetHead")
@@ -538,7 +540,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallanHeads", "GetBudgetAmountWithParent", exp.Message)
         Finally
-            lobjDataTable.Dispose()
+            If lobjDataTable IsNot Nothing Then lobjDataTable.Dispose()
             lobjDataTable = Nothing
             lsSQL = Nothing
         End Try
@@ -634,6 +636,7 @@ Public Class B_ProposalChallanHeads
             GetTotalBudgetHeadAmt = ldbTotalAmount
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_ProposalChallanHeads", "GetTotalBudgetHeadAmt", exp.Message)
+            Throw
         Finally
             lsSQL = Nothing
             lobjDataSet = Nothing
@@ -658,6 +661,7 @@ Public Class B_ProposalChallanHeads
             GetTotalBudgetHeadPaidAmt = ldbTotalAmount
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_ProposalChallanHeads", "GetTotalBudgetHeadPaidAmt", exp.Message)
+            Throw
         Finally
             lsSQL = Nothing
             lobjDataSet = Nothing
@@ -689,7 +693,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallanHeads", "GetHeadsWithParent", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -715,7 +719,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallanHeads", "GetHeadsWithParent", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -738,7 +742,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.BP_ChallanBudgetHeads", "B_ProposalChallanHeads", "GetUnpaidChallanBudgetHead", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -785,7 +789,7 @@ Public Class B_ProposalChallanHeads
         Catch exp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.BP_ChallanBudgetHeads", "B_ProposalChallanHeads", "GetPaidHeadsWithAmount", exp.Message)
         Finally
-            lobjDataSet.Dispose()
+            If lobjDataSet IsNot Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lsSql = Nothing
         End Try
