@@ -78,8 +78,8 @@ Partial Public Class B_ProposalChallans
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetChallanListbyDeptIDs", ex.Message)
+            If objDs IsNot Nothing Then objDs.Dispose()
         Finally
-            objDs.Dispose()
             objDs = Nothing
             stBuilder = Nothing
         End Try
@@ -138,8 +138,8 @@ Partial Public Class B_ProposalChallans
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetChallanListbyDepartmentID", ex.Message)
+            If objDs IsNot Nothing Then objDs.Dispose()
         Finally
-            objDs.Dispose()
             objDs = Nothing
             stBuilder = Nothing
         End Try
@@ -179,6 +179,7 @@ Partial Public Class B_ProposalChallans
             If miChallanStatus <> clsEnums.enChallanStatus.None Then
                 strSQL = strSQL & " AND ChallanStatus =  " & CInt(miChallanStatus)
             End If
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If Len(Trim(psSortOnColumn)) > 0 Then
                 If SortBy = SortOrder.Ascending Then
                     strSQL = strSQL & " order by " & psSortOnColumn & " ASC "
