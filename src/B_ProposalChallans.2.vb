@@ -91,31 +91,31 @@ Partial Public Class B_ProposalChallans
                     & "," & IsExemptApplied.GetHashCode() & "," & ExemptedAmt & "," & clsFunctions.GetQuote(Remarks, False) & "," & IsAmtTransferable.GetHashCode() & "," & IsDemandFor.GetHashCode() & "," & RSAppID
                 sSQL += ")" & vbCrLf
                 ChallanId = clsDataAccessFunctions.AddData(sSQL, "B_ProposalChallans", "TCDataSource", Nothing)
-                If miChallanStatus = clsEnums.enChallanStatus.Publish Then
-                    Dim sTable As String
-                    Dim iCountTab As Integer
-                    Dim quFirstRet As Exception
-                    Try
-                        sTable = UCase(clsDataAccessFunctions.GetDataSourceType())
-                        If sTable = "ORACLE" Then
-                            sSelectTable = "SELECT count(*) as TabCount FROM Tab where UPPER(TNAME) =UPPER('BP_Proposal_Status')"
-                        ElseIf sTable = "SQL" Then
-                            sSelectTable = "SELECT COUNT(*) as TabCount FROM sysobjects WHERE UPPER(Name)=UPPER(('BP_Proposal_Status')) And Type='U' "
-                        End If
-                    Catch quFirstRet
-                        sSelectTable = ""
-                    End Try
-                    If Trim(sSelectTable) <> "" Then
-                        iCountTab = CInt(clsDataAccessFunctions.GetData(sSelectTable, "", Nothing, "DataSource", Nothing).Tables(0).Rows(0).Item("TabCount"))
+                CreateChallanWithNoTransaction = "Successfully Challan has been created."
+            End If
+            If miChallanStatus = clsEnums.enChallanStatus.Publish Then
+                Dim sTable As String
+                Dim iCountTab As Integer
+                Dim quFirstRet As Exception
+                Try
+                    sTable = UCase(clsDataAccessFunctions.GetDataSourceType())
+                    If sTable = "ORACLE" Then
+                        sSelectTable = "SELECT count(*) as TabCount FROM Tab where UPPER(TNAME) =UPPER('BP_Proposal_Status')"
+                    ElseIf sTable = "SQL" Then
+                        sSelectTable = "SELECT COUNT(*) as TabCount FROM sysobjects WHERE UPPER(Name)=UPPER(('BP_Proposal_Status')) And Type='U' "
+                    End If
+                Catch quFirstRet
+                    sSelectTable = ""
+                End Try
+                If Trim(sSelectTable) <> "" Then
+                    iCountTab = CInt(clsDataAccessFunctions.GetData(sSelectTable, "", Nothing, "DataSource", Nothing).Tables(0).Rows(0).Item("TabCount"))
 
-                        If iCountTab > 0 Then
-                            sSelectTable = "Update BP_Proposal_Status Set PaymentSubStatus=0 Where ProposalId=" & CStr(mlProposalID)
-                            clsDataAccessFunctions.UpdateData(sSelectTable, "TCDataSource", Nothing)
+                    If iCountTab > 0 Then
+                        sSelectTable = "Update BP_Proposal_Status Set PaymentSubStatus=0 Where ProposalId=" & CStr(mlProposalID)
+                        clsDataAccessFunctions.UpdateData(sSelectTable, "TCDataSource", Nothing)
 
-                        End If
                     End If
                 End If
-                CreateChallanWithNoTransaction = "Successfully Challan has been created."
             End If
         Catch excError As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "CreateChallanWithNoTransaction", excError.Message)
@@ -138,10 +138,10 @@ Partial Public Class B_ProposalChallans
         Try
             bIsTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
             CreateChallan = CreateChallanWithNoTransaction()
-            clsDataAccessFunctions.CommitTrans(bIsTrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(bIsTrans, "TCDataSource")
         Catch excError As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProposalChallans", "CreateChallan", excError.Message)
-            clsDataAccessFunctions.RollBackTrans(bIsTrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(bIsTrans, "TCDataSource")
         Finally
 
         End Try
