@@ -339,7 +339,7 @@ Partial Public Class B_ProposalChallans
                 strQuery &= " AND CreatorId in(" & GetNumericList(psChallanCreatedBy) & ")"
             End If
             If Len(Trim(pdtFromDate)) = 0 Then pdtFromDate = "01/01/1900"
-            If Len(Trim(pdtToDate)) = 0 Then pdtToDate = Today
+            If pdtToDate.Year <= 1900 Then pdtToDate = Today
             If psDeptCode <> "" Then
                 strQuery &= " AND PC.DeptCode=" & clsFunctions.GetQuote(psDeptCode, False)
             End If
