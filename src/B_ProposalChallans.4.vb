@@ -89,7 +89,7 @@ Partial Public Class B_ProposalChallans
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -122,11 +122,11 @@ Partial Public Class B_ProposalChallans
             End If
 
             If Trim(psFormNo) <> "" Then
-                strBuilder = strBuilder & " AND BP.FormNo IN ('" & psFormNo & "')"
+                strBuilder = strBuilder & " AND BP.FormNo IN ('" & Replace(psFormNo, "'", "''") & "')"
             End If
 
             If Trim(psFileNo) <> "" Then
-                strBuilder = strBuilder & " AND PC.FileNo IN ('" & psFileNo & "')"
+                strBuilder = strBuilder & " AND PC.FileNo IN ('" & Replace(psFileNo, "'", "''") & "')"
             End If
 
             If piFirmId > 0 Then
@@ -141,6 +141,7 @@ Partial Public Class B_ProposalChallans
                 strBuilder = strBuilder & " AND PC.IsPaymentResponseStatus In(" & pspaymentResponse & ")"
             End If
 
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If Len(Trim(psSortOnColumn)) > 0 Then
                 If SortBy = SortOrder.Ascending Then
                     strBuilder = strBuilder + " order by " + psSortOnColumn + " ASC "
@@ -199,7 +200,7 @@ Partial Public Class B_ProposalChallans
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -236,6 +237,7 @@ Partial Public Class B_ProposalChallans
             End If
 
 
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If Len(Trim(psSortOnColumn)) > 0 Then
                 If SortBy = SortOrder.Ascending Then
                     strBuilder = strBuilder + " order by " + psSortOnColumn + " ASC "
@@ -308,7 +310,7 @@ Partial Public Class B_ProposalChallans
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -335,6 +337,7 @@ Partial Public Class B_ProposalChallans
                 strBuilder = strBuilder & " AND ChallanNo ='" & Replace(psChallanNo, "'", "''") & "'"
             End If
 
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If Len(Trim(psSortOnColumn)) > 0 Then
                 If SortBy = SortOrder.Ascending Then
                     strBuilder = strBuilder + " order by " + psSortOnColumn + " ASC "
