@@ -116,7 +116,7 @@ Partial Public Class B_ProposalChallans
         End Try
     End Function
     ''' <summary>
-    ''' Returns Nothing on success and failure alike. Errors are logged, not rethrown.
+    ''' Returns Nothing on success. Errors are logged and then rethrown.
     ''' </summary>
     Public Function UpdatePaymentStatus(piChallanId As Integer, piPaymentStatus As clsEnums.enPaymentStatus) As String
         Dim loTrans As Boolean
@@ -130,6 +130,7 @@ Partial Public Class B_ProposalChallans
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(loTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "UpdatePaymentStatus", ex.Message)
+            Throw
         End Try
     End Function
 
