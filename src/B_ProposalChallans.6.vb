@@ -61,6 +61,7 @@ Partial Public Class B_ProposalChallans
                     Else
                         lsResponse = "Challan Total Amount Should Be Greater Then Zero."
                         updateChallanWithNoTransaction = lsResponse
+                        Exit Function
                     End If
                 Else
                     lssql = "UPDATE B_ProposalChallans SET "
