@@ -82,6 +82,7 @@ Partial Public Class B_ProposalChallans
             Return dtResult
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetChallanListbyDeptID", ex.Message)
+            Throw
         Finally
             If dtResult IsNot Nothing Then dtResult.Dispose()
             dtResult = Nothing
@@ -102,6 +103,7 @@ Partial Public Class B_ProposalChallans
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "getChallanId", ex.Message)
+            Throw
         Finally
             If dtResult IsNot Nothing Then dtResult.Dispose()
             dtResult = Nothing
@@ -135,6 +137,7 @@ Partial Public Class B_ProposalChallans
             If miChallanStatus <> clsEnums.enChallanStatus.None Then
                 ls_sql += " AND ChallanStatus =  " & miChallanStatus
             End If
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If (Len(Trim(psSortOnColumn)) > 0) Then
                 If SortBy = SortOrder.Ascending Then
                     ls_sql += " order by " & psSortOnColumn & " ASC "
@@ -155,6 +158,7 @@ Partial Public Class B_ProposalChallans
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetMyDetail", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -198,6 +202,7 @@ Partial Public Class B_ProposalChallans
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetChallanCount", ex.Message)
+            Throw
         End Try
     End Function
     Public Function GetConsultantChallanList(Optional ByVal plChallanID As Long = -1, Optional ByVal psChallanType As String = "", Optional ByVal pdtFromDate As Date = #1/1/1900#, Optional ByVal pdtToDate As Date = #1/1/1900#, Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "", Optional ByVal SortBy As SortOrder = SortOrder.Ascending, Optional ByVal mPaymentStatus As String = "", Optional ByVal piDeptType As String = "-1", Optional ByVal psChallanNo As String = "", Optional ByVal psChallanCreatedBy As String = "-1", Optional ByVal bChallanNoLike As Boolean = False, Optional ByVal piFirmId As Integer = 0, Optional ByVal piConsultantId As Integer = 0, Optional ByVal pspaymentResponse As String = "", Optional ByVal piOrgID As Integer = -1) As DataSet
@@ -229,7 +234,7 @@ Partial Public Class B_ProposalChallans
             If Len(Trim(pdtFromDate)) = 0 Then
                 pdtFromDate = "01/01/1900"
             End If
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
             If pdtFromDate.Year > 1900 Then
@@ -262,6 +267,7 @@ Partial Public Class B_ProposalChallans
             If Trim(pspaymentResponse) <> "" Then
                 ls_sql += " AND PC.IsPaymentResponseStatus In(" & pspaymentResponse & ")"
             End If
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If (Len(Trim(psSortOnColumn)) > 0) Then
                 If SortBy = SortOrder.Ascending Then
                     ls_sql += " order by " & psSortOnColumn & " ASC "
@@ -280,6 +286,7 @@ Partial Public Class B_ProposalChallans
             Return dtResult
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetConsultantChallanList", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -311,7 +318,7 @@ Partial Public Class B_ProposalChallans
             If Len(Trim(pdtFromDate)) = 0 Then
                 pdtFromDate = "01/01/1900"
             End If
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
             If pdtFromDate.Year > 1900 Then
@@ -345,6 +352,7 @@ Partial Public Class B_ProposalChallans
             If Trim(pspaymentResponse) <> "" Then
                 ls_sql += " AND PC.IsPaymentResponseStatus In(" & pspaymentResponse & ")"
             End If
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If (Len(Trim(psSortOnColumn)) > 0) Then
                 If SortBy = SortOrder.Ascending Then
                     ls_sql += " order by " & psSortOnColumn & " ASC "
