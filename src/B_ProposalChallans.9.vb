@@ -45,7 +45,7 @@ Partial Public Class B_ProposalChallans
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -76,6 +76,7 @@ Partial Public Class B_ProposalChallans
                 sCriteria &= " AND PC.RSAppID = " & piRSAppID
             End If
 
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If Len(Trim(psSortOnColumn)) > 0 Then
                 If SortBy = Windows.Forms.SortOrder.Ascending Then
                     sCriteria &= " order by " & psSortOnColumn & " ASC "
@@ -178,7 +179,7 @@ Partial Public Class B_ProposalChallans
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -226,9 +227,10 @@ Partial Public Class B_ProposalChallans
             End If
 
             If Trim(psFormNo) <> "" Then
-                sCriteria &= " AND BP.FormNo IN ('" & psFormNo & "')"
+                sCriteria &= " AND BP.FormNo IN ('" & psFormNo.Replace("'", "''") & "')"
             End If
 
+            psSortOnColumn = GetSortColumn(psSortOnColumn)
             If Len(Trim(psSortOnColumn)) > 0 Then
                 If SortBy = Windows.Forms.SortOrder.Ascending Then
                     sCriteria &= " order by " & psSortOnColumn & " ASC "
