@@ -150,8 +150,8 @@ Public Class B_ProposalGEOCordinates
             ' The value AddData returns becomes Id, which Update then uses in its Where clause.
             miId = AddData(lsSQL.ToString, "B_ProposalGEOCordinates")
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProposalGEOCordinates", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
     ''' -----------------------------------------------------------------------------
@@ -178,8 +178,8 @@ Public Class B_ProposalGEOCordinates
             UpdateData(lsSQL.ToString)
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProposalGEOCordinates", "Update", ex.Message)
-            ' Update logs and rethrows, while the Get and Delete methods only log. Callers of
-            ' those methods get no exception.
+            ' Update, GetMyDetailId and DeleteBylID log and rethrow, while the other Get and Delete
+            ' methods only log. Callers of those methods get no exception.
             Throw ex
         Finally
             lsSQL = Nothing
@@ -207,6 +207,7 @@ Public Class B_ProposalGEOCordinates
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalGEOCordinates", "GetMyDetailId", ex.Message)
+            Throw ex
         Finally
             lsSQL = Nothing
             ldtbData = Nothing
@@ -293,9 +294,10 @@ Public Class B_ProposalGEOCordinates
             CommitTrans(lbDelete, "TCDataSource")
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProposalGEOCordinates", "DeleteBylID", ex.Message)
-            ' Rollback runs only after the error has been logged. The exception is not rethrown,
-            ' so the caller cannot tell that nothing was deleted.
+            ' Rollback runs only after the error has been logged. The exception is then rethrown,
+            ' so the caller can tell that nothing was deleted.
             RollBackTrans(lbDelete, "TCDataSource")
+            Throw ex
         Finally
             lsSQL = Nothing
         End Try
