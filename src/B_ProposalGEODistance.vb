@@ -81,9 +81,9 @@ Public Class B_ProposalGEODistance
         Dim lsSQL As New StringBuilder
         Save = False
         Try
-            ' CStr formats Length with the current culture, so 12.5 is sent as '12.5' or
-            ' '12,5' depending on the decimal separator.
-            lsSQL.Append("Insert Into B_ProposalGEODistance ").Append(" (ProposalID,StartId,EndId,DisplayText,Length)").Append(" Values (" & miProposalID & "," & miStartId & "," & miEndId & "," & GetQuote(miDisplayText) & "," & GetQuote(CStr(miLength)) & ")")
+            ' Length is formatted with the invariant culture, so 12.5 is always sent as
+            ' '12.5' whatever the decimal separator.
+            lsSQL.Append("Insert Into B_ProposalGEODistance ").Append(" (ProposalID,StartId,EndId,DisplayText,Length)").Append(" Values (" & miProposalID & "," & miStartId & "," & miEndId & "," & GetQuote(miDisplayText) & "," & GetQuote(miLength.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ")")
             ' The flag returned by BeginTrans is passed to CommitTrans and RollBackTrans so
             ' they act on the same transaction.
             Save = BeginTrans("TCDataSource")
@@ -93,7 +93,6 @@ Public Class B_ProposalGEODistance
             Save = (miID <> 0)
             Return Save
         Catch ex As Exception
-            Save = True
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProposalGEODistance", "Save", ex.Message)
             RollBackTrans(Save, "TCDataSource")
             Save = False
