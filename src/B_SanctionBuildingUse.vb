@@ -331,7 +331,7 @@ Public Class B_SanctionBuildingUse
             ' the row just inserted.
             mlBuildingUseId = AddData(loStrBuilder.ToString(), "B_SanctionBuildingUse", "TCDataSource", Nothing)
             CommitTrans(mblnTrans, "TCDataSource")
-            Return mlBuildingId
+            Return mlBuildingUseId
         Catch ex As Exception
             Dim strError As String
             strError = ex.Message
@@ -424,8 +424,8 @@ Public Class B_SanctionBuildingUse
     End Function
    
     ''' <summary>
-    ''' Loads one use row into this object. Afterwards BuildingId = 0 means no row matched. In that
-    ''' case the other fields keep whatever values they held before.
+    ''' Loads one use row into this object. Afterwards BuildingId = 0 means no row matched or the
+    ''' load failed. In that case the other fields may hold earlier or partly loaded values.
     ''' </summary>
     Public Function GetBuildingUseById(ByVal plBuildingUseId As Long)
         Dim lodstBuildingUse As DataSet
@@ -452,6 +452,7 @@ Public Class B_SanctionBuildingUse
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionBuildingUse", "GetBuildingUseById", ex.Message)
+            mlBuildingId = 0
         Finally
             loSqlStr = Nothing
         End Try
