@@ -349,7 +349,7 @@ Public Class B_SanctionFloors
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionFloors", "GetFloorDetailsById", ex.Message)
         Finally
-            lDs.Dispose()
+            If lDs IsNot Nothing Then lDs.Dispose()
             lDs = Nothing
             sql = Nothing
         End Try
@@ -416,7 +416,7 @@ Public Class B_SanctionFloors
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionFloors", "GetFloorDetails", ex.Message)
         Finally
-            lDs.Dispose()
+            If lDs IsNot Nothing Then lDs.Dispose()
             lDs = Nothing
             sql = Nothing
         End Try
