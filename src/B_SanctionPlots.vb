@@ -1531,7 +1531,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetSanctionPlots", Ex.Message)
         Finally
-            lmdsDataSet.Dispose()
+            If lmdsDataSet IsNot Nothing Then lmdsDataSet.Dispose()
             lmdsDataSet = Nothing
             lsbSQLString = Nothing
         End Try
@@ -1563,9 +1563,9 @@ Public Class B_SanctionPlots
 
             End If
             ' Plot columns repeat on every joined building-use row and are kept whole by the Group
-            ' By; only the BU columns are added up. Sum(SP.Total_BasementArea) and
-            ' Sum(SP.TotalParkingArea) add the plot's single value once per joined row. A plot
-            ' with TotalParkingArea 100 and three use rows gives 300. The plain columns of the
+            ' By; only the BU columns are added up. Max(SP.Total_BasementArea) and
+            ' Max(SP.TotalParkingArea) give the plot's single value once. A plot
+            ' with TotalParkingArea 100 and three use rows gives 100. The plain columns of the
             ' same names are selected as well.
             lsbSQLString.Append(" CaseType, CaseDept, SP.PlotId, SP.ProposalId, CreatedOn,  LastModified,SP.PlotNo, PlotUse, PlotSubUse,").
                 Append(" GrossPlotArea, NetPlotArea, NetPlotArea_Plus_Addition, Average_PlotWidth, Average_PlotDepth,   ").
@@ -1587,11 +1587,11 @@ Public Class B_SanctionPlots
                 Append(" Sum(BU.Total_StaircaseArea) as Total_StaircaseArea, Sum(BU.Paid_StaircaseArea) as Paid_StaircaseArea,").
                 Append(" Sum(BU.Total_LiftArea) as Total_LiftArea, Sum(BU.Paid_Passage) as Paid_Passage, ").
                 Append(" Sum(BU.Total_Passage) as Total_Passage, Sum(BU.LiftMachineRoomArea) as LiftMachineRoomArea,  ").
-                Append(" Sum(SP.Total_BasementArea) as Total_BasementArea, Sum(BU.Balcony_Area) as Balcony_Area, ").
+                Append(" Max(SP.Total_BasementArea) as Total_BasementArea, Sum(BU.Balcony_Area) as Balcony_Area, ").
                 Append(" Sum(BU.FSI) as FSI, ").
                 Append(" Sum(BU.Paid_LiftArea) as Paid_LiftArea, ").
                 Append(DBUser).Append(" getTotalSlabArea(SP.ProposalId) as SlabArea, ").
-                Append(" Sum(SP.TotalParkingArea) as TotalParkingArea,SP.PROPOSED_PAID_FSI,SP.DEMOLITION_AREA ").
+                Append(" Max(SP.TotalParkingArea) as TotalParkingArea,SP.PROPOSED_PAID_FSI,SP.DEMOLITION_AREA ").
                 Append(" From B_SanctionPlots SP Inner Join B_SanctionBuildings SB On SP.PlotId=SB.PlotId ").
                 Append(" Inner Join B_SanctionBuildingUse BU On BU.BuildingId=SB.BuildingId ")
             ' This branch must match the one taken above, because the BPT alias points at a
@@ -2099,10 +2099,11 @@ Public Class B_SanctionPlots
                 liOldPlotId = Me.PlotID
                 Me.PlotID = 0
                 Me.IsCheckBy = clsEnums.enPlotDetails.ByAuthority
-                ' SaveSanctionPlots logs and swallows its own errors and returns -1, and that
-                ' return value is not read here. A failed insert shows only as PlotID still being
-                ' 0 on the next line.
-                Call SaveSanctionPlots()
+                ' SaveSanctionPlots logs and swallows its own errors and returns -1; that value
+                ' stops the copy here and the whole transaction is rolled back.
+                If SaveSanctionPlots() = -1 Then
+                    Throw New Exception("Plot copy was not saved")
+                End If
                 ' Every copied building is attached to this new id.
                 liNewPlotId = Me.PlotID
 
@@ -2426,9 +2427,8 @@ Public Class B_SanctionPlots
         [Sum]
     End Enum
     ''' <summary>
-    ''' Floors are joined to buildings on BuildingId only, not through the use. A building with two
-    ''' use rows therefore lists every floor twice, once under each use: 2 uses and 5 floors give 10
-    ''' rows. With None there is no IsCheckBy filter, so Final and ByAuthority copies both come
+    ''' Floors are joined through BuildingUseId, so each floor is listed once, under its own use.
+    ''' With None there is no IsCheckBy filter, so Final and ByAuthority copies both come
     ''' back.
     ''' </summary>
     Public Function GetAllBuildingFloors(ByVal plProposalID As Long, Optional penIsCheckBy As clsEnums.enPlotDetails = clsEnums.enPlotDetails.None) As DataSet
@@ -2443,7 +2443,7 @@ Public Class B_SanctionPlots
                 Append(" FloorId, FloorName, SlabArea, FloorHeight, NoOfUnits, ACTUALPROPFSIAREA, EXISTINGFSIAREA, FLOORBUA ").
                 Append(" From B_SanctionBuildings B Inner Join B_SanctionPlots P On P.PlotId=B.PlotId ").
                 Append(" Inner Join B_SanctionBuildingUse U On B.BuildingId=U.BuildingId ").
-                Append(" Inner Join B_SanctionFloors F On B.BuildingId=F.BuildingId ").
+                Append(" Inner Join B_SanctionFloors F On U.BuildingUseId=F.BuildingUseId ").
                 Append(" Where P.ProposalId=").Append(plProposalID)
 
             If penIsCheckBy <> clsEnums.enPlotDetails.None Then
@@ -2462,7 +2462,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetAllBuildingFloors", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsbSQLString = Nothing
         End Try
@@ -2483,7 +2483,7 @@ Public Class B_SanctionPlots
                 Append("  DBO.GetBuildingSubUse(U.BuildingSubUse) as BuildingSubUse, FloorId, FloorName, SlabArea, FloorHeight, NoOfUnits, ACTUALPROPFSIAREA, EXISTINGFSIAREA, FLOORBUA ").
                 Append(" From B_SanctionBuildings B Inner Join B_SanctionPlots P On P.PlotId=B.PlotId ").
                 Append(" Inner Join B_SanctionBuildingUse U On B.BuildingId=U.BuildingId ").
-                Append(" Inner Join B_SanctionFloors F On B.BuildingId=F.BuildingId ").
+                Append(" Inner Join B_SanctionFloors F On U.BuildingUseId=F.BuildingUseId ").
                 Append(" Where P.ProposalId=").Append(plProposalID)
 
             If penIsCheckBy <> clsEnums.enPlotDetails.None Then
@@ -2499,7 +2499,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetAllBuildingFloors", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsbSQLString = Nothing
         End Try
@@ -2539,7 +2539,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetAllBuildingFloorUnits", Ex.Message)
         Finally
-            mdsDataNew.Dispose()
+            If mdsDataNew IsNot Nothing Then mdsDataNew.Dispose()
             mdsDataNew = Nothing
             lsbSQLString = Nothing
         End Try
@@ -2622,7 +2622,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetAllBuildingFloorsString", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsbSQLString = Nothing
         End Try
@@ -2728,7 +2728,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetFloorsBuildings", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsbSQLString = Nothing
         End Try
@@ -2771,7 +2771,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GeParkingFloors", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsSQLString = Nothing
         End Try
@@ -2807,7 +2807,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GeParkingFloors", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsSQLString = Nothing
         End Try
@@ -2852,7 +2852,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GeParkingFloors", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsSQLString = Nothing
         End Try
@@ -2908,7 +2908,7 @@ Public Class B_SanctionPlots
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetAllBuildingFloorCount", Ex.Message)
         Finally
-            lmdsData_New.Dispose()
+            If lmdsData_New IsNot Nothing Then lmdsData_New.Dispose()
             lmdsData_New = Nothing
             lsSQLString = Nothing
         End Try
