@@ -292,12 +292,13 @@ Public Class B_SiteInformation
             If lyDataset.Tables(0).Rows.Count <> 0 Then
                 Ini_DevelopmentDetails(lyDataset.Tables(0).Rows(0))
             Else
-                miProposalId = 0
+                Me.miProposalId = 0
 
             End If
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SiteInformation", "GetSiteInformationById", ex.Message)
+            Throw
         Finally
             If lyDataset IsNot Nothing Then
                 lyDataset.Dispose()
@@ -410,6 +411,7 @@ Public Class B_SiteInformation
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SiteInformation", "DeleteByProposalID", ex.Message)
             clsDataAccessFunctions.RollBackTrans(lyTrans, "TCDataSource")
+            Throw
         Finally
             lymsSQL = Nothing
         End Try
@@ -430,12 +432,13 @@ Public Class B_SiteInformation
             If lyDataset.Tables(0).Rows.Count <> 0 Then
                 Ini_DevelopmentDetails(lyDataset.Tables(0).Rows(0))
             Else
-                miProposalId = 0
+                Me.miProposalId = 0
 
             End If
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SiteInformation", "GetSiteInformationById", ex.Message)
+            Throw
         Finally
             If lyDataset IsNot Nothing Then
                 lyDataset.Dispose()
