@@ -167,14 +167,13 @@ Public Class B_SiteInspectionPolicy
 
             miId = AddData(lsSQL.ToString(), "B_SiteInspection_Policy", "DataSource")
         Catch loExp As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_SiteInspection_Policy", "Create", loExp.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
     ''' <summary>
     ''' Every column is rewritten, including CreatedDate and CreatedBy, so all properties must hold
-    ''' the stored values first. GetDetailsById does not load OfficeID or OrgID; set them before
-    ''' calling this.
+    ''' the stored values first. GetDetailsById loads them, including OfficeID and OrgID.
     ''' </summary>
     Public Function Update()
         Dim lsSQL As String
@@ -220,9 +219,9 @@ Public Class B_SiteInspectionPolicy
             End If
 
         Catch loExp As Exception
-            ' Errors are logged and not rethrown, so a failed read looks the same to the caller as
-            ' a missing row.
+            ' Errors are logged and rethrown, so a failed read is not mistaken for a missing row.
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_SiteInspection_Policy", "GetDetailsById", loExp.Message)
+            Throw
         Finally
             lsSQL = Nothing
             loDataSet = Nothing
@@ -246,9 +245,9 @@ Public Class B_SiteInspectionPolicy
             loDataSet = GetData(lsSQL, , , "TCDataSource")
             Return loDataSet
         Catch loExp As Exception
-            ' On error nothing is rethrown and the function ends without Return, so the caller
-            ' receives Nothing.
+            ' On error the exception is logged and rethrown to the caller.
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_SiteInspection_Policy", "GetSiteInspectionList", loExp.Message)
+            Throw
         Finally
             ' Return has already taken the DataSet, so clearing loDataSet here does not change
             ' what the caller gets.
@@ -267,6 +266,7 @@ Public Class B_SiteInspectionPolicy
             Return loDataSet
         Catch loExp As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_SiteInspection_Policystages", "GetSiteInspectionStagesList", loExp.Message)
+            Throw
         Finally
             lsSQL = Nothing
             loDataSet = Nothing
@@ -292,7 +292,7 @@ Public Class B_SiteInspectionPolicy
     End Function
     ''' <summary>
     ''' Each column is converted implicitly to the property type, so a DBNull in any of them raises
-    ''' an InvalidCastException. OfficeID and OrgID are not copied.
+    ''' an InvalidCastException.
     ''' </summary>
     Friend Sub Ini_PolicyDetails(ByVal pdDataRow As DataRow)
         Id = pdDataRow.Item("ID")
@@ -305,5 +305,7 @@ Public Class B_SiteInspectionPolicy
         ValidityDate = pdDataRow.Item("ValidityDate")
         CreatedBy = pdDataRow.Item("CreatedBy")
         IsActive = pdDataRow.Item("IsActive")
+        OfficeID = pdDataRow.Item("OfficeID")
+        OrgID = pdDataRow.Item("OrgID")
     End Sub
 End Class
