@@ -165,8 +165,8 @@ Public Class B_SiteInspection_PolicyAllocation
             End If
 
         Catch loExp As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_SiteInspection_PolicyAllocation", "Save", loExp.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
     Private Sub SaveAllocationDetails(ByVal piProposalId As Integer, ByVal pdProposalDate As Date, ByVal piAuthorityId As Integer, ByVal pdInspectionDate As Date, ByVal piStageId As Integer)
