@@ -138,8 +138,8 @@ Public Class B_SiteInspection_Policystages
                                 & "," & AuthorityID & "," & AuthPostID & "," & TotalReceived & "," & IsAlotted & "," & IsActive & ")"
             miId = AddData(lsSQL.ToString(), "B_SiteInspection_Policystages", "DataSource")
         Catch loExp As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_SiteInspection_Policystages", "SaveInspectionStages", loExp.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
     ''' <summary>
