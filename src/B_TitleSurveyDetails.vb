@@ -81,7 +81,7 @@ Public Class B_TitleSurveyDetails
             lsSql = "INSERT INTO B_TitleSurveyDetails( ParentId, DocumentType, Area, DocumentNumber, DocumentDate "
             lsSql = lsSql & ")" & vbCrLf & "VALUES ("
             ' The values must stay in the same order as the column list above.
-            lsSql = lsSql & miParentId & "," & miDocumentType & "," & mdArea & "," & clsFunctions.GetQuote(msDocumentNumber, False) & "," & clsFunctions.GetQuote(mdtDocumentDate, False) & ")"
+            lsSql = lsSql & miParentId & "," & miDocumentType & "," & mdArea.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & clsFunctions.GetQuote(msDocumentNumber, False) & "," & clsFunctions.GetQuote(mdtDocumentDate, False) & ")"
             miId = clsDataAccessFunctions.AddData(lsSql, "B_TitleSurveyDetails", "TCDataSource", Nothing)
         Catch ex As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_TitleSurveyDetails", "Save", ex.Message)
@@ -98,17 +98,15 @@ Public Class B_TitleSurveyDetails
 
             ' Doubling single quotes keeps a document number such as A'B inside its literal,
             ' stored as 'A''B'.
-            lsSQL = lsSQL & " ParentId =" & miParentId & "," & vbCrLf & " DocumentType =" & miDocumentType & "," & vbCrLf & " DocumentNumber ='" & Microsoft.VisualBasic.Strings.Replace(msDocumentNumber, "'", "''") & "'," & vbCrLf & " DocumentDate ='" & mdtDocumentDate & "'," & vbCrLf & " Area = " & mdArea
+            lsSQL = lsSQL & " ParentId =" & miParentId & "," & vbCrLf & " DocumentType =" & miDocumentType & "," & vbCrLf & " DocumentNumber ='" & Microsoft.VisualBasic.Strings.Replace(msDocumentNumber, "'", "''") & "'," & vbCrLf & " DocumentDate =" & clsFunctions.GetQuote(mdtDocumentDate, False) & "," & vbCrLf & " Area = " & mdArea.ToString(System.Globalization.CultureInfo.InvariantCulture)
             lsSQL = lsSQL & " WHERE ID = " & miId
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            ' CommitTrans always receives True here, whatever BeginTrans returned.
-            lbTrans = True
+            ' CommitTrans receives the value BeginTrans returned.
             clsDataAccessFunctions.CommitTrans(lbTrans, "DataSource")
 
 
         Catch ex As Exception
             ' The rollback runs before logging, and the exception is not rethrown.
-            lbTrans = True
             clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_TitleScrutinyDetails", "Update", ex.Message)
         Finally
