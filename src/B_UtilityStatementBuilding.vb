@@ -175,7 +175,7 @@ Public Class B_UtilityStatementBuilding
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_UtilityStatementBuilding", "GetUtilityStatementBuildingById", ex.Message)
         Finally
-            dsDataSet.Dispose()
+            If dsDataSet IsNot Nothing Then dsDataSet.Dispose()
             dsDataSet = Nothing
             lsSql = Nothing
         End Try
@@ -217,7 +217,6 @@ Public Class B_UtilityStatementBuilding
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_UtilityStatementBuilding", "GetAllUtilityStatementBuilding", ex.Message)
 
         Finally
-            ldsDataSet.Dispose()
             ldsDataSet = Nothing
             lsSql = Nothing
         End Try
