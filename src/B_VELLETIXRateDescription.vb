@@ -294,11 +294,11 @@ Public Class B_VELLETIXRateDescription
 
 
         Catch ex As Exception
-            ' *** Raise the Error Message back to the Calling Program
-            Err.Raise(Err.Number, Err.Source, Err.Description)
-
             ' *** Write the Error Message & Remrk to the Trace File
             ErrorLog(Today, "RALNETEC.BPAMS", cstrTableName, cstrFunctionName, ex.Message)
+
+            ' *** Raise the Error Message back to the Calling Program
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
 
     End Function
@@ -526,9 +526,10 @@ Public Class B_VELLETIXRateDescription
 
         Catch ex As Exception
 
-            ' Errors are logged but not passed on, so on failure the properties keep whatever
-            ' they held before the call.
+            ' Errors are logged and then thrown back, so the caller does not use the
+            ' properties as the latest record after a failure.
             ErrorLog(Today, "RALNETEC.BPAMS", "B_VELLETIXRateDescription", cstrFunctionName, ex.Message)
+            Throw
 
         Finally
             strSql = Nothing
