@@ -129,7 +129,7 @@ Public Class BudgetMaster
             Else
                 mIsCalculated = 0
             End If
-            lspbstring.Append(" Insert Into BPTMC_BUDGETMASTER ").Append(" ( BUDGETCODE, PARENTID, ISCALCULATED, SORTID, RATE, BUDGETHEAD, TYPE, DESCRIPTION ").Append(" ) ").Append(" Values (").Append(Me.BudgetCode).Append(",").Append(Me.ParentID).Append(",").Append(Me.mIsCalculated).Append(",").Append(Me.SortID).Append(",").Append(Me.Rate).Append(",").Append(DataAccess.clsFunctions.GetQuote(Me.BudgetHead, False)).Append(",").Append(DataAccess.clsFunctions.GetQuote(Me.Type, False)).Append(",").Append(DataAccess.clsFunctions.GetQuote(Me.Description, False)).Append(" ").Append(")")
+            lspbstring.Append(" Insert Into BPTMC_BUDGETMASTER ").Append(" ( BUDGETCODE, PARENTID, ISCALCULATED, SORTID, RATE, BUDGETHEAD, TYPE, DESCRIPTION ").Append(" ) ").Append(" Values (").Append(Me.BudgetCode).Append(",").Append(Me.ParentID).Append(",").Append(Me.mIsCalculated).Append(",").Append(Me.SortID).Append(",").Append(Me.Rate.ToString(System.Globalization.CultureInfo.InvariantCulture)).Append(",").Append(DataAccess.clsFunctions.GetQuote(Me.BudgetHead, False)).Append(",").Append(DataAccess.clsFunctions.GetQuote(Me.Type, False)).Append(",").Append(DataAccess.clsFunctions.GetQuote(Me.Description, False)).Append(" ").Append(")")
             Me.ID = DataAccess.clsDataAccessFunctions.AddData(lspbstring.ToString(), "BPTMC_BUDGETMASTER", "TCDataSource", Nothing)
             lblnTrans = True
             DataAccess.clsDataAccessFunctions.CommitTrans(lblnTrans, "DataSource")
@@ -137,6 +137,7 @@ Public Class BudgetMaster
             lblnTrans = True
             DataAccess.clsDataAccessFunctions.RollBackTrans(lblnTrans, "DataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "BPTMC_BUDGETMASTER", "AddBudgetMaster", ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -156,6 +157,7 @@ Public Class BudgetMaster
             lblnTrans = True
             DataAccess.clsDataAccessFunctions.RollBackTrans(lblnTrans, "DataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "BPTMC_BUDGETMASTER", "DeleteBudgetMaster", ex.Message)
+            Throw
         End Try
 
     End Function
@@ -175,7 +177,7 @@ Public Class BudgetMaster
                 mIsCalculated = 0
             End If
             lsSql = "UPDATE BPTMC_BUDGETMASTER SET "
-            lsSql = lsSql & " BUDGETCODE = " & Me.BudgetCode & "," & vbCrLf & " BUDGETHEAD = " & DataAccess.clsFunctions.GetQuote(Me.BudgetHead, False) & "," & vbCrLf & " TYPE = " & DataAccess.clsFunctions.GetQuote(Me.Type, False) & "," & vbCrLf & " DESCRIPTION = " & DataAccess.clsFunctions.GetQuote(Me.Description, False) & "," & vbCrLf & " SORTID = " & Me.SortID & "," & vbCrLf & " ISCALCULATED = " & Me.mIsCalculated & "," & vbCrLf & " PARENTID = " & Me.ParentID & "," & vbCrLf & " RATE = " & Me.Rate
+            lsSql = lsSql & " BUDGETCODE = " & Me.BudgetCode & "," & vbCrLf & " BUDGETHEAD = " & DataAccess.clsFunctions.GetQuote(Me.BudgetHead, False) & "," & vbCrLf & " TYPE = " & DataAccess.clsFunctions.GetQuote(Me.Type, False) & "," & vbCrLf & " DESCRIPTION = " & DataAccess.clsFunctions.GetQuote(Me.Description, False) & "," & vbCrLf & " SORTID = " & Me.SortID & "," & vbCrLf & " ISCALCULATED = " & Me.mIsCalculated & "," & vbCrLf & " PARENTID = " & Me.ParentID & "," & vbCrLf & " RATE = " & Me.Rate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             lsSql = lsSql & " WHERE ID = " & Me.ID
             DataAccess.clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
             lblnTrans = True
@@ -184,6 +186,7 @@ Public Class BudgetMaster
             lblnTrans = True
             DataAccess.clsDataAccessFunctions.RollBackTrans(lblnTrans, "DataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BudgetMaster", "UpdateBudgetMaster", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -246,6 +249,7 @@ Public Class BudgetMaster
             GetAllBudgetMaster = DataAccess.clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "BudgetMaster", "GetAllBudgetMaster", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -262,11 +266,13 @@ Public Class BudgetMaster
              " Where ID=" & iID & _
              vbCrLf & " Order By ID ASC"
             ldtGetBudgetMaster = DataAccess.clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
+            GetBudgetMasterByID = ldtGetBudgetMaster
             If ldtGetBudgetMaster.Tables(0).Rows.Count > 0 Then
                 Call Ini_BudgetMaster(ldtGetBudgetMaster.Tables(0).Rows(0))
             End If
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "BudgetMaster", "GetBudgetMasterByID", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
         End Try
