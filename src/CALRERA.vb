@@ -139,6 +139,7 @@ Public Class CALRERABuildingHead
         Catch exp As Exception
             RollBackTrans(lbFlag, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingHead", "Save", exp.Message)
+            Throw
         Finally
 
         End Try
@@ -165,8 +166,8 @@ Public Class CALRERABuildingHead
         Dim loDetails As CALRERABuildingDetails
         Try
 
-            lsSQL = " SELECT BPTMC_BuildingDetails.*, BLDGHead.*  FROM BPTMC_BuildingDetails " & _
-             " Left Outer join BPTMC_BuildingHead BLDGHead on BLDGHead.BuildingHeadID = BPTMC_BuildingDetails.BuildingHeadID " & _
+            lsSQL = " SELECT BLDGHead.*, BPTMC_BuildingDetails.*  FROM BPTMC_BuildingHead BLDGHead " & _
+             " Left Outer join BPTMC_BuildingDetails on BLDGHead.BuildingHeadID = BPTMC_BuildingDetails.BuildingHeadID " & _
              " WHERE ProposalID = " & piProposalID
             oDtBuldHead = GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
 
@@ -178,11 +179,13 @@ Public Class CALRERABuildingHead
 
             'Getting Buildings Details Information
             For Each oDtBuldHeadRow In oDtBuldHead.Rows
+                If Not IsDBNull(oDtBuldHeadRow("BuildingID")) Then
                 loDetails = New CALRERABuildingDetails
                 'BuildingDetails
                 loDetails.FillData(oDtBuldHeadRow)
                 mAlBuildingDetails.Add(loDetails)
                 loDetails = Nothing
+                End If
             Next
         Catch exp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingHead", "GetBuildingHead", exp.Message)
@@ -204,6 +207,7 @@ Public Class CALRERABuildingHead
             Return oDs
         Catch exp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingHead", "GetAllBuildingHead", exp.Message)
+            Throw
         Finally
 
         End Try
@@ -222,8 +226,8 @@ Public Class CALRERABuildingHead
             Me.IsViciBibiKaMaqbara = dtBuildingHead("IsViciBibiKaMaqbara")
 
         Catch exp As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingHead", "FillData", exp.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         Finally
 
         End Try
@@ -423,6 +427,7 @@ Public Class CALRERABuildingDetails
         Catch exp As Exception
             RollBackTrans(lbFlag, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingDetails", "Save", exp.Message)
+            Throw
         Finally
 
         End Try
@@ -460,7 +465,8 @@ Public Class CALRERABuildingDetails
                 End If
             End If
         Catch exp As Exception
-            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "GetBuildingDetails", "Save", exp.Message)
+            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingDetails", "GetBuildingDetails", exp.Message)
+            Throw
         Finally
             oDtDetails = Nothing
         End Try
@@ -503,6 +509,7 @@ Public Class CALRERABuildingDetails
         Catch exp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERABuildingDetails", "DeleteByBuildingID", exp.Message)
             RollBackTrans(lbFlag, "TCDataSource")
+            Throw
         Finally
             lsSql = Nothing
         End Try
