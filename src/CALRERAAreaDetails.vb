@@ -539,7 +539,7 @@ Public Class CALRERAAreaDetails
         End Try
     End Function
     ''' <summary>
-    ''' The row is picked by this object's ProposalID and PlotID plus the ownership type given here.
+    ''' The row is picked by the given proposal id and plot id plus the ownership type given here.
     ''' </summary>
     Public Function UpdateCALRERAAreaDetailByProposalId(ByVal piProposalID As Integer, ByVal piPLOTID As Integer, ByVal PsOWNERSHIPTYPE As String)
         Dim lblnRetVal As Boolean
@@ -585,7 +585,7 @@ Public Class CALRERAAreaDetails
                                      " PlotUse =  " & PlotUse
             ' Single quotes in the ownership type are doubled so they stay inside the text
             ' literal.
-            lsSQl = lsSQl & " WHERE ProposalID = " & Me.ProposalID & " AND PLOTID = " & Me.PlotID & " And OWNERSHIPTYPE='" & Replace(PsOWNERSHIPTYPE, "'", "''") & "'"
+            lsSQl = lsSQl & " WHERE ProposalID = " & piProposalID & " AND PLOTID = " & piPLOTID & " And OWNERSHIPTYPE='" & Replace(PsOWNERSHIPTYPE, "'", "''") & "'"
 
 
             clsDataAccessFunctions.UpdateData(lsSQl, "TCDataSource")
@@ -861,7 +861,7 @@ Public Class CALRERAAreaDetails
     End Function
 
     ''' <summary>
-    ''' Here plPlotID is matched against NT_PlotExtractDetails.PlotID and the area rows' PlotID, not
+    ''' Here plPlotID is matched against NT_PlotExtractDetails.PlotID and the area rows'
     ''' PlotExtractID. Both statements go to the database as one batch. Only a positive id builds
     ''' any statement. On error the result stays False.
     ''' </summary>
@@ -872,7 +872,7 @@ Public Class CALRERAAreaDetails
 
             If plPlotID > 0 Then
                 lsb.Append("DELETE FROM NT_PlotExtractDetails WHERE PlotID=" & plPlotID)
-                lsb.Append(" DELETE FROM BPTMC_AreaDetails WHERE Proposalid = " & plProposalID & " AND PlotID = " & plPlotID)
+                lsb.Append(" DELETE FROM BPTMC_AreaDetails WHERE Proposalid = " & plProposalID & " AND PlotExtractID = " & plPlotID)
             End If
 
 
