@@ -306,7 +306,7 @@ Public Class CALRERABudgetChallanDetails
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABudgetChallanDetails", "getBudgetDetails", ex.Message)
         Finally
-            dsdata.Dispose()
+            If dsdata IsNot Nothing Then dsdata.Dispose()
             dsdata = Nothing
             sSql = Nothing
         End Try
@@ -402,15 +402,16 @@ Public Class CALRERABudgetChallanDetails
             ' The LEFT OUTER JOIN returns one row per detail row, so without a ChallanID filter a
             ' head appears once for every challan that has an entry for it.
             sSql = sSql & " FROM BPTMC_BudgetMaster BM  " &
-            " LEFT OUTER JOIN BPTMC_CHALLANBUDGETDETAILS CBD ON BM.ID = CBD.BudgetID  WHERE 1=1 " & _
+            " LEFT OUTER JOIN BPTMC_CHALLANBUDGETDETAILS CBD ON BM.ID = CBD.BudgetID "
+            If plChallanID <> -1 AndAlso WithAllBudgetHead Then sSql = sSql & " AND CBD.ChallanID = " & plChallanID
+            sSql = sSql & " WHERE 1=1 " & _
             " "
 
             If plChallanID <> -1 Then
                 'Fetching all the BudgetHead irrespective of any Challan.
                 If WithAllBudgetHead Then
-                    ' This keeps the challan's own rows plus master heads with no detail row at
-                    ' all. A head with entries only for other challans is dropped, because its
-                    ' joined ChallanID is neither this challan nor NULL.
+                    ' The join already limits detail rows to this challan, so this keeps the
+                    ' challan's own rows plus every master head with no entry for this challan.
                     sSql = sSql & " AND (CBD.ChallanID = " & plChallanID & " OR (ISNULL(CBD.ChallanID, - 1) = - 1)) "
                 Else
                     sSql = sSql & " AND CBD.ChallanID = " & plChallanID
