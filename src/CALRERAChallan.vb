@@ -436,10 +436,11 @@ Public Class CALRERAChallan
             lbTransStarted = BeginTrans("TCDataSource")
             CreateCALRERAChallanWithNoTransaction()
             CreateBudget()
-            CommitTrans(lbTransStarted)
+            CommitTrans(lbTransStarted, "TCDataSource")
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "CreateCALRERAChallan", ex.Message)
-            RollBackTrans(lbTransStarted, "DataSource")
+            RollBackTrans(lbTransStarted, "TCDataSource")
+            Throw
         Finally
 
         End Try
@@ -548,7 +549,7 @@ Public Class CALRERAChallan
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -681,14 +682,14 @@ Public Class CALRERAChallan
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
             If plProposalID = 0 And psChallanType = "ALL" And psChallanNo = "ALL" Then
-                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "TC.ChallanDate", " AND ", " BETWEEN ")
             Else
-                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "TC.ChallanDate", " AND ", " BETWEEN ")
             End If
 
             If miPaymentDue <> ChallanStatusEnum.AllChallans Then
@@ -794,7 +795,7 @@ Public Class CALRERAChallan
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -910,7 +911,7 @@ Public Class CALRERAChallan
                 pdtInwardFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtInwardToDate)) = 0 Then
+            If pdtInwardToDate.Year <= 1900 Then
                 pdtInwardToDate = Today
             End If
 
@@ -999,6 +1000,7 @@ Public Class CALRERAChallan
         Catch ex As Exception
             RollBackTrans(lbTransStarted, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "updateCALRERAChallanWithNoTransaction", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -1141,6 +1143,9 @@ Public Class CALRERAChallan
                                 " TM.PrevPaidAmount, TM.PrevPaymentDate, TM.PrevReceiptNo ,  TM.FileNo, TM.ArchitectName, TM.OwnerName, TM.OwnerAddress,TM.AssignID, TM.FirmId, TM.IsAttemptedOnline, TM.IsRecepitAutomatic "
 
             lsSql = lsSql & " FROM BPTMC_TemplateChallan TM Inner Join ELLANO_TemplateProposals BP on TM.ProposalID=BP.ProposalID "
+            If plProposalID > 0 Then
+                lsSql = lsSql & " AND TM.ProposalID= " & plProposalID
+            End If
             If plArchitectID <> -1 Then
                 lsSql = lsSql & " AND BP.ArchitectID= " & plArchitectID
             End If
@@ -1172,7 +1177,7 @@ Public Class CALRERAChallan
                 pdtFromDate = "01/01/1900"
             End If
 
-            If Len(Trim(pdtToDate)) = 0 Then
+            If pdtToDate.Year <= 1900 Then
                 pdtToDate = Today
             End If
 
@@ -1220,6 +1225,7 @@ Public Class CALRERAChallan
         Dim lbAllBudgetHeadDeleted As Boolean = False
         Dim lRowsAffected, liChallanID, liProposalId As Integer
         Dim ldblAmount As Double
+        Dim lbTransStarted As Boolean
         Try
             lsStr = " Select ProposalID, ChallanID, ChallanNo, TotalChallanAmount  from BPTMC_TemplateChallan Where ChallanStatus=0 And ChallanNo=" & GetQuote(psChallanNO)
             loDs = GetData(lsStr, , , "TCDataSource")
@@ -1229,6 +1235,7 @@ Public Class CALRERAChallan
                 ldblAmount = loDs.Tables(0).Rows(0)("TotalChallanAmount")
                 lsChallanNo = loDs.Tables(0).Rows(0)("ChallanNo")
 
+                lbTransStarted = BeginTrans("TCDataSource")
                 lsStr = "DELETE FROM BPTMC_ChallanBudgetDetails WHERE ChallanID = " & liChallanID
                 lbAllBudgetHeadDeleted = DeleteData(lsStr.ToString, "TCDataSource")
 
@@ -1238,6 +1245,7 @@ Public Class CALRERAChallan
                 lsStr = "Insert Into TempChallan_Log(ProposalID,ChallanID,ChallanNo,ChallanAmount,DeleteDate) Values"
                 lsStr = lsStr & " (" & liProposalId & "," & liChallanID & "," & GetQuote(lsChallanNo) & "," & ldblAmount & "," & GetQuote(Now()) & " )"
                 lRowsAffected = AddData(lsStr, "TempChallan_Log", "TCDataSource")
+                CommitTrans(lbTransStarted, "TCDataSource")
 
                 Return lbAllBudgetHeadDeleted
             Else
@@ -1245,7 +1253,9 @@ Public Class CALRERAChallan
             End If
 
         Catch ex As Exception
-
+            RollBackTrans(lbTransStarted, "TCDataSource")
+            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAChallan", "DeleteUnPaidChallan", ex.Message)
+            Throw
         End Try
 
     End Function
