@@ -286,7 +286,7 @@ Public Class CALRERAChargesCalculation
                 For i = 0 To intRows - 1
                     drBudgetChargesDetailsOrder = dtBudgetChargesDetailsOrder.Rows(i)
                     ' objBudgetDesc is passed by reference and is updated only when a
-                    ' conditional rule matched, so it can still hold the previous charge's
+                    ' rule applied, so it can still hold the previous charge's
                     ' text.
                     ldblAmount = getCalculateChargesCALRERA(drBudgetChargesDetailsOrder("ID"), objBudgetDesc, miPtype)
                     If drBudgetChargesDetailsOrder("ID") = 1007 Then
@@ -326,10 +326,12 @@ Public Class CALRERAChargesCalculation
                 Next
             End If
             ' With no budget entries the data set still holds one table, but that table has no
-            ' columns. On an exception the function returns Nothing.
+            ' columns. An exception is logged and raised to the caller.
             ldsAreaRateAmount.Tables.Add(dtAreaRateAmount)
             Return ldsAreaRateAmount
         Catch ex As Exception
+            clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChargesCalculation", "CalculateLORRETORCharges", ex.Message)
+            Throw
         Finally
             objBudgetMaster = Nothing
         End Try
@@ -447,9 +449,8 @@ Public Class CALRERAChargesCalculation
                             Exit Function
                         End If
                     Else
-                        ' This path does not copy strDescription into strDesc, so the caller
-                        ' keeps whatever description it passed in.
                         CalculateCharges = calcFinal(mdArea, mdRate, mdDefaultAmt, mdMinAmt, mdMaxAmt)
+                        strDesc = strDescription
                         Exit Function
                     End If
                 End With
