@@ -236,10 +236,10 @@ Public Class CALRERADiscretionDetails
             lsSQL = lsSQL & " WHERE ProposalID = " & plProposalID & " AND RuleID = " & plRuleID & " AND DesignationID = " & plDesignationID
 
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource")
-            clsDataAccessFunctions.CommitTrans(lbStatusOfTrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbStatusOfTrans, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbStatusOfTrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbStatusOfTrans, "TCDataSource")
 
         Finally
         End Try
