@@ -225,6 +225,7 @@ Public Class CALRERAReconcilChallan
 
         Catch ex As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "getReconcilationChallanByID", ex.Message)
+            Throw (ex)
         End Try
 
     End Function
@@ -278,6 +279,8 @@ Public Class CALRERAReconcilChallan
             GetReconciliationChallan = dsChallan
 
         Catch ex As Exception
+            Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "GetReconciliationChallan", ex.Message)
+            Throw (ex)
 
         Finally
         End Try
