@@ -413,7 +413,11 @@ Public Class CALRERASanctionDetails
                         lsTypes &= CLng(lsType)
                     End If
                 Next
-                lsSQL = lsSQL & " And CertificateType IN (" & lsTypes & ")"
+                If lsTypes <> "" Then
+                    lsSQL = lsSQL & " And CertificateType IN (" & lsTypes & ")"
+                Else
+                    lsSQL = lsSQL & " And 1 = 0"
+                End If
             End If
 
             ' Any character other than a letter, digit, underscore, comma, space or period
