@@ -299,8 +299,10 @@ Public Class CN_PermitIssue
             If lobjDs.Tables(0).Rows.Count > 0 Then
                 Ini_PlotDetails(lobjDs.Tables(0).Rows(0))
             End If
+            Return lobjDs
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CN_PermitIssue", "GetDetailsByProposalId", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             lobjDs = Nothing
@@ -327,6 +329,7 @@ Public Class CN_PermitIssue
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CN_PermitIssue", "GetDetailsById", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             lobjDs = Nothing
@@ -348,6 +351,7 @@ Public Class CN_PermitIssue
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CN_PermitIssue", "GetDetailsByProposalId", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             lobjDs = Nothing
@@ -365,6 +369,7 @@ Public Class CN_PermitIssue
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.CN_PermitIssue", "CN_PermitIssue", "GetObjectionList", ex.Message)
+            Throw
 
         Finally
             lsSql = Nothing
@@ -439,6 +444,7 @@ Public Class CN_PermitIssue
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CN_PermitIssue", "GetDetailsByProposalId", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
         End Try
