@@ -308,7 +308,7 @@ Public Class ELLANO_NOCFormDetails
 
     'Name of Function    :   Create
     'Parameters          :   None
-    'Return              :   None
+    'Return              :   New Id, or 0 on failure
     'Date                :   13/01/2016
     'Purpose             :   Insert record in table "ELLANO_NOCFormDetails"
     Public Function Create() As Object
@@ -335,6 +335,7 @@ Public Class ELLANO_NOCFormDetails
             miId = CInt(AddData(lsSQL, "ELLANO_NOCFormDetails", "TCDataSource", Nothing))
             lblnIsSucesfullyExecuted = True
             CommitTrans(lblnIsSucesfullyExecuted, "DataSource")
+            Return miId
         Catch ex As Exception
             lblnIsSucesfullyExecuted = True
             RollBackTrans(lblnIsSucesfullyExecuted, "DataSource")
@@ -346,7 +347,7 @@ Public Class ELLANO_NOCFormDetails
 
     'Name of Function    :   Update
     'Parameters          :   None
-    'Return              :   None
+    'Return              :   True on success, False on failure
     'Date                :   13/01/2016
     'Purpose             :   To update records in  table "ELLANO_NOCFormDetails"
     Public Function Update() As Object
@@ -368,10 +369,12 @@ Public Class ELLANO_NOCFormDetails
             UpdateData(lsSQL, "TCDataSource", Nothing)
             lblnIsSucesfullyExecuted = True
             CommitTrans(lblnIsSucesfullyExecuted, "DataSource")
+            Return True
         Catch ex As Exception
             lblnIsSucesfullyExecuted = True
             RollBackTrans(lblnIsSucesfullyExecuted, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "ELLANO_NOCFormDetails", "Update", ex.Message)
+            Return False
         Finally
         End Try
     End Function
@@ -405,27 +408,27 @@ Public Class ELLANO_NOCFormDetails
         NoOfTreePlanted = CInt(pyDataRow("NoOfTreePlanted"))
         NoOfTreesCut = CInt(pyDataRow("NoOfTreesCut"))
         NoOfTreesKept = CInt(pyDataRow("NoOfTreesKept"))
-        ReasonForTreeCutting = CStr(pyDataRow("ReasonForTreeCutting"))
+        ReasonForTreeCutting = pyDataRow("ReasonForTreeCutting").ToString()
 
         WaterConnCategoty = CInt(pyDataRow("WaterConnCategoty"))
-        WaterConn_HolderName = CStr(pyDataRow("WaterConn_HolderName"))
+        WaterConn_HolderName = pyDataRow("WaterConn_HolderName").ToString()
         WaterConnType = CInt(pyDataRow("WaterConnType"))
-        WaterConnDetails = CStr(pyDataRow("WaterConnDetails"))
+        WaterConnDetails = pyDataRow("WaterConnDetails").ToString()
         WaterConnCondition = CInt(pyDataRow("WaterConnCondition"))
         IsCurrentBillPaid = CInt(pyDataRow("IsCurrentBillPaid"))
         WaterCharges = CDbl(pyDataRow("WaterCharges"))
         IsConnectionClose = CInt(pyDataRow("IsConnectionClose"))
-        PropertyTaxNo = CStr(pyDataRow("PropertyTaxNo"))
+        PropertyTaxNo = pyDataRow("PropertyTaxNo").ToString()
         IsPropTaxBillPaid = CInt(pyDataRow("IsPropTaxBillPaid"))
         IsAcquisitionOfLand = CInt(pyDataRow("IsAcquisitionOfLand"))
         IsRoadWidening = CInt(pyDataRow("IsRoadWidening"))
 
         IsDPReservation = CInt(pyDataRow("IsDPReservation"))
-        ReservationType = CStr(pyDataRow("ReservationType"))
+        ReservationType = pyDataRow("ReservationType").ToString()
 
         LandAquisitionStatus = CInt(pyDataRow("LandAquisitionStatus"))
         LandPlanningType = CInt(pyDataRow("LandPlanningType"))
-        ReceiptNo = CStr(pyDataRow("ReceiptNo"))
+        ReceiptNo = pyDataRow("ReceiptNo").ToString()
         ReceiptDate = CDate(pyDataRow("ReceiptDate"))
 
     End Sub
