@@ -397,9 +397,10 @@ Public Class ELLANO_PlotAreaDetails
                End If
            Catch loError As Exception
                ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildingFloors", "GetPlotAreaByPropId", loError.Message)
+               miId = 0
            Finally
                ' This runs on every exit, including after a logged error.
-               loData.Dispose()
+               If Not loData Is Nothing Then loData.Dispose()
                loData = Nothing
                lsSQL = Nothing
            End Try
