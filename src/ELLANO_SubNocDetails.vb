@@ -181,9 +181,11 @@ Public Class ELLANO_SubNocDetails
             clsDataAccessFunctions.UpdateData(lsSQL, "DataSource", Nothing)
 
             clsDataAccessFunctions.CommitTrans(lbTrans, "DataSource")
+            Update = True
         Catch e As Exception
             clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "ELLANO_SubNocDetails", "Update", e.Message)
+            Update = False
         Finally
             lsSQL = Nothing
         End Try
@@ -256,10 +258,12 @@ Public Class ELLANO_SubNocDetails
             lsSQL = "DELETE ELLANO_SubNocDetails WHERE Id = " & miId
             clsDataAccessFunctions.DeleteData(lsSQL, "TCDataSource", Nothing)
             clsDataAccessFunctions.CommitTrans(lbTrans, "DataSource")
+            Delete = True
 
         Catch e As Exception
             clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ELLANO_SubNocDetails", "Delete", e.Message)
+            Delete = False
         Finally
         End Try
     End Function
