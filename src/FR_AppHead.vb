@@ -76,8 +76,8 @@ Public Class FR_AppHead
                         & "," & BuildingHeight & ")"
             miId = AddData(lsSQL.ToString, "FR_AppHead", "DataSource", Nothing)
         Catch lobjException As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "FR_AppHead", "Save", lobjException.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
@@ -165,11 +165,12 @@ Public Class FR_AppHead
             UpdateData(lsSQL, "TCDataSource", Nothing)
 
             lbCommit = True
-            CommitTrans(lbCommit, "DataSource")
+            CommitTrans(lbCommit, "TCDataSource")
         Catch lobjException As Exception
             lbCommit = True
-            RollBackTrans(lbCommit, "DataSource")
+            RollBackTrans(lbCommit, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "FR_AppHead", "Update", lobjException.Message)
+            Throw
         Finally
             lbBeginTrans = Nothing
             lsSQL = Nothing
@@ -191,6 +192,7 @@ Public Class FR_AppHead
         Catch loException As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "FR_AppHead", "Delete", loException.Message)
             RollBackTrans(lbBeginTrans, "TCDataSource")
+            Throw
         Finally
             lsSQL = Nothing
         End Try
