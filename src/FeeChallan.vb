@@ -4,7 +4,7 @@ Public Class B_ChallanReceiptHeads
     Private miId As Long
     Private miReceiptId As Long
     Private miBdHeadId As Integer
-    Private mdPaidAmount As Integer
+    Private mdPaidAmount As Double
     Private miChallanId As Long
 
     Private msGLCode As String
@@ -40,7 +40,7 @@ Public Class B_ChallanReceiptHeads
             Return mdPaidAmount
         End Get
         Set(ByVal Value As Double)
-            mdPaidAmount = CInt(Value)
+            mdPaidAmount = Value
         End Set
     End Property
     Public Property ChallanId() As Long
@@ -77,7 +77,7 @@ Public Class B_ChallanReceiptHeads
             Dim lsSQL As String
 
             lsSQL = "Insert Into B_ChallanReceiptHeads (ReceiptId, BdHeadId, PaidAmount, ChallanId, GLCode, FundCode )  Values (" & ReceiptId & "," & _
-                    BdHeadId & "," & PaidAmount & "," & ChallanId & "," & _
+                    BdHeadId & "," & PaidAmount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & ChallanId & "," & _
                      clsFunctions.GetQuote(msGLCode, False) & "," & clsFunctions.GetQuote(msFundCode, False) & ")"
             miId = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_ChallanReceiptHeads", "DataSource", Nothing)
         Catch ex As Exception
@@ -101,6 +101,7 @@ Public Class B_ChallanReceiptHeads
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ChallanReceiptHeads", "GetReceiptHeads", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             loDs = Nothing
@@ -122,6 +123,7 @@ Public Class B_ChallanReceiptHeads
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ChallanReceiptHeads", "GetReceiptHeads", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             loDs = Nothing
@@ -267,6 +269,7 @@ Public Class B_ChallanAreaCalculation
             Return loDS.Tables(0)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ChallanAreaCalculation", "GetScrutinyRemarks", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             loDS = Nothing
