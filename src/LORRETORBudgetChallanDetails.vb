@@ -181,9 +181,11 @@ Public Class LORRETORBudgetChallanDetails
             clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
             lblnTransStarted = True
             clsDataAccessFunctions.CommitTrans(lblnTransStarted, "DataSource")
+            UpdateBudgetDetails = True
         Catch excp As Exception
             lblnTransStarted = True
             clsDataAccessFunctions.RollBackTrans(lblnTransStarted, "DataSource")
+            UpdateBudgetDetails = False
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORBudgetChallanDetailsNew", "UpdateBudgetDetails", excp.Message)
         Finally
         End Try
@@ -216,8 +218,9 @@ Public Class LORRETORBudgetChallanDetails
             End If
 
             lStrsql += " FROM ELLANO_BudgetMaster BM  " & _
-                            " LEFT OUTER JOIN ELLANO_CHALLANBUDGETDETAIL CBD ON BM.ID = CBD.BudgetID " & _
-                            " WHERE 1=1  "
+                            " LEFT OUTER JOIN ELLANO_CHALLANBUDGETDETAIL CBD ON BM.ID = CBD.BudgetID "
+            If plChallanID <> -1 AndAlso WithAllBudgetHead Then lStrsql = lStrsql & " AND CBD.ChallanID = " & plChallanID
+            lStrsql += " WHERE 1=1  "
             ' A comma switches to an IN list built by GetComma. A single value is quoted here,
             ' with embedded quotes doubled.
             If InStr(1, psType, ",") > 0 Then
@@ -227,8 +230,8 @@ Public Class LORRETORBudgetChallanDetails
                 lStrsql = lStrsql & " AND BM.Type = '" & UCase(Replace(psType, "'", "''")) & "'"
             End If
             If plChallanID <> -1 Then
-                ' Keeps the rows booked on this challan plus every head with no detail row at all.
-                ' Heads booked only on other challans are dropped.
+                ' The join already limits detail rows to this challan, so this keeps the rows
+                ' booked on this challan plus every head with no entry for this challan.
                 If WithAllBudgetHead = True Then
                     lStrsql = lStrsql & " AND (CBD.ChallanID = " & plChallanID & _
                                         " OR (ISNULL(CBD.ChallanID, - 1) = - 1)) "
