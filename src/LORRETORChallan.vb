@@ -299,9 +299,11 @@ Public Class LORRETORChallan
             lsSql = lsSql & " WHERE ChallanId = " & mlChallanID
             UpdateData(lsSql, "TCDataSource")
             CommitTrans(lbStartedHere)
+            Return 1
         Catch ex As Exception
             RollBackTrans(lbStartedHere)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORChallan", "UpdateLORRETORChallan", ex.Message)
+            Return -1
         Finally
         End Try
     End Function
@@ -393,7 +395,9 @@ Public Class LORRETORChallan
 
             ' The first row of the sorted result is copied into this object's fields, so the sort
             ' order decides which challan the object holds.
-            Call Ini_GetPMChallan(loDs.Tables(0).Rows(0))
+            If loDs.Tables(0).Rows.Count > 0 Then
+                Call Ini_GetPMChallan(loDs.Tables(0).Rows(0))
+            End If
             Return loDs
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORChallan", "GetLORRETORChallan", ex.Message)
