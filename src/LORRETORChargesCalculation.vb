@@ -586,7 +586,8 @@ Public Class LORRETORChargesCalculation
             ds.Tables.Add(dtChallan)
             Return ds
         Catch ex As Exception
-
+            RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "LORRETORFormTemplates", "LORRETORChargesCalculation ", "CalculateLORRETORCharges", ex.Message)
+            Throw
         Finally
             objBudgetDB = Nothing
         End Try
@@ -765,6 +766,7 @@ Public Class LORRETORChargesCalculation
                         End If
                     Else
                         CalculateCharges = calcFinal(dblArea, dblRate, dblDefaultAmt, dblMin, dblMax)
+                        strDesc = strDescription
                         Exit Function
                     End If
 
