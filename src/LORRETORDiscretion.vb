@@ -329,6 +329,7 @@ Public Class LORRETORDiscretion
         Catch loErr As Exception
 
             RollBackTrans(lbTransStatus, "TCDataSource")
+            UpdateDiscretion = -1
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORDiscretion", msMETHOD_NAME, loErr.Message)
         Finally
 
