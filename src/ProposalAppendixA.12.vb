@@ -153,7 +153,7 @@ Partial Public Class ProposalAppendixA
                         lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
                     End If
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.MiscRejection Then
-                    lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psSubState).Append(") ")
+                    lsSQL.Append(" AND BPS.MiscRejectionStatus IN (").Append(psSubState).Append(") ")
                     If psFinalState <> "" Then
                         lsSQL.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psFinalState).Append(") ")
 
