@@ -89,6 +89,8 @@ Public Class CitizenTests
         Assert.Equal({liStart, liEnd}, Ids(lobjList.GetAllFeedBack(70, pdFromDate:=#1/15/2024#, pdToDate:=#1/20/2024#)))
         ' An end date left unset (Date.MinValue) runs up to today.
         Assert.Equal({liEnd, liAfter}, Ids(lobjList.GetAllFeedBack(70, pdFromDate:=#1/16/2024#, pdToDate:=Date.MinValue)))
+        ' So does an end date left at its 1/1/1900 default.
+        Assert.Equal({liEnd, liAfter}, Ids(lobjList.GetAllFeedBack(70, pdFromDate:=#1/16/2024#)))
     End Sub
 
     <Fact>
@@ -105,7 +107,7 @@ Public Class CitizenTests
         lobjRead.Amount = 650 : lobjRead.Publisher = "Evening Post"
         lobjRead.Update()
         Dim lobjAgain As New BP_ProposalNotice
-        lobjAgain.GetDetailsById(lobjNotice.Id, 70)
+        Assert.Equal(1, lobjAgain.GetDetailsById(lobjNotice.Id, 70).Tables(0).Rows.Count)
         Assert.Equal(650, lobjAgain.Amount)
         Assert.Equal("Evening Post", lobjAgain.Publisher)
         lobjAgain.DeleteById(lobjNotice.Id)

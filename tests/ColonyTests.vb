@@ -78,6 +78,7 @@ Public Class ColonyTests
         Assert.Equal(1, lobjList.Rows.Count)
         Assert.Equal("A-1A", lobjList.Rows(0)("PlotName"))
         Assert.Equal("R. Shah", lobjList.Rows(0)("Name"))
+        Assert.Equal("A-1A", lobjRead.GetListOfPlots(liColony, psSortBy:="PlotName DESC").Tables(0).Rows(0)("PlotName"))
         Dim lobjHistory As DataTable = lobjRead.GetPlotHistory(lobjPlot.PlotID).Tables(0)
         Assert.Equal(1, lobjHistory.Rows.Count)
         Assert.Equal("A-1", lobjHistory.Rows(0)("PlotName"))

@@ -97,6 +97,10 @@ Public Class DashboardTests
         Assert.Equal(1, lobjInbox.Rows.Count)
         Assert.Equal("T-701", lobjInbox.Rows(0)("FileNo"))
         Assert.Equal(601, lobjInbox.Rows(0)("ProposalID"))
+        ' A misc rejection is stored as category 9 in MiscRejectionStatus, its state in MiscRejectionSubStatus.
+        Run("UPDATE BP_Proposal_Status SET MiscRejectionStatus = 9, MiscRejectionSubStatus = 1 WHERE ProposalID = 601")
+        Assert.Equal(1, BP_Proposal_Status.GetMessage_Process(piMsgTypId:=3, psState:="2", psTargetPostID:="70", psResponderActive:="1",
+                                                              psSubState:=BP_Proposal_Status.enProposalScrutiny.MiscRejection, psFinalState:="1").Rows.Count)
     End Sub
 
     <Fact>

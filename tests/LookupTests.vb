@@ -89,6 +89,17 @@ Public Class LookupTests
         lobjList = lobjRead.GetListOfProposalMaster("Floor").Tables(0)
         Assert.Equal(1, lobjList.Rows.Count)
         Assert.Equal("Stilt", lobjList.Rows(0)("Description"))
+
+        ' A culture with a decimal comma must not reach the SQL of Save or Update.
+        Dim lobjCulture As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("de-DE")
+        Dim lobjTerrace As New BP_ProposalMaster With {.ID = 12, .Type = "Floor", .Description = "Terrace", .Remarks = "", .Width = 1.25, .SortId = 3}
+        lobjTerrace.Save()
+        lobjRead.Width = 3.75
+        lobjRead.Update()
+        System.Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        lobjList = lobjRead.GetListOfProposalMaster("Floor").Tables(0)
+        Assert.Equal({3.75, 1.25}, lobjList.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Width"))).ToArray())
     End Sub
 
     <Fact>

@@ -117,6 +117,8 @@ Public Class SiteVisitTests
         Assert.Equal("11", lobjDetails.getConditionalDocumentList(601, "9", "1"))
         Assert.Equal({"11", "12"}, lobjDetails.getConditionalDocumentList(601, "9", "0,1").Split(","c).OrderBy(Function(s) s).ToArray())
         Assert.Equal("21,24", lobjDetails.getAllConditionalDocumentList(602, "8"))
+        ' Only whole ids are marked not required: "1" leaves 11 alone.
+        Assert.Equal("11,0", lobjDetails.getNotReqDocListByChkTyp(9, "1\12"))
 
         ' The checked item's document must be attached before the checklist passes.
         Assert.False(lobjDetails.CheckConditionalsDocument(601, "1"))
@@ -135,6 +137,9 @@ Public Class SiteVisitTests
         lobjDetails.SaveSitevistCheckList(802, 30, 0, piViolationCharges:=99)
         Assert.Equal(3500.5, lobjDetails.GetTotalViolationCharges(801))
         Assert.Equal(0, lobjDetails.GetTotalViolationCharges(803))
+        ' An item answered first through the update is inserted with the charges given.
+        lobjDetails.updateSiteVisitCheckList(804, 30, 0, piViolationCharges:=250)
+        Assert.Equal(250, lobjDetails.GetTotalViolationCharges(804))
     End Sub
 
     <Fact>
