@@ -52,6 +52,25 @@ Public Class BudgetMasterTests
     End Sub
 
     <Fact>
+    Public Sub BudgetHeadRateKeepsItsDecimalsUnderACommaCulture()
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim lobjHead As New B_MstBudgetHeads With {.BudgetHead = "Scrutiny Fee", .Type = "F", .Description = "Scrutiny", .Rate = 12.5, .InstPercentage = 2.5}
+            lobjHead.AddBudgetMaster()
+            Dim lobjLoaded As New B_MstBudgetHeads
+            lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+            Assert.Equal(12.5, lobjLoaded.Rate)
+            lobjLoaded.Rate = 15.75 : lobjLoaded.InstPercentage = 7.5
+            lobjLoaded.UpdateBudgetMaster()
+            lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+            Assert.Equal({15.75, 7.5}, {lobjLoaded.Rate, lobjLoaded.InstPercentage})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BudgetHeadListFilters()
         Dim liParent As Integer = AddHead("Fees", "G")
         AddHead("Scrutiny Fee", "F", liParent, True)

@@ -183,7 +183,7 @@ Public Class ProposalTests
         Dim lobjClu As New B_CLUTemplate With {.ProposalId = 41, .PlotNumber = "12A", .LandUseFrom = 1, .LandUse = 3, .Extent = 250.5, .Circle = 4}
         lobjClu.Save()
         Dim lobjRead As New B_CLUTemplate
-        lobjRead.GetDetailsByProposalId(41)
+        Assert.Equal(1, lobjRead.GetDetailsByProposalId(41).Tables(0).Rows.Count)
         Assert.Equal(lobjClu.Id, lobjRead.Id)
         Assert.Equal(3, lobjRead.LandUseTo)
         Assert.Equal(250.5, lobjRead.Extent)

@@ -158,6 +158,7 @@ Public Class ReceiptTests
         Assert.Equal("tok", lobjResponse.PGIToken)
         lobjResponse.TransactionID = "TX-900" : lobjResponse.pgRespCode = "0" : lobjResponse.ReceiptId = 44
         lobjResponse.Status = B_OnlinePaymentDetails.enOnlineTransactionStatus.Successful
+        lobjResponse.EmailId = "asha@x.in"
         lobjResponse.ResetPGIToken()
         lobjResponse.Update()
 
@@ -173,6 +174,7 @@ Public Class ReceiptTests
         lobjLoaded.GetPaymentDetailbyReceiptID(44)
         Assert.Equal(lobjAttempt.ID, lobjLoaded.ID)
         Assert.Equal("TX-900", lobjLoaded.TransactionID)
+        Assert.Equal("asha@x.in", lobjLoaded.EmailId)
         Assert.Equal("", lobjLoaded.PGIToken)
         Assert.Equal(B_OnlinePaymentDetails.enOnlineTransactionStatus.Successful, lobjLoaded.Status)
 
@@ -246,6 +248,12 @@ Public Class ReceiptTests
         NewReceipt(NewChallan(AddProposal("B/9"), "CH/9"), "R/9", 500)
         Run("UPDATE B_ProposalChallanReceipt SET PaymentDate = '2024-04-02' WHERE ReceiptNo = 'R/9'")
         Assert.Equal("40:1000,50:100,50:300,50:600", lfnLines(lobjReports.GeGenerateCSVReport(0, clsEnums.enReceiptStatus.Paid, #3/1/2024#, #3/31/2024#)))
+        ' A second receipt of the same challan pays 400, 300 of it to one head: its remainder is 100, reckoned on its own heads.
+        Dim llSecond As Long = NewReceipt(llChallan, "R/8b", 400).ID
+        Dim llHead As Long = CLng(Run("SELECT ID FROM B_MstBudgetHeads WHERE BudgetHead = 'Fee 300'"))
+        Call New B_ChallanReceiptHeads With {.ReceiptId = llSecond, .ChallanId = llChallan, .BdHeadId = llHead, .PaidAmount = 300}.Save()
+        Dim lobjSecond As DataTable = lobjReports.GePaymentDetails(0, clsEnums.enReceiptStatus.Paid)
+        Assert.Equal("40:400,50:100,50:300", String.Join(",", lobjSecond.Select("Assignment = 'R/8b'").Select(Function(r) r("POSTING KEY") & ":" & CDbl(r("Amount"))).OrderBy(Function(l) l)))
     End Sub
 
     <Fact>
