@@ -41,6 +41,8 @@ Public Class BuildingTests
         Assert.Equal({"Tower A", "Tower A wing", "Club House"}, lobjList.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("BuildingName"))).ToArray())
         Assert.Equal(2, lobjRead.GetAllProjectBuildings(miProposalID:=701, pbAllBuildings:=True).Tables(0).Rows.Count)
         Assert.Equal(2, lobjRead.GetAllProjectBuildings(miProposalID:=701, msBuildingName:="tower").Tables(0).Rows.Count)
+        ' Buildings saved without a plot load PlotId 0, and filtering by that 0 finds them.
+        Assert.Equal(3, lobjRead.GetAllProjectBuildings(miPlotId:=lobjRead.PlotId, miProposalID:=701).Tables(0).Rows.Count)
 
         lobjRead.BuildingHeight = 18 : lobjRead.NoOfWCs = 4
         lobjRead.UpdateProjectBuildings()
@@ -206,7 +208,19 @@ Public Class BuildingTests
         Assert.Equal(45, CDbl(lobjRead.GetAllPowerReqBuilding(707).Tables(0).Rows(0)("TotalpowerReq")))
         lobjRead.DeleteById(llId)
         Assert.Equal(0, lobjRead.GetAllPowerReqBuilding(707).Tables(0).Rows.Count)
-        lobjPower.SavePowerReqBuilding()
+        ' Fractional loads saved and updated under a comma-decimal culture keep their values.
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            lobjPower.LightLoad = 12.5
+            lobjRead.GetPowerReqBuildingById(lobjPower.SavePowerReqBuilding())
+            lobjRead.PowerLoad = 30.25
+            lobjRead.UpdatePowerReqBuilding()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
+        Assert.Equal(12.5, lobjRead.LightLoad)
+        Assert.Equal(30.25, CDbl(lobjRead.GetAllPowerReqBuilding(707).Tables(0).Rows(0)("PowerLoad")))
         lobjRead.DeleteByProposalID(707)
         Assert.Equal(0, lobjRead.GetAllPowerReqBuilding(707).Tables(0).Rows.Count)
     End Sub

@@ -30,6 +30,7 @@ Public Class ProposalTests
         Dim lobjNew As New B_ProjectDetails With {.ProposalId = liId}
         lobjNew.Clear()
         lobjNew.FileNo = "F-1" : lobjNew.DocId = 87 : lobjNew.ApplicantId = 315 : lobjNew.OwnerName = "O'Brien"
+        lobjNew.CaseDept = "Town Planning" : lobjNew.OrgID = 3
         lobjNew.ApprovedByID = liPerson : lobjNew.ApprovedOn = #3/15/2021 10:30:00 AM#
         lobjNew.ProjectRiskLavel = clsEnums.ProjectRiskLavel.High : lobjNew.ProjofFlowVer = 2 : lobjNew.OwnerAadhar = "1234"
         lobjNew.Update()
@@ -45,10 +46,12 @@ Public Class ProposalTests
         Assert.Equal("1234", lobjDetail.OwnerAadhar)
         Assert.Equal(2, lobjDetail.ProjofFlowVer)
 
-        lobjDetail.OwnerName = "New Owner"
+        lobjDetail.OwnerName = "New Owner" : lobjDetail.CaseDept = "Fire" : lobjDetail.OrgID = 4
         lobjDetail.Update()
         Dim lobjRow As DataRow = lobjDetail.GetDetailByProposalId(liId).Rows(0)
         Assert.Equal("New Owner", lobjRow("OwnerName"))
+        Assert.Equal("Fire", lobjRow("CaseDept"))
+        Assert.Equal(4, lobjRow("OrgID"))
         Assert.Equal("Ward 4", lobjRow("Field1"))
 
         lobjDetail.DeleteByProposalID(liId)
