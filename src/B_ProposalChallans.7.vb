@@ -104,7 +104,7 @@ Partial Public Class B_ProposalChallans
             End If
 
             If Len(Trim(pdtFromDate)) = 0 Then pdtFromDate = "01/01/1900"
-            If Len(Trim(pdtToDate)) = 0 Then pdtToDate = System.DateTime.Today
+            If pdtToDate.Year <= 1900 Then pdtToDate = System.DateTime.Today
             If pdtFromDate.Year > 1900 Then strSQL = strSQL & mdlFunctions.GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
 
             If miChallanStatus <> clsEnums.enChallanStatus.None Then
