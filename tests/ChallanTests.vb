@@ -127,6 +127,20 @@ Public Class ChallanTests
     End Sub
 
     <Fact>
+    Public Sub BudgetAmountWithParentKeepsItsRowsWhenAParentHeadComesLast()
+        Dim lobjChallan As B_ProposalChallans = NewChallan(13, "CH/3P", 100)
+        lobjChallan.CreateChallan()
+        Dim lobjParent As New B_MstBudgetHeads With {.Description = "Fees", .BudgetHead = "Fees", .Type = "F", .OrgID = 1, .SortID = 2}
+        lobjParent.AddBudgetMaster()
+        Dim lobjChild As New B_MstBudgetHeads With {.Description = "Scrutiny Fee", .BudgetHead = "Scrutiny Fee", .Type = "F", .OrgID = 1, .SortID = 1, .ParentID = lobjParent.ID}
+        lobjChild.AddBudgetMaster()
+        AddChallanHead(lobjChallan.ChallanId, lobjChild.ID, 100)
+        Dim lobjRows As DataTable = New B_ProposalChallanHeads().GetBudgetAmountWithParent(lobjChallan.ChallanId)
+        Assert.Equal(1, lobjRows.Rows.Count)
+        Assert.Equal("Scrutiny Fee", lobjRows.Rows(0)("Description"))
+    End Sub
+
+    <Fact>
     Public Sub ReceiptIsSplitOverHeadsInProportion()
         Dim lobjChallan As B_ProposalChallans = NewChallan(13, "CH/3", 1000)
         lobjChallan.CreateChallan()
@@ -273,6 +287,11 @@ Public Class ChallanTests
         lobjChallan.updateChallan()
         lobjStatus.GetByProcessID(15)
         Assert.Equal(4, lobjStatus.PaymentSubStatus)
+
+        ' Publishing a new challan resets the payment sub-status.
+        NewChallan(15, "CH/6P", 100, clsEnums.enChallanStatus.Publish).CreateChallan()
+        lobjStatus.GetByProcessID(15)
+        Assert.Equal(0, lobjStatus.PaymentSubStatus)
     End Sub
 
     <Fact>
@@ -338,6 +357,10 @@ Public Class ChallanTests
         ' No dates: every challan. A from date with no end date runs to the start of today.
         Assert.Equal("D-10,D-3,D2", Column(lobjList.GetChallanRecordByProposalId(liProposal), "ChallanNo"))
         Assert.Equal("D-3", Column(lobjList.GetChallanRecordByProposalId(liProposal, pdtFromDate:=Today.AddDays(-5), pdtToDate:=Nothing), "ChallanNo"))
+        ' A from date with the end date left at its default runs to the end of today.
+        Assert.Equal("D-3", Column(lobjList.GetChallanRecordByProposalId(liProposal, pdtFromDate:=Today.AddDays(-5)), "ChallanNo"))
+        Assert.Equal("D-3", Column(lobjList.GetChallanRecordByType(liProposal, pdtFromDate:=Today.AddDays(-5)), "ChallanNo"))
+        Assert.Equal("D-3", Column(lobjList.GetChallanByApplicantId(plApplicantId:=71, pdtFromDate:=Today.AddDays(-5)), "ChallanNo"))
         Assert.Equal("D-10,D-3", Column(lobjList.GetChallanRecordByType(liProposal, pdtFromDate:=Today.AddDays(-10), pdtToDate:=Today.AddDays(-1)), "ChallanNo"))
         Assert.Equal("D-3,D2", Column(lobjList.GetChallanByApplicantId(plApplicantId:=71, pdtFromDate:=Today.AddDays(-5), pdtToDate:=Today.AddDays(5)), "ChallanNo"))
         ' A creator list that is not all numbers is refused: the list comes back empty-handed.

@@ -211,6 +211,8 @@ Public Class ProposalTests
         Assert.Equal(CStr(liVillage), lobjGis.VillageId)
         Assert.Equal(CStr(liWard), lobjGis.WardId)
         Assert.Equal(CStr(liZone), lobjGis.ZoneId)
+        Assert.Equal("R", lobjGis.zalromex)
+        Assert.Equal("R", lobjGis.setback)
         lobjGis.Delete(41)
         Dim lobjGone As New B_ProjectPlotGISInfo
         lobjGone.GetGISDetails(41)

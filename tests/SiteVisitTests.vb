@@ -38,6 +38,11 @@ Public Class SiteVisitTests
         Assert.Equal("Site$Inspector", lobjRead.SIName)
         Assert.Equal(#3/15/2024#, lobjRead.DueDate)
         Assert.Equal(B_ProjectSiteVisits.enCategory.Plinth, lobjRead.Category)
+        ' No new visit for this action: ProposalID becomes 0, so a caller sees that none was found.
+        Dim lobjNone As New B_ProjectSiteVisits
+        lobjNone.GetDetailsById(liFirst)
+        lobjNone.GetDetailsById(501, 99)
+        Assert.Equal(0, lobjNone.ProposalID)
         lobjRead.Remarks = "Plinth visit, done"
         lobjRead.Update()
         lobjRead.GetDetailsById(liFirst)
