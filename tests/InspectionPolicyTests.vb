@@ -65,6 +65,8 @@ Public Class InspectionPolicyTests
         lobjAgain.GetDetailsById(liId)
         Assert.Equal(3, lobjAgain.NoOfInspections)
         Assert.Equal(#12/31/2024#, lobjAgain.ValidityDate)
+        Assert.Equal(2, lobjAgain.OfficeID)
+        Assert.Equal(3, lobjAgain.OrgID)
     End Sub
 
     <Fact>

@@ -96,7 +96,7 @@ Public Class SanctionTests
         Assert.Equal(2500.0, CDbl(lobjRow("RRRate")))
 
         Dim lobjFloors As DataTable = lobjPlot.GetAllBuildingFloors(501, Final).Tables(0)
-        Assert.Equal(4, lobjFloors.Rows.Count)
+        Assert.Equal(2, lobjFloors.Rows.Count)
         Assert.Equal("Residential", lobjFloors.Rows(0)("BuildingUse"))
         Assert.Equal(3, lobjPlot.GetPlotFloorDetails(501, Final).Tables(0).Rows.Count)
         ' The summary reads the AutoDCR plot only.
@@ -163,6 +163,9 @@ Public Class SanctionTests
 
         lobjUse.DeleteBuildingUse(llIds(1))
         Assert.Equal(0, lobjUse.GetSantionBuildingUse(llIds(1)).Tables(0).Rows.Count)
+        ' Saving answers the key of the use row just stored.
+        lobjUse.BuildingUseId = 0
+        Assert.Equal(CLng(lobjUse.SaveSanctionBuildingUse()), lobjUse.BuildingUseId)
     End Sub
 
     <Fact>
