@@ -99,11 +99,11 @@ Public Class ChargesTests
         Assert.Contains("CONDITION : 250 > 1000 = FALSE", lsDesc)
         Assert.Contains("CONDITION : 1 = 1 and 250 > 100 = TRUE", lsDesc)
 
-        ' No condition holds: the row without a condition gives its default amount and leaves
-        ' the description as passed in.
+        ' No condition holds: the row without a condition gives its default amount and its
+        ' calculation description.
         lsDesc = "keep"
         Assert.Equal(50, lobjCalc.getCalculateCharges(600, lsDesc, 1, mdPlotArea:=50))
-        Assert.Equal("keep", lsDesc)
+        Assert.Contains("CONDITION : 50 > 100 = FALSE", lsDesc)
         Assert.Equal({0.0, 0.0}, {lobjCalc.Area, lobjCalc.Rate})
     End Sub
 

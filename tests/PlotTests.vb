@@ -207,7 +207,7 @@ Public Class PlotTests
         Assert.Equal(5.0, CDbl(lobjGrouped("SketchArea")))
         Assert.Equal(1200.0, lobjRead.GetMinimumPlotArea(806))
 
-        lobjRead.DeleteExtract_AreaDetailByPlotID(806, 1)
+        lobjRead.DeleteExtract_AreaDetailByPlotID(806, llExtract)
         Assert.Equal(0, lobjRead.GetCALRERAAreaDetails(806).Tables(0).Rows.Count)
     End Sub
 
