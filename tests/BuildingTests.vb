@@ -193,6 +193,14 @@ Public Class BuildingTests
         lobjRead.GetBuildingHead(709)
         lobjRead.Save()
         Assert.Equal(2, lobjRead.GetAllBuildingHead(709).Tables(0).Rows.Count)
+
+        ' A head saved with no building lines is still loaded, so saving it again updates it.
+        Dim lobjBare As New CALRERABuildingHead With {.ProposalID = 710, .AreaZone = "Zone 3"}
+        lobjBare.Save()
+        Dim lobjBareRead As New CALRERABuildingHead
+        lobjBareRead.GetBuildingHead(710)
+        Assert.Equal(lobjBare.BuildingHeadID, lobjBareRead.BuildingHeadID)
+        Assert.Equal(0, lobjBareRead.objBuildingDetails.Count)
     End Sub
 
     <Fact>

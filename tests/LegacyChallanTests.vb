@@ -84,7 +84,7 @@ Public Class LegacyChallanTests
         lobjDeposit.AddBudgetMaster()
         Dim liProposal As Integer = AddProposal("BCP/15")
         Dim lobjFirst As CALRERAChallan = AddChallan(liProposal, "CH-3", #4/1/2024#, Paid, Head(lobjFees.ID, 700), Head(lobjDeposit.ID, 300))
-        AddChallan(liProposal, "CH-4", #4/2/2024#, UnPaid, Head(lobjFees.ID, 50))
+        Dim lobjSecond As CALRERAChallan = AddChallan(liProposal, "CH-4", #4/2/2024#, UnPaid, Head(lobjFees.ID, 50))
 
         Dim lobjHead As New CALRERABudgetChallanDetails
         lobjHead.GetBudgetAmount(lobjFirst.ChallanId, CShort(lobjFees.ID))
@@ -96,6 +96,8 @@ Public Class LegacyChallanTests
         Assert.Equal(2, lobjBudget.Rows.Count)
         Assert.Equal("SCR", lobjBudget.Rows(0)("BudgetHead"))
         Assert.Equal(750.0, CDbl(lobjBudget.Rows(0)("Amount")))
+        ' All heads for CH-4, DEP too although only CH-3 books it.
+        Assert.Equal(2, lobjHead.GetChallanBudget(lobjSecond.ChallanId, WithAllBudgetHead:=True).Tables(0).Rows.Count)
 
         Dim lobjMaster As DataTable = lobjHead.GetBudgetMasterChallan(plChallanID:=lobjFirst.ChallanId, BlnAmtOrPrevAmtOrAmtBySys:=True).Tables(0)
         Assert.Equal({"SCR", "DEP"}, lobjMaster.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("BudgetHead"))).ToArray())
@@ -139,6 +141,9 @@ Public Class LegacyChallanTests
         Dim llChallan As Long = lobjChallan.CreateLORRETORChallan()
         Dim lobjNew As New LORRETORBudgetChallanDetails With {.ChallanID = llChallan, .BudgetID = liFee, .Amount = 400}
         lobjNew.CreateBudgetDetails()
+        ' Another challan books the other head; it still lists for this one, with no amount.
+        Dim lobjOther As New LORRETORBudgetChallanDetails With {.ChallanID = lobjChallan.CreateLORRETORChallan(), .BudgetID = liOther, .Amount = 70}
+        lobjOther.CreateBudgetDetails()
 
         Dim lobjHead As New LORRETORBudgetChallanDetails
         lobjHead.GetBudgetDetails(1, 0, liFee, llChallan)
@@ -170,6 +175,7 @@ Public Class LegacyChallanTests
         Assert.Equal(1, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#, miPaymentDue:=UnPaid, psChallanNo:="D-2").Tables(0).Rows.Count)
         Run("UPDATE ELLANO_TemplateProposals SET ArchitectID = 44 WHERE ProposalID = @p0 RETURNING ArchitectID", liProposal)
         Assert.Equal(3, lobjChallans.GetArchitectWiseChallan(0, plArchitectID:=44, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
+        Assert.Equal(0, lobjChallans.GetArchitectWiseChallan(AddProposal("BCP/18A"), plArchitectID:=44, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
 
         For Each ldtDate As Date In {#1/5/2024#, #1/31/2024 11:00:00 PM#, #2/1/2024#}
             Dim lobjChallan As New LORRETORChallan With {.ProposalID = liProposal, .ChallanNo = "L", .ChallanDate = ldtDate, .DepartmentType = "BP"}
@@ -178,6 +184,7 @@ Public Class LegacyChallanTests
         Dim lobjLorretor As New LORRETORChallan
         Assert.Equal(3, lobjLorretor.GetLORRETORChallan(liProposal).Tables(0).Rows.Count)
         Assert.Equal(2, lobjLorretor.GetLORRETORChallan(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
+        Assert.Equal(0, lobjLorretor.GetLORRETORChallan(liProposal, pdtFromDate:=#3/1/2024#, pdtToDate:=#3/31/2024#).Tables(0).Rows.Count)
     End Sub
 
     <Fact>

@@ -320,7 +320,7 @@ Public Class ObjectionTests
         lobjRead.ModifiedOn = #5/9/2024#
         lobjRead.Update()
         Dim lobjByProposal As New CN_PermitIssue
-        lobjByProposal.GetDetailsByProposalId(901)
+        Assert.Equal(1, lobjByProposal.GetDetailsByProposalId(901).Tables(0).Rows.Count)
         Assert.Equal("Keep 3 m open", lobjByProposal.Suggestion)
 
         Dim lobjBySource As DataRow = lobjRead.GetDetailsBySource(4).Tables(0).Rows.Cast(Of DataRow)().Single()
