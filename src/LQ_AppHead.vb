@@ -114,8 +114,8 @@ Public Class LQ_AppHead
             miId = clsDataAccessFunctions.AddData(lsSQL.ToString, "LQ_AppHead", "DataSource", Nothing)
 
         Catch lerrException As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LQ_AppHead", "Save", lerrException.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 #End Region
@@ -208,11 +208,12 @@ Public Class LQ_AppHead
             lsSQL = lsSQL & " WHERE Id = " & Id & ""
             'Execute sql query
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            Call clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            Call clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
             'COMMIT TRANS
         Catch lerrException As Exception
-            Call clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            Call clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LQ_AppHead", "Update", lerrException.Message)
+            Throw
         End Try
     End Function
 #End Region
@@ -234,6 +235,7 @@ Public Class LQ_AppHead
         Catch lerrException As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LQ_AppHead", "Delete", lerrException.Message)
             Call clsDataAccessFunctions.RollBackTrans(lblnBeginTrans, "TCDataSource")
+            Throw
         Finally
             lsSql = Nothing
         End Try
