@@ -128,8 +128,8 @@ Public Class PT_AppHead
 		Catch ex As Exception
 			' The error is raised again, so a failed insert reaches the caller instead of being
 			' absorbed here.
-			Err().Raise(Err().Number, Err().Source, Err().Description)
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "PT_AppHead", "Save", ex.Message)
+			Err().Raise(Err().Number, Err().Source, Err().Description)
 		Finally
 		End Try
 	End Function
@@ -208,11 +208,12 @@ Public Class PT_AppHead
 			msSQLUpdateString = msSQLUpdateString & " WHERE Id = " & Id & ""
 			clsDataAccessFunctions.UpdateData(msSQLUpdateString, "TCDataSource")
 			bCommitted = True
-			clsDataAccessFunctions.CommitTrans(bCommitted, "DataSource")
+			clsDataAccessFunctions.CommitTrans(bCommitted, "TCDataSource")
 		Catch ex As Exception
 			bCommitted = True
-			clsDataAccessFunctions.RollBackTrans(bCommitted, "DataSource")
+			clsDataAccessFunctions.RollBackTrans(bCommitted, "TCDataSource")
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "PT_AppHead", "Update", ex.Message)
+			Throw
 		Finally
 		End Try
 	End Function
@@ -233,6 +234,7 @@ Public Class PT_AppHead
 		Catch ex As Exception
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "PT_AppHead", "Delete", ex.Message)
 			clsDataAccessFunctions.RollBackTrans(bCommitted, "TCDataSource")
+			Throw
 		Finally
 			msSQLDeleteString = Nothing
 		End Try
