@@ -99,8 +99,8 @@ Public Class TR_AppHead
 
 
         Catch objExp As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "TR_AppHead", "Save", objExp.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
@@ -175,12 +175,13 @@ Public Class TR_AppHead
 
             clsDataAccessFunctions.UpdateData(strSql, "TCDataSource", Nothing)
 
-            clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
 
 
         Catch objExp As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "TR_AppHead", "Update", objExp.Message)
+            Throw
         End Try
     End Function
 
@@ -203,6 +204,7 @@ Public Class TR_AppHead
         Catch objExp As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "TR_AppHead", "Delete", objExp.Message)
             clsDataAccessFunctions.RollBackTrans(lblnTransStarted, "TCDataSource")
+            Throw
         Finally
             strSql = Nothing
         End Try
