@@ -80,8 +80,8 @@ Public Class WR_AppHead
                        miJurisdictionId & ")"
             miId = RALNETEC.DataAccess.clsDataAccessFunctions.AddData(lsSql.ToString, "WR_AppHead", "DataSource", Nothing)
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppHead", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
@@ -163,10 +163,11 @@ Public Class WR_AppHead
                             "," & vbCrLf & " JurisdictionId = " & JurisdictionId
             lsSql = lsSql & " WHERE Id = " & Id & ""
             RALNETEC.DataAccess.clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
-            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
         Catch ex As Exception
-            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppHead", "Update", ex.Message)
+            Throw
 
         End Try
 
@@ -186,6 +187,7 @@ Public Class WR_AppHead
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppHead", "Delete", ex.Message)
             RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lblnTxn, "TCDataSource")
+            Throw
         Finally
             lsSql = Nothing
         End Try
