@@ -99,7 +99,7 @@ Public Class BudgetMasterTests
         lobjChild.AddBudgetMaster()
 
         Dim lobjLoaded As New BudgetMaster
-        lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+        Assert.Equal(2201, CInt(lobjLoaded.GetBudgetMasterByID(lobjHead.ID).Tables(0).Rows(0)("BudgetCode")))
         Assert.Equal("Development Charge", lobjLoaded.BudgetHead)
         Assert.Equal(40.0, lobjLoaded.Rate)
         Assert.True(lobjLoaded.Iscalculated)
@@ -115,6 +115,23 @@ Public Class BudgetMasterTests
 
         lobjChild.DeleteBudgetMaster()
         Assert.Equal(1, lobjLoaded.GetAllBudgetMaster().Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub OlderBudgetMasterKeepsAFractionalRateUnderACommaLocale()
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim lobjHead As New BudgetMaster With {.BudgetHead = "Cess", .BudgetCode = 2202, .Type = "C", .Description = "Cess", .Rate = 12.5}
+            lobjHead.AddBudgetMaster()
+            lobjHead.Rate = 7.25
+            lobjHead.UpdateBudgetMaster()
+            Dim lobjLoaded As New BudgetMaster
+            lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+            Assert.Equal(7.25, lobjLoaded.Rate)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
     End Sub
 
     <Fact>

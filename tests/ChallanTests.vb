@@ -161,6 +161,9 @@ Public Class ChallanTests
         Assert.True(lobjOne.Id > 0)
         Assert.Equal(250.0, lobjSplit.GetBudgetWisePaidAmt(CInt(lobjChallan.ChallanId), liDevelopment))
         Assert.Equal(300.0, CDbl(lobjChallan.GetHeadWisePaidAmount("13", CStr(CInt(clsEnums.enChallanType.Scrutiny))).Tables(0).Select("BdHeadId=" & liScrutiny)(0)("PaidAmount")))
+        ' A paid amount with paise is kept as it is.
+        Call New B_ChallanReceiptHeads With {.ReceiptId = llReceipt, .ChallanId = lobjChallan.ChallanId, .BdHeadId = liDevelopment, .PaidAmount = 12.75}.Save()
+        Assert.Equal(262.75, lobjSplit.GetBudgetWisePaidAmt(CInt(lobjChallan.ChallanId), liDevelopment))
     End Sub
 
     <Fact>

@@ -126,8 +126,9 @@ Public Class ClearanceTests
         Dim lobjForm As New ELLANO_NOCFormDetails With {.ProposalID = 806, .PlotStatus = 1, .BuildHeight = 18.5, .NoOfTreesAtSite = 4,
             .ReasonForTreeCutting = "None", .WaterConn_HolderName = "S. Rao", .WaterConnDetails = "15 mm", .WaterCharges = 300,
             .PropertyTaxNo = "PT/77", .ReservationType = "", .ReceiptNo = "R-1", .ReceiptDate = #5/6/2024#}
-        lobjForm.Create()
+        Dim liNewId As Integer = CInt(lobjForm.Create())
         Assert.True(lobjForm.Id > 0)
+        Assert.Equal(lobjForm.Id, liNewId)
         lobjForm.IsRoadWidening = 1
         lobjForm.WaterCharges = 450.5
         lobjForm.Update()
@@ -139,6 +140,12 @@ Public Class ClearanceTests
         Assert.Equal(450.5, lobjRead.WaterCharges)
         Assert.Equal("S. Rao", lobjRead.WaterConn_HolderName)
         Assert.Equal(#5/6/2024#, lobjRead.ReceiptDate)
+        ' A text column left empty (NULL) by another writer still loads the whole row.
+        Run("UPDATE ELLANO_NOCFormDetails SET ReasonForTreeCutting = NULL WHERE ProposalId = 806")
+        Dim lobjNull As New ELLANO_NOCFormDetails
+        lobjNull.GetNOCFormDetails(806)
+        Assert.Equal("", lobjNull.ReasonForTreeCutting)
+        Assert.Equal(#5/6/2024#, lobjNull.ReceiptDate)
     End Sub
 
     <Fact>
