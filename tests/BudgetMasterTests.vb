@@ -31,7 +31,7 @@ Public Class BudgetMasterTests
         Assert.True(lobjHead.ID > 0)
 
         Dim lobjLoaded As New B_MstBudgetHeads
-        lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+        Assert.Equal(1, lobjLoaded.GetBudgetMasterByID(lobjHead.ID).Tables(0).Rows.Count)
         Assert.Equal("Scrutiny Fee", lobjLoaded.BudgetHead)
         Assert.Equal(1101, lobjLoaded.BudgetCode)
         Assert.Equal(12.5, lobjLoaded.Rate)

@@ -172,6 +172,7 @@ Public Class LegacyChallanTests
         Assert.Equal(3, lobjChallans.GetChallanRecord(liProposal).Tables(0).Rows.Count)
         Assert.Equal(4, lobjChallans.GetChallanRecord(liProposal, pbDraftChallan:=True).Tables(0).Rows.Count)
         Assert.Equal(2, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
+        Assert.Equal(2, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/10/2024#).Tables(0).Rows.Count)
         Assert.Equal(1, lobjChallans.GetChallanRecord(liProposal, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#, miPaymentDue:=UnPaid, psChallanNo:="D-2").Tables(0).Rows.Count)
         Run("UPDATE ELLANO_TemplateProposals SET ArchitectID = 44 WHERE ProposalID = @p0 RETURNING ArchitectID", liProposal)
         Assert.Equal(3, lobjChallans.GetArchitectWiseChallan(0, plArchitectID:=44, pdtFromDate:=#1/1/2024#, pdtToDate:=#1/31/2024#).Tables(0).Rows.Count)
