@@ -31,7 +31,7 @@ Public Class BudgetMasterTests
         Assert.True(lobjHead.ID > 0)
 
         Dim lobjLoaded As New B_MstBudgetHeads
-        lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+        Assert.Equal(1, lobjLoaded.GetBudgetMasterByID(lobjHead.ID).Tables(0).Rows.Count)
         Assert.Equal("Scrutiny Fee", lobjLoaded.BudgetHead)
         Assert.Equal(1101, lobjLoaded.BudgetCode)
         Assert.Equal(12.5, lobjLoaded.Rate)
@@ -49,6 +49,25 @@ Public Class BudgetMasterTests
 
         lobjLoaded.DeleteBudgetMaster()
         Assert.Equal(0, lobjLoaded.GetBudgetMaster().Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub BudgetHeadRateKeepsItsDecimalsUnderACommaCulture()
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim lobjHead As New B_MstBudgetHeads With {.BudgetHead = "Scrutiny Fee", .Type = "F", .Description = "Scrutiny", .Rate = 12.5, .InstPercentage = 2.5}
+            lobjHead.AddBudgetMaster()
+            Dim lobjLoaded As New B_MstBudgetHeads
+            lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+            Assert.Equal(12.5, lobjLoaded.Rate)
+            lobjLoaded.Rate = 15.75 : lobjLoaded.InstPercentage = 7.5
+            lobjLoaded.UpdateBudgetMaster()
+            lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+            Assert.Equal({15.75, 7.5}, {lobjLoaded.Rate, lobjLoaded.InstPercentage})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
     End Sub
 
     <Fact>
@@ -80,7 +99,7 @@ Public Class BudgetMasterTests
         lobjChild.AddBudgetMaster()
 
         Dim lobjLoaded As New BudgetMaster
-        lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+        Assert.Equal(2201, CInt(lobjLoaded.GetBudgetMasterByID(lobjHead.ID).Tables(0).Rows(0)("BudgetCode")))
         Assert.Equal("Development Charge", lobjLoaded.BudgetHead)
         Assert.Equal(40.0, lobjLoaded.Rate)
         Assert.True(lobjLoaded.Iscalculated)
@@ -96,6 +115,23 @@ Public Class BudgetMasterTests
 
         lobjChild.DeleteBudgetMaster()
         Assert.Equal(1, lobjLoaded.GetAllBudgetMaster().Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub OlderBudgetMasterKeepsAFractionalRateUnderACommaLocale()
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim lobjHead As New BudgetMaster With {.BudgetHead = "Cess", .BudgetCode = 2202, .Type = "C", .Description = "Cess", .Rate = 12.5}
+            lobjHead.AddBudgetMaster()
+            lobjHead.Rate = 7.25
+            lobjHead.UpdateBudgetMaster()
+            Dim lobjLoaded As New BudgetMaster
+            lobjLoaded.GetBudgetMasterByID(lobjHead.ID)
+            Assert.Equal(7.25, lobjLoaded.Rate)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
     End Sub
 
     <Fact>

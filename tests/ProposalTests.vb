@@ -30,6 +30,7 @@ Public Class ProposalTests
         Dim lobjNew As New B_ProjectDetails With {.ProposalId = liId}
         lobjNew.Clear()
         lobjNew.FileNo = "F-1" : lobjNew.DocId = 87 : lobjNew.ApplicantId = 315 : lobjNew.OwnerName = "O'Brien"
+        lobjNew.CaseDept = "Town Planning" : lobjNew.OrgID = 3
         lobjNew.ApprovedByID = liPerson : lobjNew.ApprovedOn = #3/15/2021 10:30:00 AM#
         lobjNew.ProjectRiskLavel = clsEnums.ProjectRiskLavel.High : lobjNew.ProjofFlowVer = 2 : lobjNew.OwnerAadhar = "1234"
         lobjNew.Update()
@@ -45,10 +46,12 @@ Public Class ProposalTests
         Assert.Equal("1234", lobjDetail.OwnerAadhar)
         Assert.Equal(2, lobjDetail.ProjofFlowVer)
 
-        lobjDetail.OwnerName = "New Owner"
+        lobjDetail.OwnerName = "New Owner" : lobjDetail.CaseDept = "Fire" : lobjDetail.OrgID = 4
         lobjDetail.Update()
         Dim lobjRow As DataRow = lobjDetail.GetDetailByProposalId(liId).Rows(0)
         Assert.Equal("New Owner", lobjRow("OwnerName"))
+        Assert.Equal("Fire", lobjRow("CaseDept"))
+        Assert.Equal(4, lobjRow("OrgID"))
         Assert.Equal("Ward 4", lobjRow("Field1"))
 
         lobjDetail.DeleteByProposalID(liId)
@@ -183,7 +186,7 @@ Public Class ProposalTests
         Dim lobjClu As New B_CLUTemplate With {.ProposalId = 41, .PlotNumber = "12A", .LandUseFrom = 1, .LandUse = 3, .Extent = 250.5, .Circle = 4}
         lobjClu.Save()
         Dim lobjRead As New B_CLUTemplate
-        lobjRead.GetDetailsByProposalId(41)
+        Assert.Equal(1, lobjRead.GetDetailsByProposalId(41).Tables(0).Rows.Count)
         Assert.Equal(lobjClu.Id, lobjRead.Id)
         Assert.Equal(3, lobjRead.LandUseTo)
         Assert.Equal(250.5, lobjRead.Extent)
@@ -208,6 +211,8 @@ Public Class ProposalTests
         Assert.Equal(CStr(liVillage), lobjGis.VillageId)
         Assert.Equal(CStr(liWard), lobjGis.WardId)
         Assert.Equal(CStr(liZone), lobjGis.ZoneId)
+        Assert.Equal("R", lobjGis.zalromex)
+        Assert.Equal("R", lobjGis.setback)
         lobjGis.Delete(41)
         Dim lobjGone As New B_ProjectPlotGISInfo
         lobjGone.GetGISDetails(41)
