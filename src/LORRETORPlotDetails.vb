@@ -246,6 +246,7 @@ Public Class LORRETORPlotDetails
 
         Catch lobjException As Exception
             RollBackTrans(lbStartNewTrans, "DataSource")
+            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "CreatePlotDetails", lobjException.Message)
             CreatePlotDetails = 0
         Finally
 
@@ -274,6 +275,7 @@ Public Class LORRETORPlotDetails
             End With
         Catch lobjException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "GetPlotDetailsRecord", lobjException.Message)
+            mlProposalID = 0
         Finally
             If Not lobjDataset Is Nothing Then
                 lobjDataset.Dispose()
@@ -351,9 +353,12 @@ Public Class LORRETORPlotDetails
 
             CommitTrans(lbStartNewTrans, "DataSource")
 
+            UpdatePlotDetails = mlProposalID
+
         Catch lobjException As Exception
             RollBackTrans(lbStartNewTrans, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "UpdatePlotDetails", lobjException.Message)
+            UpdatePlotDetails = 0
         Finally
 
         End Try
