@@ -898,8 +898,9 @@ Public Class LORRETORPreviousSanctionData
 
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "LORRETORPreviousSanctionData", "GetPreviousSanctionData", ex.Message)
+            Throw
         Finally
-            dsPropsalDetails.Dispose()
+            If dsPropsalDetails IsNot Nothing Then dsPropsalDetails.Dispose()
             dsPropsalDetails = Nothing
             msbSQL = Nothing
         End Try
@@ -1076,7 +1077,7 @@ Public Class LORRETORPreviousSanctionData
             UpdateData(msbSQL.ToString(), "TCDataSource", Nothing)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "LORRETORPreviousSanctionData", "UpdatePreviousSanctionData", ex.Message)
-            ' Unlike the create and delete methods, a failure here is logged and then passed on to
+            ' Unlike the create method, a failure here is logged and then passed on to
             ' the caller.
             Throw ex
         Finally
@@ -1125,9 +1126,9 @@ Public Class LORRETORPreviousSanctionData
             CommitTrans(mbTransOpen)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "LORRETORPreviousSanctionData", "Delete", ex.Message)
-            ' A failure is logged and rolled back but not rethrown, so the caller gets no sign
-            ' that nothing was deleted.
+            ' A failure is logged, rolled back and then passed on to the caller.
             RollBackTrans(mbTransOpen)
+            Throw
         Finally
             msbSQLSanctionData = Nothing
             msbSQL = Nothing
@@ -1138,9 +1139,8 @@ Public Class LORRETORPreviousSanctionData
 #Region "getCurrentActive"
 
     ''' <summary>
-    ''' Returns the highest CurrentActive stored for the proposal. When an exception is caught, the
-    ''' function ends without a Return and yields the Integer default 0. A failed query therefore
-    ''' looks the same as a proposal with no previous sanction.
+    ''' Returns the highest CurrentActive stored for the proposal. When the query fails, the
+    ''' exception is logged and passed on to the caller.
     ''' </summary>
     Public Function getCurrentActive(ByVal plProposalID As Long) As Integer
         Dim msbSQL As New StringBuilder
@@ -1152,6 +1152,7 @@ Public Class LORRETORPreviousSanctionData
             Return CInt(GetValue(msbSQL.ToString(), "TCDataSource", Nothing))
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "LORRETORPreviousSanctionData", "getCurrentActive", ex.Message)
+            Throw
         Finally
             msbSQL = Nothing
         End Try
@@ -1198,11 +1199,12 @@ Public Class LORRETORPreviousSanctionData
             msbSQL = msbSQL + GetDateRangeFilteration(mdtApprovalFrom, mdtApprovalTo, "ApprovalDate")
 
             dsPropsalDetails = GetData(msbSQL.ToString(), "", Nothing, "TCDataSource", Nothing)
-            Return dsPropsalDetails
+            GetSanctionArea = dsPropsalDetails
+            dsPropsalDetails = Nothing
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "LORRETORPreviousSanctionData", "GetPreviousSanctionData", ex.Message)
         Finally
-            dsPropsalDetails.Dispose()
+            If dsPropsalDetails IsNot Nothing Then dsPropsalDetails.Dispose()
             dsPropsalDetails = Nothing
             msbSQL = Nothing
 
