@@ -251,13 +251,13 @@ Public Class LORRETORReconChallan
                             " DraftChqNo, BankName, BranchName, ChallanAmount, PaymentDate, " & vbCrLf & _
                             " ReconcileDate, DeptType"
 
-        msSQLString = msSQLString & " FROM LORRETOR_ReconciliationChallan WHERE " & GetReconcilitionChallanSQLCondition(plFlag, pvFlagValue)
+        msSQLString = msSQLString & " FROM ELLANO_RECONCILCHALLAN WHERE " & GetReconcilitionChallanSQLCondition(plFlag, pvFlagValue)
 
         objDataset = GetData(msSQLString, "", Nothing, "TCDataSource", Nothing)
 
         If objDataset.Tables(0).Rows.Count > 1 Then
             For Each dtRow In objDataset.Tables(0).Rows
-                ReDim Preserve objReconciliationChallans(liCntr + 1)
+                ReDim Preserve objReconciliationChallans(liCntr)
                 objReconciliationChallans(liCntr) = New LORRETORReconChallan
 
                 With objReconciliationChallans(liCntr)
@@ -353,9 +353,9 @@ Public Class LORRETORReconChallan
 
             msSQLString = msSQLString & " WHERE " & GetReconcilitionChallanSQLCondition(plFlag, pvFlagValue)
             UpdateData(msSQLString, "TCDataSource", Nothing)
-            CommitTrans(True, "DataSource")
+            CommitTrans(mbCommitflag, "DataSource")
         Catch objException As Exception
-            RollBackTrans(True, "DataSource")
+            RollBackTrans(mbCommitflag, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
                                   "LORRETORReconciliationChallan ", "UpdateReconiliationChallan", objException.Message)
         Finally
