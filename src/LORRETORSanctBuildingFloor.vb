@@ -1049,13 +1049,13 @@ Public Class LORRETORSanctBuildingFloor
             ' word attaches to the last column only: "A.UnitNo, A.UnitName" sorts UnitNo ascending
             ' and UnitName descending.
             If Len(Trim(SortOrder)) > 0 AndAlso Regex.IsMatch(SortOrder, "^[A-Za-z0-9_.,\s]+$") Then
-                If Orderby = System.Windows.Forms.SortOrder.None Then
+                If Orderby <> System.Windows.Forms.SortOrder.Descending Then
                     lstrSQL = lstrSQL & " order by " & SortOrder & " ASC "
                 Else
                     lstrSQL = lstrSQL & " order by " & SortOrder & " DESC "
                 End If
             Else
-                If Orderby = System.Windows.Forms.SortOrder.None Then
+                If Orderby <> System.Windows.Forms.SortOrder.Descending Then
                     lstrSQL = lstrSQL & " order by PrevSanctionID ASC"
                 Else
                     lstrSQL = lstrSQL & " order by PrevSanctionID DESC"
