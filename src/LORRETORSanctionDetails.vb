@@ -177,6 +177,7 @@ Public Class LORRETORSanctionDetails
             End If
         Catch oExp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORSanctionDetails", "GetSanctiondetails", oExp.Message)
+            mlProposalID = 0
         Finally
             If lyDataSet IsNot Nothing Then
                 lyDataSet.Dispose()
@@ -237,6 +238,7 @@ Public Class LORRETORSanctionDetails
         Catch oExp As Exception
             RollBackTrans(lbBeginTrans, cDataSource)
             ErrorLog(Today, cModuleName, "LORRETORSanctionDetails", "UpdateSanctionDetails", oExp.Message)
+            Return -1
         Finally
         End Try
     End Function
@@ -261,10 +263,10 @@ Public Class LORRETORSanctionDetails
              "," & GetQuote(msAuthorityName)
             lsSQL = lsSQL & ")" & vbCrLf
             AddData(lsSQL, "ELLANO_TemplateSanctions", cTCDataSource)
-            CommitTrans(lbBeginTrans, cDataSource)
+            CommitTrans(lbBeginTrans, cTCDataSource)
             Return mlProposalID
         Catch oExp As Exception
-            RollBackTrans(lbBeginTrans, cDataSource)
+            RollBackTrans(lbBeginTrans, cTCDataSource)
             Return -1
         Finally
         End Try
@@ -291,6 +293,7 @@ Public Class LORRETORSanctionDetails
             CheckCCNoUnique = bStatus
         Catch oExp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORSanctionDetails", "CheckCCNoUnique", oExp.Message)
+            CheckCCNoUnique = True
         Finally
             If lyDataSet IsNot Nothing Then
                 lyDataSet.Dispose()
@@ -324,6 +327,7 @@ Public Class LORRETORSanctionDetails
         Dim llPrevSanctionId As Integer
         Dim lUnitId As Integer
         Dim i, llFloorID, llNewParentFloorId As Integer
+        Dim loParentFloorIds As New System.Collections.Generic.Dictionary(Of Integer, Integer)
         Try
             lsSQLSanctionDataInsert = "Insert Into " & newDBname & "..ELLANO_PrevSanctionData" & _
             "(ProposalID,CurrentActive,CreatedOn,LastModified,ConsideredMinAreaOfPlot,BuildingStructure,BuildingUseGroup,GrossPlotAreaMini,DeductionFromGrossPlotArea," & _
@@ -359,13 +363,14 @@ Public Class LORRETORSanctionDetails
             lsSQLSanctionSelectUnitData = "Select UnitID, Isnull(ParentID,0) as ParentID, PS.PrevSanctionID " & _
                             "From " & OldDBName & "..ELLANO_SANCTIONBUILDINGFLR BL " & _
                             "Inner Join  " & OldDBName & "..ELLANO_PrevSanctionData PS On BL.PrevSanctionID=PS.PrevSanctionID " & _
-                            "Where PS.ProposalId=" & plOldProposalId
+                            "Where PS.ProposalId=" & plOldProposalId & " Order By Isnull(BL.ParentID,0), BL.UnitID"
             lySanctionDataSet = GetData(lsSQLSanctionSelectUnitData, , , "TCDataSource")
             If lySanctionDataSet.Tables(0).Rows.Count > 0 Then
                 For i = 0 To lySanctionDataSet.Tables(0).Rows.Count - 1
                     llPrevSanctionId = lySanctionDataSet.Tables(0).Rows(i).Item("PrevSanctionID")
                     lUnitId = lySanctionDataSet.Tables(0).Rows(i).Item("UnitID")
                     If lySanctionDataSet.Tables(0).Rows(i).Item("ParentID") > 0 Then
+                        loParentFloorIds.TryGetValue(CInt(lySanctionDataSet.Tables(0).Rows(i).Item("ParentID")), llNewParentFloorId)
                         lsSQLSanctionUnitDataInsert = "Insert Into " & newDBname & "..ELLANO_SANCTIONBUILDINGFLR (PrevSanctionID,ParentID,UnitType,CreatedOn,LastModified,UnitName,NoOfPworks,Terrace,Staircase,Lift,Passage,Tenements,Coverage,BuildingHeight,ProposedCommercial,ProposedProfOffice,ProposedResi," & _
                    "ProposedIndustrial,ProposedSpecialUse,BalconyCommercial,BalconyResi,BalconyIndustrial,BalconySpecialUse,MarginFrontSide,MarginRearSide,MarginSide1,Marginside2,TotalPropArea," & _
                    "TotalCarpetArea,TotalBuildUpArea,TotalBalconyArea,UnitNo,BuildingUse,FloorNo,NameOfPWork,CertificateID,TotalTerraceArea,BuildingSubUse,TotalSlab,TotalStair,TotalLift,CoveredParkingArea,WcNo,SlabResi,SlabCommercial,SlabIndustrial,SlabSpecial,Proposed_Floors,Existing_Floors,WC_NO_Existing,ProposedUse,ExistingUse,PlinthId,CompletionId,OccupancyId,ExistingResi,ExistingCommercial,ExistingIndustrial,ExistingSpecialUse,ExistingProfOffice,BuildingUseCode,BuildingSubUseCode,ResiConstructArea,NonResiConstructArea )" & _
@@ -401,6 +406,7 @@ Public Class LORRETORSanctionDetails
                         'Store the upper parent id 
                         llFloorID = AddData(lsSQLSanctionUnitDataInsert, "ELLANO_SANCTIONBUILDINGFLR", "TCDataSource")
                         llNewParentFloorId = llFloorID
+                        loParentFloorIds(lUnitId) = llFloorID
 
                         lsSQLSanctionFlatDataInsert = ""
                         ' Insert BP Flats Data
