@@ -70,8 +70,8 @@ Public Class LocationMapping
             miId = clsDataAccessFunctions.AddData(lsSql.ToString, "LocationMapping", "DataSource", Nothing)
 
         Catch lerrException As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LocationMapping", "Save", lerrException.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
