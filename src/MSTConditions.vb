@@ -216,11 +216,11 @@ Public Class MSTConditions
                 lsSql += " AND ParentID <> 0"
             End If
             ' With SortOrder.None no ORDER BY is added. The direction follows the whole column
-            ' list, so it applies only to the last column.
+            ' list, so it applies only to the last column, unless that column carries its own.
             If SortBy = SortOrder.Ascending Then
-                lsSql = lsSql + " order by " & ToSortColumns(psSortOnColumn) & " ASC"
+                lsSql = lsSql + " order by " & WithDirection(ToSortColumns(psSortOnColumn), "ASC")
             ElseIf SortBy = SortOrder.Descending Then
-                lsSql = lsSql + " order by " & ToSortColumns(psSortOnColumn) & " DESC"
+                lsSql = lsSql + " order by " & WithDirection(ToSortColumns(psSortOnColumn), "DESC")
             End If
             Return GetData(lsSql).Tables(0)
         Catch ex As Exception
@@ -262,9 +262,9 @@ Public Class MSTConditions
                 lsSql += " AND ParentID <> 0"
             End If
             If SortBy = SortOrder.Ascending Then
-                lsSql = lsSql + " order by " & ToSortColumns(psSortOnColumn) & " ASC"
+                lsSql = lsSql + " order by " & WithDirection(ToSortColumns(psSortOnColumn), "ASC")
             ElseIf SortBy = SortOrder.Descending Then
-                lsSql = lsSql + " order by " & ToSortColumns(psSortOnColumn) & " DESC"
+                lsSql = lsSql + " order by " & WithDirection(ToSortColumns(psSortOnColumn), "DESC")
             End If
             Return GetData(lsSql).Tables(0)
         Catch ex As Exception
@@ -292,6 +292,12 @@ Public Class MSTConditions
             Throw New ArgumentException("Invalid sort column list.", "psSortOnColumn")
         End If
         Return psColumns
+    End Function
+
+    Private Shared Function WithDirection(ByVal psColumns As String, ByVal psDirection As String) As String
+        ' Appends the direction only when the last column does not already carry one.
+        If Regex.IsMatch(psColumns, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then Return psColumns
+        Return psColumns & " " & psDirection
     End Function
 
     ''' <summary>
