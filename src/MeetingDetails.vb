@@ -286,6 +286,7 @@ Public Class MeetingDetails
                         MeetingType.GetHashCode() & _
 						")"
                 ID = clsDataAccessFunctions.AddData(lySQL, "MeetingDetails", "DataSource", Nothing)
+                SaveData = ID > 0
             Else
                 lySQL = "UPDATE " & clsDataAccessFunctions.DBUser & "MeetingDetails " & _
                     vbCrLf & " SET MeetingNumber=" & GetQuote(MeetingNumber, False) & _
