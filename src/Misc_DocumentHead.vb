@@ -149,9 +149,11 @@ Public Class Misc_DocumentHead
             lsSql = lsSql & " WHERE ProposalId = " & Me.mlProposalID & " And Id=" & Me.Id
             Call UpdateData(lsSql, "TCDataSource", Nothing)
             CommitTrans(True, "DataSource")
+            Return True
         Catch lEx As Exception
             Call RollBackTrans(True, "DataSource")
             Call ErrorLog(Today, "RALNETEC.BPAMS", "Misc_DocumentHead", "Update", lEx.Message)
+            Return False
         End Try
     End Function
     Public Function GetMyDetail(ByVal pID As Long)
