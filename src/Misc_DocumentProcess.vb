@@ -219,9 +219,11 @@ Public Class Misc_DocumentProcess
 			clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
 			lbUpdateSuccess = True
             clsDataAccessFunctions.CommitTrans(lbUpdateSuccess, "DataSource")
+            Update = True
 		Catch ex As Exception
             lbUpdateSuccess = True
             clsDataAccessFunctions.RollBackTrans(lbUpdateSuccess, "DataSource")
+            Update = False
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "Misc_DocumentProcess", "Update", ex.Message)
 		Finally
 			lsSql = Nothing
@@ -324,8 +326,9 @@ Public Class Misc_DocumentProcess
         Dim ds As DataSet
         Try
             lsSql = "Select Isnull(DP.Id,0) as Id, DM.Id as DocumentId, Isnull(ProcessId,0) as ProcessId, DocumentType as Type, Isnull(Process_Description,'') as Process_Description,Isnull(AttachedFlag,0) as AttachedFlag, Isnull(VarifiedFlag,0) as VarifiedFlag, Isnull(VarifiedRemarks,'') as VarifiedRemarks,   Isnull(ValidateFlag,0) as ValidateFlag, Isnull(ValidateRemarks,'') as ValidateRemarks, Isnull(DeptId,0) as DeptId ,Isnull(VerifiedDate,'01/01/1900') as VerifiedDate, Isnull(ValidateDate,'01/01/1900') as ValidateDate, DocumentName, DocDescription,CategoryId, DocumentType, SortId, Status, Isnull(PageNoFrom,'') as PageNoFrom , Isnull(PageNoTo,'') as PageNoTo, Isnull(PostId,0) as PostId, Isnull(ParentId,0) as ParentId , Isnull(IsFinal,0) as IsFinal, IsNull(IsComplied,0) as IsComplied, Isnull(Remarks,'') as Remarks From Mst_MiscDocument_Master DM Left Outer Join Misc_DocumentProcess DP On DP.DocumentId=DM.Id And ProcessId= " & piProcessId
+            Dim lsWhere As String = ""
             If Trim(msCategoryId) <> "" Then
-                lsSql = lsSql & " AND   CategoryId IN (" & msCategoryId & ")"
+                lsWhere = lsWhere & " AND   CategoryId IN (" & msCategoryId & ")"
             End If
             If Trim(msDocumentId) <> "" Then
                 lsSql = lsSql & " AND   DocumentId IN (" & msDocumentId & ")"
@@ -334,10 +337,10 @@ Public Class Misc_DocumentProcess
                 lsSql = lsSql & " AND Type IN (" & msType & ")"
             End If
             If Trim(msDocumentType) <> "-1" Then
-                lsSql = lsSql & " AND   DocumentType IN (" & msDocumentType & ")"
+                lsWhere = lsWhere & " AND   DocumentType IN (" & msDocumentType & ")"
             End If
             If Trim(msStatus) <> "-1" Then
-                lsSql = lsSql & " AND   Status IN (" & msStatus & ")"
+                lsWhere = lsWhere & " AND   Status IN (" & msStatus & ")"
             End If
             If Trim(msDeptId) <> "-1" Then
                 lsSql = lsSql & " AND   DeptId IN (" & msDeptId & ")"
@@ -348,6 +351,7 @@ Public Class Misc_DocumentProcess
             If Not miIsFinal = -1 Then
                 lsSql = lsSql & " AND   IsFinal IN (" & miIsFinal & ")"
             End If
+            lsSql = lsSql & " WHERE 1 = 1 " & lsWhere
 
             ds = clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
             GetMISCDocumentProcessList = ds
@@ -411,9 +415,11 @@ Public Class Misc_DocumentProcess
             clsDataAccessFunctions.DeleteData(lsSql.ToString, "TCDataSource", Nothing)
 
             clsDataAccessFunctions.CommitTrans(lbUpdateSuccess, "TCDataSource")
+            DeleteByID = True
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "Misc_DocumentProcess", "Delete", ex.Message)
             clsDataAccessFunctions.RollBackTrans(lbUpdateSuccess, "TCDataSource")
+            DeleteByID = False
         Finally
             lsSql = Nothing
         End Try
