@@ -195,6 +195,8 @@ Module ModVariables
 				
 			Case ERROR_REFERENCE_WITH_EXAMDETAILS
 				GetErrorMessage = "Cannot delete record as there is a reference with ExamDetails"
+			Case ERROR_REFERENCE_WITH_BUDGETTYPE
+				GetErrorMessage = "Cannot delete record as there is a reference with BudgetType"
 				
 				
 			Case ERROR_REFERENCED_EITH_RELEGION_CASTE
@@ -208,6 +210,8 @@ Module ModVariables
 				GetErrorMessage = "Cannot delete this post. There is a reference with Employee."
 			Case ERROR_REFFERED_WITH_DEPARTMENTHEAD
 				GetErrorMessage = "Cannot delete this post. There is a reference with Department Head."
+			Case ERROR_DUPLICATE_CODE
+				GetErrorMessage = "Code already exist"
 			' The 6000-range codes are literal numbers with no named constant. Values between
 			' them, such as 6015 to 6028 or 6035 to 6086, fall through to Case Else.
 			Case 6001
