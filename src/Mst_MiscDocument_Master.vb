@@ -172,7 +172,7 @@ Public Class Mst_MiscDocument_Master
                     clsFunctions.GetQuote(msDocumentName, False) & "," & _
                     clsFunctions.GetQuote(DocDescription, False) & "," & _
                     miCategoryId & "," & _
-                    miDocumentType & "," & _
+                    DocumentType & "," & _
                     miSortId & "," & _
                     miStatus & "," & _
                     mipcClass & "," & mipcType & "," & mipcSubType & ")"
@@ -205,7 +205,7 @@ Public Class Mst_MiscDocument_Master
                     " DocumentName =" & "'" & Replace(msDocumentName, "'", "''") & "'," & vbCrLf & _
                     " DocDescription =" & "'" & Replace(msDocDescription, "'", "''") & "'," & vbCrLf & _
                     " CategoryId = " & miCategoryId & "," & vbCrLf & _
-                    " DocumentType = " & miDocumentType & "," & vbCrLf & _
+                    " DocumentType = " & DocumentType & "," & vbCrLf & _
                     " SortId = " & miSortId & "," & vbCrLf & _
                     " pcClass = " & mipcClass & "," & vbCrLf & _
                     " pcType = " & mipcType & "," & vbCrLf & _
