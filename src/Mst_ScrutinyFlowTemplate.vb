@@ -97,9 +97,11 @@ Public Class Mst_ScrutinyFlowTemplate
             miId = clsDataAccessFunctions.AddData(lsSql, , "TCDataSource")
 
             Call clsDataAccessFunctions.CommitTrans()
+            Return miId
         Catch lex As Exception
             Call clsDataAccessFunctions.RollBackTrans()
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "Mst_ScrutinyFlowTemplate", "Save", lex.Message)
+            Return 0
         Finally
 
         End Try
@@ -121,10 +123,11 @@ Public Class Mst_ScrutinyFlowTemplate
             lsSql += " WHERE ID = " & miId
             clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource")
             Call clsDataAccessFunctions.CommitTrans()
-
+            Return True
         Catch lex As Exception
             Call clsDataAccessFunctions.RollBackTrans()
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "Mst_ScrutinyFlowTemplate", "Update", lex.Message)
+            Return False
         Finally
             lsSql = Nothing
         End Try
@@ -140,9 +143,11 @@ Public Class Mst_ScrutinyFlowTemplate
             lsSql = "DELETE Mst_ScrutinyFlowTemplate WHERE Id = " & piId
             clsDataAccessFunctions.DeleteData(lsSql, "TCDataSource")
             Call clsDataAccessFunctions.CommitTrans()
+            Return True
         Catch lex As Exception
             Call clsDataAccessFunctions.RollBackTrans()
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "Mst_ScrutinyFlowTemplate", "Delete", lex.Message)
+            Return False
         Finally
         End Try
     End Function
@@ -159,6 +164,7 @@ Public Class Mst_ScrutinyFlowTemplate
             End If
         Catch lex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "Mst_ScrutinyFlowTemplate", "GetMyDetail", lex.Message)
+            Throw
         Finally
             lyDataSet = Nothing
         End Try
@@ -213,6 +219,7 @@ Public Class Mst_ScrutinyFlowTemplate
             Return lblnExisting
         Catch lex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "Mst_ScrutinyFlowTemplate", "CheckExistingTemplate", lex.Message)
+            Throw
         Finally
             lyDataSet = Nothing
         End Try
@@ -316,6 +323,7 @@ Public Class Mst_ScrutinyFlowTemplate
             End If
         Catch lex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "Mst_ScrutinyFlowTemplate", "GetCurrentStage", lex.Message)
+            Throw
         Finally
             lyDataSet = Nothing
         End Try
