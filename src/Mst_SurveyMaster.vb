@@ -104,9 +104,11 @@ Public Class Mst_SurveyMaster
             lsSql = lsSql + " WHERE ID = " & miId
             UpdateData(lsSql, "TCDataSource")
             lbTrans = True : CommitTrans(lbTrans)
+            Return True
         Catch ex As Exception
             lbTrans = True : RollBackTrans(lbTrans)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "Mst_SurveyMaster", "Update", ex.Message)
+            Return False
         Finally
             lsSql = Nothing
         End Try
