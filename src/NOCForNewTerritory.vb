@@ -80,6 +80,7 @@ Public Class NTDevelopmentZone
             Return lNTDevelopmentZoneHead
         Catch myException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDevelopmentZone", "GetNTDevelopmentZoneHeadByID", myException.Message)
+            Throw
         End Try
     End Function
 
@@ -151,7 +152,7 @@ Public Class NTDevelopmentZone
         Try
             lsSQL.Append("UPDATE NT_DevelopmentZoneDetails ").Append("SET OutwardNo = " & GetQuote(OutwardNo, False) & ", ").Append("OutwardDate = " & GetQuote(OutwardDate, False) & ", ").Append("RoadWideningEffect = " & RoadWideningEffect & ", ").Append("ZoneDetails = " & GetQuote(ZoneDetails, False) & ", ").Append("ZoneMapDetails = " & GetQuote(ZoneMapDetails, False)).Append(" WHERE ZoneMapID = " & mlZoneMapID).Append(" AND ZoneMapDetailID = " & ZoneMapDetailID)
             lbReturn = BeginTrans("TCDataSource")
-            UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
+            UpdateNTDevelopmentZoneDetails = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
             CommitTrans(lbReturn, "DataSource")
         Catch ex As Exception
             RollBackTrans(lbReturn, "DataSource")
@@ -261,6 +262,7 @@ Public Class NTDevelopmentLayout
             Return lNTDevLayoutID
         Catch myException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDevLayout", "GetNTDevLayoutByID", myException.Message)
+            Throw
         End Try
     End Function
 
@@ -419,6 +421,7 @@ Public Class NTDevelopmentAgreement
             Return lNTDevAgreementID
         Catch myException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDevelopmentAgreement", "GetNTDevelopmentAgreementByID", myException.Message)
+            Throw
         End Try
     End Function
 
