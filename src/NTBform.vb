@@ -186,13 +186,13 @@ Public Class NTBform
              GetQuote(msLocation) & ",").Append( _
              GetQuote(msAAIUniqueID) & ")")
 
-            lblnIsTransSuccessful = BeginTrans("TCDataSource")
+            lblnIsTransSuccessful = BeginTrans(psDataSource)
             ' Kept on the object, so the next Save on it updates this row.
             mlBFormID = AddData(lsSQL.ToString, "NT_Bform", psDataSource)
             CreateNTBform = mlBFormID
-            Call CommitTrans(lblnIsTransSuccessful, "DataSource")
+            Call CommitTrans(lblnIsTransSuccessful, psDataSource)
         Catch ex As Exception
-            Call RollBackTrans(lblnIsTransSuccessful, "DataSource")
+            If lblnIsTransSuccessful Then Call RollBackTrans(lblnIsTransSuccessful, psDataSource)
             ' Reset to 0 on failure, so the object stays unsaved and a retry inserts again.
             CreateNTBform = 0
             mlBFormID = 0
@@ -313,13 +313,13 @@ Public Class NTBform
              " WHERE BFormID = " & mlBFormID)
 
 
-            lblnIsTransSuccessful = BeginTrans("TCDataSource")
+            lblnIsTransSuccessful = BeginTrans(psDataSource)
             ' Returns whatever UpdateData returns. If an exception is raised, nothing is assigned
             ' and the result is Nothing.
             UpdateNTBform = UpdateData(lsSQL.ToString, psDataSource)
-            Call CommitTrans(lblnIsTransSuccessful, "DataSource")
+            Call CommitTrans(lblnIsTransSuccessful, psDataSource)
         Catch ex As Exception
-            Call RollBackTrans(lblnIsTransSuccessful, "DataSource")
+            If lblnIsTransSuccessful Then Call RollBackTrans(lblnIsTransSuccessful, psDataSource)
             Call ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTBform", "UpdateNTBform", ex.Message)
         End Try
     End Function
