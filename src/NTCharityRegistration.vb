@@ -146,10 +146,10 @@ Public Class NTCharityRegistration
 
             CreateNTCharityRegistration = mlCharityRegistrationID
 
-            CommitTrans(lblnNewTrans, "DataSource")
+            CommitTrans(lblnNewTrans, "TCDataSource")
 
         Catch ex As Exception
-            Call RollBackTrans(lblnNewTrans, "DataSource")
+            Call RollBackTrans(lblnNewTrans, "TCDataSource")
             CreateNTCharityRegistration = 0
             mlCharityRegistrationID = 0
 
@@ -225,9 +225,9 @@ Public Class NTCharityRegistration
 
             UpdateNTCharityRegistration = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
 
-            CommitTrans(lblnNewTrans, "DataSource")
+            CommitTrans(lblnNewTrans, "TCDataSource")
         Catch ex As Exception
-            Call RollBackTrans(lblnNewTrans, "DataSource")
+            Call RollBackTrans(lblnNewTrans, "TCDataSource")
 
             ErrorLog(Today.Date(), "RALNETEC.BPAMS.FormTemplates", "NTCharityRegistration", "UpdateNTCharityRegistration", ex.Message)
         End Try
