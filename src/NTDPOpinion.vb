@@ -340,10 +340,10 @@ Public Class NTDPOpinion
             lblnTransStarted = BeginTrans("TCDataSource")
             mlDPOpinoinID = AddData(lsSQL.ToString, "NT_DPOpinion", "TCDataSource", Nothing)
             llngReturnValue = mlDPOpinoinID
-            CommitTrans(lblnTransStarted, "DataSource")
+            CommitTrans(lblnTransStarted, "TCDataSource")
 
         Catch lexcp As Exception
-            RollBackTrans(lblnTransStarted, "DataSource")
+            RollBackTrans(lblnTransStarted, "TCDataSource")
             llngReturnValue = 0
             mlDPOpinoinID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDPOpinion", _
@@ -472,10 +472,10 @@ Public Class NTDPOpinion
 
             lblnTransStarted = BeginTrans("TCDataSource")
             UpdateNTDPOpionion = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            CommitTrans(lblnTransStarted, "DataSource")
+            CommitTrans(lblnTransStarted, "TCDataSource")
 
         Catch lexcp As Exception
-            RollBackTrans(lblnTransStarted, "DataSource")
+            RollBackTrans(lblnTransStarted, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDPOpinion", _
                         "UpdateNTDPOpionion", lexcp.Message)
         End Try
@@ -500,15 +500,15 @@ Public Class NTDPOpinion
         Dim lstrSQL As String
 
         Try
-            lblnTransStarted = BeginTrans("DataSource")
+            lblnTransStarted = BeginTrans("TCDataSource")
 
             lstrSQL = "DELETE NT_DPOpinion WHERE ProposalId = " & mlProposalID
             DeleteData(lstrSQL, "TCDataSource", Nothing)
 
-            CommitTrans(lblnTransStarted, "DataSource")
+            CommitTrans(lblnTransStarted, "TCDataSource")
 
         Catch lexcp As Exception
-            RollBackTrans(lblnTransStarted, "DataSource")
+            RollBackTrans(lblnTransStarted, "TCDataSource")
 
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_DPOpinion", _
                          "Delete", lexcp.Message)
