@@ -99,10 +99,10 @@ Public Class NTDemarcation
 
             CreateNTDemarcationHead = mlDemarcationID
 
-            CommitTrans(lblnNewTrans, "DataSource")
+            CommitTrans(lblnNewTrans, "TCDataSource")
 
         Catch ex As Exception
-            Call RollBackTrans(lblnNewTrans, "DataSource")
+            Call RollBackTrans(lblnNewTrans, "TCDataSource")
             CreateNTDemarcationHead = 0
             mlDemarcationID = 0
 
@@ -142,6 +142,7 @@ Public Class NTDemarcation
 
         Catch ex As Exception
             ErrorLog(Today.Date, "RALNETEC.BPAMS.FormTemplates", "NTDemarcation", "GetNTDemarcationHeadByID", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -172,10 +173,10 @@ Public Class NTDemarcation
 
             UpdateNTDemarcationHead = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
 
-            Call CommitTrans(lblnNewTrans, "DataSource")
+            Call CommitTrans(lblnNewTrans, "TCDataSource")
 
         Catch ex As Exception
-            Call RollBackTrans(lblnNewTrans, "DataSource")
+            Call RollBackTrans(lblnNewTrans, "TCDataSource")
             ErrorLog(Today.Date, "RALNETEC.BPAMS.FormTemplates", "NTDemarcation", "UpdateNTDemarcationHead", ex.Message)
         End Try
     End Function
@@ -209,10 +210,10 @@ Public Class NTDemarcation
 
             CreateNTDemarcationDetails = AddData(lsSQL.ToString, "NT_DemarcationDetails", "TCDataSource", Nothing)
 
-            CommitTrans(lblnNewTrans, "DataSource")
+            CommitTrans(lblnNewTrans, "TCDataSource")
 
         Catch ex As Exception
-            Call RollBackTrans(lblnNewTrans, "DataSource")
+            Call RollBackTrans(lblnNewTrans, "TCDataSource")
             CreateNTDemarcationDetails = 0
 
             ErrorLog(Today.Date, "RALNETEC.BPAMS.FormTemplates", "NTDemarcation", "CreateNTDemarcationDetails", ex.Message)
@@ -241,6 +242,7 @@ Public Class NTDemarcation
 
         Catch ex As Exception
             ErrorLog(Today.Date, "RALNETEC.BPAMS.FormTemplates", "NTDemarcation", "GetNTDemarcationDetailsByID", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -261,10 +263,10 @@ Public Class NTDemarcation
 
             Call UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
 
-            Call CommitTrans(lblnNewTrans, "DataSource")
+            Call CommitTrans(lblnNewTrans, "TCDataSource")
 
         Catch ex As Exception
-            Call RollBackTrans(lblnNewTrans, "DataSource")
+            Call RollBackTrans(lblnNewTrans, "TCDataSource")
             ErrorLog(Today.Date, "RALNETEC.BPAMS.FormTemplates", "NTDemarcation", "UpdateNTDemarcationDetails", ex.Message)
         End Try
     End Function
