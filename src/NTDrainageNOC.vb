@@ -86,9 +86,9 @@ Public Class NTDrainageNOC
             ' The new ID is kept in the object, so the next Save on this same instance runs an
             ' update rather than a second insert.
             CreateNTDrainageNOC = mlDrainageNOCID
-            clsDataAccessFunctions.CommitTrans(lbTransFlag, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbTransFlag, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbTransFlag, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbTransFlag, "TCDataSource")
             ' On failure both the return value and the stored ID go back to 0, so a later Save
             ' tries the insert again.
             CreateNTDrainageNOC = 0
@@ -151,9 +151,9 @@ Public Class NTDrainageNOC
             lsSQL.Append(" WHERE DrainageNOCID  = " & mlDrainageNOCID)
             lbTransFlag = clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTDrainageNOC = clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lbTransFlag, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbTransFlag, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbTransFlag, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbTransFlag, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDrainageNOC", "UpdateNTDrainageNOC", ex.Message)
         End Try
     End Function
