@@ -221,7 +221,7 @@ Public Class NTFerfar
         Try
             lsSQL.Append("UPDATE NT_FerfarDetails ").Append("SET FerfarDetails = ").Append(clsFunctions.GetQuote(FerfarDetails)).Append(" WHERE FerfarID = ").Append(mlFerfarID).Append(" AND FerfarDetailID = ").Append(FerfarDetailID)
             llNewTrans = clsDataAccessFunctions.BeginTrans()
-            clsDataAccessFunctions.UpdateData(lsSQL.ToString)
+            UpdateNTFerfarDetails = clsDataAccessFunctions.UpdateData(lsSQL.ToString)
             clsDataAccessFunctions.CommitTrans(llNewTrans, "DataSource")
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(llNewTrans, "DataSource")
