@@ -128,6 +128,7 @@ Public Class NTFireBuildingDetails
     ''' keeps its earlier value.
     ''' </summary>
     Public Function Save()
+        Dim llReturn As Boolean
         Try
             Dim lsSQL As String
             ' Text values go through GetQuote, while numeric values are written into the statement
@@ -148,11 +149,13 @@ Public Class NTFireBuildingDetails
                 Amount & "," & _
                 RALNETEC.DataAccess.clsFunctions.GetQuote(Remarks) & ")"
 
+            llReturn = clsDataAccessFunctions.BeginTrans
             ' The value returned by AddData becomes this object's ID.
-            mlID = clsDataAccessFunctions.AddData(lsSQL, "NT_FireBuildingDetails")
-            clsDataAccessFunctions.CommitTrans()
+            Dim llNewID As Long = clsDataAccessFunctions.AddData(lsSQL, "NT_FireBuildingDetails")
+            clsDataAccessFunctions.CommitTrans(llReturn)
+            mlID = llNewID
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans()
+            clsDataAccessFunctions.RollBackTrans(llReturn)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_FireBuildingDetails", "Save", ex.Message)
         End Try
     End Function
@@ -161,8 +164,8 @@ Public Class NTFireBuildingDetails
     ''' Rewrites every column except ID and ProposalID. Failures are logged, not raised.
     ''' </summary>
     Public Function Update()
+        Dim llReturn As Boolean
         Try
-            Dim llReturn As Boolean
             Dim lsSQL As String
             llReturn = clsDataAccessFunctions.BeginTrans
             lsSQL = "UPDATE NT_FireBuildingDetails SET "
@@ -181,9 +184,9 @@ Public Class NTFireBuildingDetails
             lsSQL &= " WHERE ID = " & mlID & " And ProposalId = " & mlProposalID
 
             clsDataAccessFunctions.UpdateData(lsSQL)
-            clsDataAccessFunctions.CommitTrans()
+            clsDataAccessFunctions.CommitTrans(llReturn)
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans()
+            clsDataAccessFunctions.RollBackTrans(llReturn)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "NT_FireBuildingDetails", "Update", ex.Message)
         Finally
 
