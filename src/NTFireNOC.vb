@@ -277,11 +277,11 @@ Public Class NTFireNOC
             lbFireNOCtrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlFireNOCID = clsDataAccessFunctions.AddData(lsSql.ToString, "NT_FireNOC", "TCDataSource", Nothing)
             CreateNTFireNOC = mlFireNOCID
-            clsDataAccessFunctions.CommitTrans(lbFireNOCtrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbFireNOCtrans, "TCDataSource")
         Catch ex As Exception
             CreateNTFireNOC = 0
             mlFireNOCID = 0
-            clsDataAccessFunctions.RollBackTrans(lbFireNOCtrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbFireNOCtrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTFireNOC", "CreateNTFireNOC", ex.Message)
         End Try
     End Function
@@ -410,10 +410,10 @@ Public Class NTFireNOC
                     Append(" WHERE FireNOCID  = ").Append(mlFireNOCID)
             lbFireNOCupdate = clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTFireNOC = clsDataAccessFunctions.UpdateData(lsSql.ToString, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lbFireNOCupdate, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbFireNOCupdate, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbFireNOCupdate, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbFireNOCupdate, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTFireNOC", "UpdateNTFireNOC", ex.Message)
         End Try
     End Function
