@@ -166,6 +166,7 @@ Public Class NTIndenmitAff
                 Return ayDocumentRule
             Catch ex As Exception
                 ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
+                Throw
             End Try
         Finally
             If Not ldtList Is Nothing Then
