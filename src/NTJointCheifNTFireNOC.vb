@@ -70,13 +70,13 @@ Public Class NTJointCheifNTFireNOC
             mlJCFireNOCID = AddData(lsSQL.ToString, "NT_JointChiefNOC", "TCDataSource", Nothing)
             CreateNTJointCheifFireNOC = mlJCFireNOCID
             'Commit Transaction
-            CommitTrans(loTransaction, "DataSource")
+            CommitTrans(loTransaction, "TCDataSource")
 
         Catch ex As Exception
             CreateNTJointCheifFireNOC = 0
             mlJCFireNOCID = 0
             'Rollback Transction
-            RollBackTrans(loTransaction, "DataSource")
+            RollBackTrans(loTransaction, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTJointCheifNTFireNOC", "CreateNTJointCheifFireNOC", ex.Message)
         End Try
     End Function
@@ -122,11 +122,11 @@ Public Class NTJointCheifNTFireNOC
             loTransaction = BeginTrans("TCDataSource")
             UpdateNTJointCheifFireNOC = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
             'Commit Transaction
-            CommitTrans(loTransaction, "DataSource")
+            CommitTrans(loTransaction, "TCDataSource")
 
         Catch ex As Exception
             'Rollback Transction
-            RollBackTrans(loTransaction, "DataSource")
+            RollBackTrans(loTransaction, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTJointCheifNTFireNOC", "UpdateNTJointCheifFireNOC", ex.Message)
         End Try
     End Function
