@@ -448,10 +448,10 @@ Public Class NTLandAquisition
             lbTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlAquisitionID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_LandAquisition", "TCDataSource", Nothing)
             CreateNTLandAquisition = mlAquisitionID
-            clsDataAccessFunctions.CommitTrans(lbTrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbTrans, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbTrans, "TCDataSource")
             CreateNTLandAquisition = 0
             mlAquisitionID = 0
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTLandAquisition", "CreateNTLandAquisition", ex.Message)
@@ -639,10 +639,10 @@ Public Class NTLandAquisition
 
             lbTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTLandAquisition = clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lbTrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbTrans, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTLandAquisition", "UpdateNTLandAquisition", ex.Message)
         End Try
     End Function
