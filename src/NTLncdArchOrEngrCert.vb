@@ -88,10 +88,10 @@ Public Class NTLncdArchOrEngrCert
             mlRegistrationID = AddData(lsSQL.ToString, "NT_ArchOrLERegistration", "TCDataSource", Nothing)
             CreateNTRegistration = mlRegistrationID
 
-            CommitTrans(lblnIsTransStarted, "DataSource")
+            CommitTrans(lblnIsTransStarted, "TCDataSource")
 
         Catch ex As Exception
-            RollBackTrans(lblnIsTransStarted, "DataSource")
+            RollBackTrans(lblnIsTransStarted, "TCDataSource")
             ' Both are reset to 0 so the caller sees failure and the next Save retries the insert.
             CreateNTRegistration = 0
             mlRegistrationID = 0
@@ -159,10 +159,10 @@ Public Class NTLncdArchOrEngrCert
 
             lblnIsTransStarted = BeginTrans("TCDataSource")
             UpdateNTRegistration = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            CommitTrans(lblnIsTransStarted, "DataSource")
+            CommitTrans(lblnIsTransStarted, "TCDataSource")
 
         Catch ex As Exception
-            RollBackTrans(lblnIsTransStarted, "DataSource")
+            RollBackTrans(lblnIsTransStarted, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTLncdArchOrEngrCert", "UpdateNTRegistration", ex.Message)
         End Try
 
