@@ -76,10 +76,10 @@ Public Class NTMAHADALeaseDeed
             mlMahadaID = AddData(lsSQL.ToString, "NT_MAHADALeaseDeed", "TCDataSource", Nothing)
             llNTMAHADALeaseDeedID = mlMahadaID
 
-            CommitTrans(lblnIsTransStarted, "DataSource")
+            CommitTrans(lblnIsTransStarted, "TCDataSource")
 
         Catch ex As Exception
-            RollBackTrans(lblnIsTransStarted, "DataSource")
+            RollBackTrans(lblnIsTransStarted, "TCDataSource")
             ' Both are reset to 0 so the caller sees failure and the next Save tries the insert
             ' again.
             llNTMAHADALeaseDeedID = 0
@@ -155,10 +155,10 @@ Public Class NTMAHADALeaseDeed
             lblnIsTransStarted = BeginTrans("TCDataSource")
 
             UpdateNTMAHADALeaseDeed = UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            CommitTrans(lblnIsTransStarted, "DataSource")
+            CommitTrans(lblnIsTransStarted, "TCDataSource")
 
         Catch ex As Exception
-            RollBackTrans(lblnIsTransStarted, "DataSource")
+            RollBackTrans(lblnIsTransStarted, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_MAHADALeaseDeed", "UpdateNTMAHADALeaseDeed", ex.Message)
         End Try
 
