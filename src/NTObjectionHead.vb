@@ -100,17 +100,22 @@ Public Class NTObjectionHead
                 lNtObjectionDetails.Create()
             Next
         Catch ex As Exception
+            Throw ex
         End Try
     End Function
     Public Function Update()
         Dim sSql As New StringBuilder
+        Dim lblnTransactionOn As Boolean
         Try
+            lblnTransactionOn = BeginTrans()
             sSql.Append(" UPDate NT_ObjectionHead set  ").Append("ProposalID = ").Append(ProposalID).Append(",").Append("ObjectionDate = ").Append(GetQuote(ObjectionDate)).Append(", ").Append("Remarks1 = ").Append(GetQuote(Remarks1)).Append(", ").Append("Remarks2 = ").Append(GetQuote(Remarks2)).Append(", ").Append("CreatedByID = ").Append(CreatedByID)
 
             sSql.Append(" where ObjHeadID = ").Append(ObjHeadID)
             UpdateData(sSql.ToString)
             updateObjectionDetails()
+            CommitTrans(lblnTransactionOn)
         Catch ex As Exception
+            RollBackTrans(lblnTransactionOn)
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionHead", "Update", ex.Message)
             Throw ex
         Finally
@@ -129,7 +134,7 @@ Public Class NTObjectionHead
             Next
 
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
@@ -153,6 +158,7 @@ Public Class NTObjectionHead
             getNTObjectionDetails(plDocumentID)
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "getUS20a1Head", ex.Message)
+            Throw ex
         End Try
     End Function
 
@@ -271,6 +277,7 @@ Public Class NTObjectionDetails
         Catch ex As Exception
             Create = -1
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionDetails", "Create", ex.Message)
+            Throw ex
         Finally
             sSql = Nothing
         End Try
@@ -323,6 +330,7 @@ Public Class NTObjectionDetails
             Return larrObjectionDetails
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionDetails", "getObjectionDetails", ex.Message)
+            Throw ex
         End Try
     End Function
 
