@@ -621,6 +621,7 @@ Public Class NTPropertyCard
             CreateNTPropertyCardAttornyDetails = AddData(loSB.ToString, "NT_PrpCrdAttorDetails", "TCDataSource", Nothing)
             CommitTrans(lbFlag, "DataSource")
         Catch ex As Exception
+            RollBackTrans(lbFlag, "DataSource")
             CreateNTPropertyCardAttornyDetails = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTPropertyCard", "CreateNTPropertyCardAttornyDetails", ex.Message)
         End Try
@@ -735,6 +736,7 @@ Public Class NTPropertyCard
         Dim objSB As New StringBuilder
         Try
             Dim lbDeleteFlag As Boolean
+            Dim ltHeadCard As NTPropertyCard = Nothing
             Dim loNTULC As New NTULCTMC
             Dim loCardULCDS As DataSet = loNTULC.GetULCList(plProposalID, plCardDetailID)
             lbDeleteFlag = True
@@ -768,14 +770,18 @@ Public Class NTPropertyCard
                         ' attorney rows are not touched by this statement.
                         objSB.Append(" DELETE FROM NT_PropCarddetails WHERE Proposalid = ").Append(plProposalID)
                         objSB.Append(" AND CardDetailID = ").Append(plCardDetailID)
-                        ' The header is saved with the lower count before the DELETE below runs.
-                        ' The two writes are separate calls.
-                        ltNTPropertyCard.CardCount = ltNTPropertyCard.CardCount - 1
-                        ltNTPropertyCard.Save()
+                        ' The header is saved with the lower count only after the DELETE below
+                        ' has removed this detail row. The two writes are separate calls.
+                        Dim ldtDetail As DataTable = GetNTPropertyCardDetailsByID(plCardDetailID)
+                        If ldtDetail.Rows.Count > 0 AndAlso ldtDetail.Rows(0).Item("ProposalID") = plProposalID Then ltHeadCard = ltNTPropertyCard
                     End If
                 End If
                 ' Returns whatever DeleteData reports for the single statement built above.
                 DeletePRCByID = DeleteData(objSB.ToString, "TCDataSource", Nothing)
+                If ltHeadCard IsNot Nothing AndAlso DeletePRCByID AndAlso GetNTPropertyCardDetailsByID(plCardDetailID).Rows.Count = 0 Then
+                    ltHeadCard.CardCount = ltHeadCard.CardCount - 1
+                    ltHeadCard.Save()
+                End If
             Else
                 DeletePRCByID = lbDeleteFlag
             End If
