@@ -74,9 +74,9 @@ Public Class NTSEAppointment
             lbBeginSQL = clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlSEAppointmentID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_SEAppointLetter", "TCDataSource", Nothing)
             CreateNTSEAppointment = mlSEAppointmentID
-            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "TCDataSource")
             CreateNTSEAppointment = 0
             mlSEAppointmentID = 0
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
@@ -139,9 +139,9 @@ Public Class NTSEAppointment
 
             lbBeginSQL = clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTSEAppointment = clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
                         "NTSEAppointment", "UpdateNTSEAppointment", _
                        ex.Message)
