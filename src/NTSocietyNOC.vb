@@ -134,9 +134,9 @@ Public Class NTSocietyNOC
             lbBeginSQL = clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlSocietyNOCID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_SocietyNOC", "TCDataSource", Nothing)
             CreateNTSocietyNOC = mlSocietyNOCID
-            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "TCDataSource")
             CreateNTSocietyNOC = 0
             mlSocietyNOCID = 0
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
@@ -196,9 +196,9 @@ Public Class NTSocietyNOC
 
             lbBeginSQL = clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTSocietyNOC = clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
              "NTSocietyNOC", "UpdateNTSocietyNOC", _
              ex.Message)
