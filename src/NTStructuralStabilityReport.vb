@@ -94,9 +94,9 @@ Public Class NTStructuralStabilityReport
             lbBeginSQL = clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlReportID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_StructuralStability", "TCDataSource", Nothing)
             CreateNTStructuralStabilityReport = mlReportID
-            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "TCDataSource")
             CreateNTStructuralStabilityReport = 0
             mlReportID = 0
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
@@ -153,9 +153,9 @@ Public Class NTStructuralStabilityReport
 
             lbBeginSQL = clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTStructuralStabilityReport = clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lbBeginSQL, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lbBeginSQL, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
              "NTStructuralStabilityReport", "UpdateNTStructuralStabilityReport", _
              ex.Message)
