@@ -140,11 +140,11 @@ Public Class NTTPOpinion
 
             CreateNTTPOpinion = mlTPOpinionID
 
-            CommitTrans(bIsComTran, "DataSource")
+            CommitTrans(bIsComTran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(bIsComTran, "DataSource")
+            RollBackTrans(bIsComTran, "TCDataSource")
             CreateNTTPOpinion = 0
             ' Reset on failure so the next Save retries the insert rather than updating a row
             ' that does not exist.
@@ -240,10 +240,10 @@ Public Class NTTPOpinion
 
             UpdateNTTPOpinion = UpdateData(sSQL.ToString, "TCDataSource", Nothing)
 
-            CommitTrans(bIsComTran, "DataSource")
+            CommitTrans(bIsComTran, "TCDataSource")
         Catch ex As Exception
 
-            RollBackTrans(bIsComTran, "DataSource")
+            RollBackTrans(bIsComTran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
             "NTTPOpinion", "UpdateNTTPOpinion", ex.Message)
         End Try
