@@ -63,12 +63,12 @@ Public Class NTTaxClearance
             lblnIsTransStarted = clsDataAccessFunctions.BeginTrans("TCDataSource")
             ' Detail inserts and detail updates use this id, so the head must be created or loaded
             ' before any detail call.
-            mlCertificateID = clsDataAccessFunctions.AddData(lsSQL.ToString(), "NT_TaxCertificateHead", "TCDataSource", Nothing)
+            mlCertificateID = clsDataAccessFunctions.AddData(lsSQL.ToString(), "NT_TaxClearanceHead", "TCDataSource", Nothing)
             CreateNTTaxCertificateHead = mlCertificateID
-            clsDataAccessFunctions.CommitTrans(lblnIsTransStarted, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lblnIsTransStarted, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lblnIsTransStarted, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lblnIsTransStarted, "TCDataSource")
             ' Both the return value and the field go to 0, so Save treats the object as new again.
             CreateNTTaxCertificateHead = 0
             mlCertificateID = 0
@@ -138,10 +138,10 @@ Public Class NTTaxClearance
             ' Returns the result of UpdateData. If an exception is raised, the result is Nothing
             ' instead of 0.
             UpdateNTTaxCertificateHead = clsDataAccessFunctions.UpdateData(lsSQL.ToString(), "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lblnIsTransSuccess, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lblnIsTransSuccess, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lblnIsTransSuccess, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lblnIsTransSuccess, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTTaxCertificate", "UpdateNTTaxCertificateHead", ex.Message)
         End Try
     End Function
@@ -173,9 +173,9 @@ Public Class NTTaxClearance
 
             lblnIsTransStarted = clsDataAccessFunctions.BeginTrans("TCDataSource")
             CreateNTTaxCertificateDetails = clsDataAccessFunctions.AddData(lsSQL.ToString(), "NT_TaxClearanceDetails", "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lblnIsTransStarted, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lblnIsTransStarted, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lblnIsTransStarted, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lblnIsTransStarted, "TCDataSource")
             CreateNTTaxCertificateDetails = 0
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTTaxCertificate", "CreateNTTaxCertificateDetails", ex.Message)
         End Try
@@ -229,9 +229,9 @@ Public Class NTTaxClearance
 
             lblnIsTransSuccess = clsDataAccessFunctions.BeginTrans("TCDataSource")
             clsDataAccessFunctions.UpdateData(lsSQL.ToString(), "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(lblnIsTransSuccess, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lblnIsTransSuccess, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lblnIsTransSuccess, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lblnIsTransSuccess, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTTaxCertificate", "UpdateNTTaxCertificateDetails", ex.Message)
         End Try
     End Function
