@@ -95,11 +95,11 @@ Public Class NTTenementNOC
 
             CreateNTTenementNOC = mlTenementNOCID
 
-            CommitTrans(bIsComTran, "DataSource")
+            CommitTrans(bIsComTran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(bIsComTran, "DataSource")
+            RollBackTrans(bIsComTran, "TCDataSource")
             CreateNTTenementNOC = 0
             ' Reset on failure so a later Save tries the insert again.
             mlTenementNOCID = 0
@@ -187,10 +187,10 @@ Public Class NTTenementNOC
 
             UpdateNTTenementNOC = UpdateData(sSQL.ToString, "TCDataSource", Nothing)
 
-            CommitTrans(bIsComTran, "DataSource")
+            CommitTrans(bIsComTran, "TCDataSource")
         Catch ex As Exception
 
-            RollBackTrans(bIsComTran, "DataSource")
+            RollBackTrans(bIsComTran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
             "NTTenementNOC", "UpdateNTTenementNOC", ex.Message)
         End Try
