@@ -124,11 +124,11 @@ Public Class NTTitleSearch
 
             CreateNTReport = mlReportID
 
-            CommitTrans(bIsComTran, "DataSource")
+            CommitTrans(bIsComTran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(bIsComTran, "DataSource")
+            RollBackTrans(bIsComTran, "TCDataSource")
             CreateNTReport = 0
             ' ReportID is reset to 0 on failure, so the next Save retries the insert rather
             ' than updating a row that was never written.
@@ -223,10 +223,10 @@ Public Class NTTitleSearch
 
             UpdateNTReport = UpdateData(sSQL.ToString, "TCDataSource", Nothing)
 
-            CommitTrans(bIsComTran, "DataSource")
+            CommitTrans(bIsComTran, "TCDataSource")
         Catch ex As Exception
 
-            RollBackTrans(bIsComTran, "DataSource")
+            RollBackTrans(bIsComTran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
             "NTTitleSearch", "UpdateNTReport", ex.Message)
         End Try
