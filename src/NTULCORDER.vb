@@ -180,7 +180,7 @@ Public Class NTULCORDER
 
 
     Public Function create() As Object
-        CreateWithNoTransaction()
+        create = CreateWithNoTransaction()
 
     End Function
 
@@ -252,7 +252,7 @@ Public Class NTULCORDER
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCOrderByID", Ex.Message)
         Finally
-            lobjDataSet.Dispose()
+            If Not lobjDataSet Is Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lstrSQLQuery = Nothing
         End Try
