@@ -155,11 +155,11 @@ Public Class NTULCORDERTMC
 
 
     ''' <summary>
-    ''' The result of CreateWithNoTransaction is dropped, so create returns Nothing. Callers learn
-    ''' of failure only through the exception.
+    ''' Returns the result of CreateWithNoTransaction, the ULCID. Failure reaches the caller as
+    ''' the exception.
     ''' </summary>
     Public Function create() As Object
-        CreateWithNoTransaction()
+        create = CreateWithNoTransaction()
 
     End Function
 
@@ -237,7 +237,7 @@ Public Class NTULCORDERTMC
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULCTMC", "GetULCOrderByID", Ex.Message)
         Finally
-            lobjDataSet.Dispose()
+            If Not lobjDataSet Is Nothing Then lobjDataSet.Dispose()
             lobjDataSet = Nothing
             lstrSQLQuery = Nothing
         End Try
