@@ -226,7 +226,7 @@ Public Class NTVarifyDocument
 				'''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 				If CheckPlotAttached(1) = 1 Then
 
-					If CheckDocmentAttached(3) = False Then
+					If CheckDocmentAttached(3) = False And ayRptDataTable.Select("DESC = 'D. P. Opinion.'").Length = 0 Then
 						addRow("D. P. Opinion.")
 					End If
 					If CheckDocmentAttached(39) = False Then
