@@ -113,11 +113,11 @@ Public Class NTWaterNOC
             mlWaterNOCID = AddData(sSQL.ToString(), "NT_WaterNOC", "TCDataSource", Nothing)
             CreateNTWaterNOC = mlWaterNOCID
 
-            CommitTrans(ltran, "DataSource")
+            CommitTrans(ltran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(ltran, "DataSource")
+            RollBackTrans(ltran, "TCDataSource")
             CreateNTWaterNOC = 0
             mlWaterNOCID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTWaterNOC", "CreateNTWaterNOC", ex.Message)
@@ -184,11 +184,11 @@ Public Class NTWaterNOC
 
             ltran = BeginTrans("TCDataSource")
             UpdateNTWaterNOC = UpdateData(sSQL.ToString(), "TCDataSource", Nothing)
-            CommitTrans(ltran, "DataSource")
+            CommitTrans(ltran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(ltran, "DataSource")
+            RollBackTrans(ltran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTWaterNOC", "UpdateNTWaterNOC", ex.Message)
 
         End Try
