@@ -108,11 +108,11 @@ Public Class NTWaterPortabilityReport
             ltran = BeginTrans("TCDataSource")
             mlReportID = AddData(sSQL.ToString(), "NT_WaterPortabilityReport", "TCDataSource", Nothing)
             CreateNTWaterPortabilityReport = mlReportID
-            CommitTrans(ltran, "DataSource")
+            CommitTrans(ltran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(ltran, "DataSource")
+            RollBackTrans(ltran, "TCDataSource")
             CreateNTWaterPortabilityReport = 0
             mlReportID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTStructuralWaterPortabilityReport", "CreateNTWaterPortabilityReport", ex.Message)
@@ -178,11 +178,11 @@ Public Class NTWaterPortabilityReport
 
             ltran = BeginTrans("TCDataSource")
             UpdateNTWaterPortabilityReport = UpdateData(sSQL.ToString(), "TCDataSource", Nothing)
-            CommitTrans(ltran, "DataSource")
+            CommitTrans(ltran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(ltran, "DataSource")
+            RollBackTrans(ltran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTWaterPortabilityReport", "UpdateNTWaterPortabilityReport", ex.Message)
         End Try
 
