@@ -110,11 +110,11 @@ Public Class NTWaterYieldReport
             ltran = BeginTrans("TCDataSource")
             mlReportID = AddData(sSQL.ToString(), "NT_WaterYieldReport", "TCDataSource", Nothing)
             CreateNTWaterYieldReport = mlReportID
-            CommitTrans(ltran, "DataSource")
+            CommitTrans(ltran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(ltran, "DataSource")
+            RollBackTrans(ltran, "TCDataSource")
             CreateNTWaterYieldReport = 0
             mlReportID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTStructuralWaterYieldReport", "CreateNTWaterYieldReport", ex.Message)
@@ -180,11 +180,11 @@ Public Class NTWaterYieldReport
 
             ltran = BeginTrans("TCDataSource")
             UpdateNTWaterYieldReport = UpdateData(sSQL.ToString(), "TCDataSource", Nothing)
-            CommitTrans(ltran, "DataSource")
+            CommitTrans(ltran, "TCDataSource")
 
         Catch ex As Exception
 
-            RollBackTrans(ltran, "DataSource")
+            RollBackTrans(ltran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTWaterYieldReport", "UpdateNTWaterYieldReport", ex.Message)
         End Try
 
