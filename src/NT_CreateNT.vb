@@ -358,6 +358,7 @@ Public Class NT_PlotExtractHead
     Public Sub Save()
         Dim lblnCreateTrans As Boolean
         Dim sSQL As String
+        Dim llPlotExtactID As Long = Me.PlotExtactID
 
         Try
             ' The transaction is opened before the head is written, so the head and its
@@ -382,7 +383,9 @@ Public Class NT_PlotExtractHead
 
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(lblnCreateTrans)
+            PlotExtactID = llPlotExtactID
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "NT_PlotExtractHead", "Save", ex.Message)
+            Throw
         Finally
 
         End Try
