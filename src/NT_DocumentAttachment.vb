@@ -253,7 +253,7 @@ Public Class NT_DocumentAttachment
         Catch oException As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "NT_DocumentAttachment", "GetAttachmentDetailsById", oException.Message)
         Finally
-            loDataSet.Dispose()
+            If loDataSet IsNot Nothing Then loDataSet.Dispose()
             loDataSet = Nothing
             loStringBuilder = Nothing
         End Try
@@ -293,7 +293,7 @@ Public Class NT_DocumentAttachment
         Catch oException As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "NT_DocumentAttachment", "GetAttachmentDetails", oException.Message)
         Finally
-            loDataSet.Dispose()
+            If loDataSet IsNot Nothing Then loDataSet.Dispose()
             loDataSet = Nothing
             loStringBuilder = Nothing
         End Try
@@ -444,7 +444,7 @@ Public Class NT_DocumentAttachment
                 End If
 
                 If piVersion <> 0 Then
-                    loStrBuilder.Append("").Append(" AND Version = " & piVersion)
+                    loStrBuilder.Append("").Append(" AND NTDC.Version = " & piVersion)
                 End If
                 If psDocumentID <> "" Then
                     loStrBuilder.Append(" AND NTDP.DocumentID IN (" & GetIdList(psDocumentID) & ") ")
@@ -767,7 +767,7 @@ Public Class NT_DocumentAttachment
         Catch oException As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS", "NT_DocumentAttachment", "GetAttachmentCount", oException.Message)
         Finally
-            loDataSet.Dispose()
+            If loDataSet IsNot Nothing Then loDataSet.Dispose()
             loDataSet = Nothing
             loStringBuilder = Nothing
         End Try
