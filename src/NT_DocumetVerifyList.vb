@@ -76,6 +76,7 @@ Public Class NT_DocumetVerifyList
             Return clsDataAccessFunctions.GetData(lsSQL.ToString, , , , ).Tables(0)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_DocumetVerifyList", "GetVerifyDocumentList", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -134,6 +135,7 @@ Public Class NT_DocumetVerifyList
             lblnCommitTrans = True
             clsDataAccessFunctions.RollBackTrans(lblnCommitTrans)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_Document_VerifyList", "Update", ex.Message)
+            Throw
         Finally
         End Try
     End Function
@@ -154,6 +156,7 @@ Public Class NT_DocumetVerifyList
             lblnCommitTrans = True
             clsDataAccessFunctions.RollBackTrans(lblnCommitTrans)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_Document_VerifyList", "Delete", ex.Message)
+            Throw
         Finally
         End Try
     End Function
