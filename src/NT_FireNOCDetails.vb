@@ -482,9 +482,9 @@ Public Class NT_FireNOCDetails
             mlID = AddData(lsbQueryInsert.ToString, "NT_FireNOCDetails", "TCDataSource", Nothing)
             CreateNTFireNOCDetails = mlID
 
-            CommitTrans(lbTransction, "DataSource")
+            CommitTrans(lbTransction, "TCDataSource")
         Catch ex As Exception
-            RollBackTrans(lbTransction, "DataSource")
+            RollBackTrans(lbTransction, "TCDataSource")
             CreateNTFireNOCDetails = 0
             mlID = 0
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_FireNOCDetails", "CreateNTFireNOCDetails", ex.Message)
@@ -589,9 +589,9 @@ Public Class NT_FireNOCDetails
             lbTransction = BeginTrans("TCDataSource")
             UpdateNTFireNOCDetails = UpdateData(lsbQuery.ToString, "TCDataSource", Nothing)
 
-            CommitTrans(lbTransction, "DataSource")
+            CommitTrans(lbTransction, "TCDataSource")
         Catch ex As Exception
-            RollBackTrans(lbTransction, "DataSource")
+            RollBackTrans(lbTransction, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_FireNOCDetails", "UpdateNTFireNOCDetails", ex.Message)
         End Try
     End Function
