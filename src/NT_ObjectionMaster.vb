@@ -68,6 +68,7 @@ Public Class NT_ObjectionMaster
             Return ldtObjection
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_ObjectionMaster", "GetObjection", ex.Message)
+            Throw
         Finally
             ldtObjection = Nothing
         End Try
@@ -83,7 +84,7 @@ Public Class NT_ObjectionMaster
             lObjStmt += ")" & vbNewLine & "VALUES("
             lObjStmt += GetQuote(msObjectionDescription, False)
             lObjStmt += ")" & vbNewLine
-            AddData(lObjStmt, "NT_ObjectionMaster", "TCDataSource", Nothing)
+            CreateObjection = AddData(lObjStmt, "NT_ObjectionMaster", "TCDataSource", Nothing)
             CommitTrans(lblnXactionStarted, "DataSource")
         Catch ex As Exception
             RollBackTrans(lblnXactionStarted, "DataSource")
