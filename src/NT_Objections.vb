@@ -133,13 +133,12 @@ Public Class NT_Objections
             CheckConditions_7_12_Objection(plProposalID)
             CheckConditions_PRC_Objection(plProposalID, plCheckDate)
 
-            ' Lists objections from every header this user created for the proposal, not only
-            ' the one inserted above, so repeated runs return repeated rows.
+            ' Lists only the objections recorded under the header inserted above.
             strQuery = "SELECT NT_ObjectionDetails.Remarks, NT_ObjectionMaster.ObjectionDesciption, NT_Document_Master.DocumentName " & _
                 "FROM NT_ObjectionHead INNER JOIN NT_ObjectionDetails ON NT_ObjectionHead.ObjHeadID = NT_ObjectionDetails.ObjHeadID INNER JOIN " & _
                 "NT_ObjectionMaster ON NT_ObjectionDetails.ObjectionID = " & _
                 "NT_ObjectionMaster.ObjectionID INNER JOIN NT_Document_Master ON NT_ObjectionMaster.DocumentID = NT_Document_Master.DocumentID WHERE NT_ObjectionHead.CreatedByID = " & plCreatedByID & " AND " & _
-                "NT_ObjectionHead.ProposalID = " & plProposalID
+                "NT_ObjectionHead.ProposalID = " & plProposalID & " AND NT_ObjectionHead.ObjHeadID = " & mlObjectionHeadID
             Return clsDataAccessFunctions.GetData(strQuery)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_Objections", "CheckProposalforobjection", ex.Message)
@@ -154,12 +153,12 @@ Public Class NT_Objections
             InsertObjectionInTable(101)
         Else
             ayDataRow = ayDataTable.Rows(0)
-            ' DateDiff by month counts calendar-month boundaries from the check date to the
-            ' document date and ignores the day. A check date of 20 January and a FireNOCDate
-            ' of 1 August give 7, which raises objection 43. A date of 31 July gives 6 and
-            ' raises nothing. A document dated before the check date gives a negative count
+            ' DateDiff by month counts calendar-month boundaries from the document date to the
+            ' check date and ignores the day. A FireNOCDate of 20 January and a check date
+            ' of 1 August give 7, which raises objection 43. A check date of 31 July gives 6 and
+            ' raises nothing. A document dated after the check date gives a negative count
             ' and never raises it.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("FireNOCDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("FireNOCDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(43)
             End If
         End If
@@ -175,7 +174,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month-boundary rule as the Fire NOC check, raising objection 32.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("ReportDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("ReportDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(32)
             End If
         End If
@@ -191,7 +190,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 35.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("NAOrderDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("NAOrderDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(35)
             End If
         End If
@@ -208,7 +207,7 @@ Public Class NT_Objections
             ' Reads the same table and column as
             ' CheckConditions_OP_Affidavit_Regrding_water_Supply_DATE under the same rule, so
             ' objections 38 and 56 are raised together.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("AffidavitDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("AffidavitDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(38)
             End If
         End If
@@ -223,7 +222,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 41.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("TPOpinionDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("TPOpinionDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(41)
             End If
         End If
@@ -238,7 +237,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 42.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("SocietyNOCDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("SocietyNOCDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(42)
             End If
         End If
@@ -254,7 +253,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 45.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("DrainageNOCDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("DrainageNOCDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(45)
             End If
         End If
@@ -269,7 +268,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 46.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("WaterNOCDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("WaterNOCDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(46)
             End If
         End If
@@ -284,7 +283,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 47.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("SEAppointmentDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("SEAppointmentDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(47)
             End If
         End If
@@ -299,7 +298,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 48.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("DevLayoutDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("DevLayoutDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(48)
             End If
         End If
@@ -314,7 +313,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 49.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("AmlgDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("AmlgDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(49)
             End If
         End If
@@ -328,7 +327,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 50.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("DivisionDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("DivisionDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(50)
             End If
         End If
@@ -343,7 +342,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 51.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("LetterDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("LetterDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(51)
             End If
         End If
@@ -357,7 +356,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 52.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("ReportDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("ReportDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(52)
             End If
         End If
@@ -372,7 +371,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 53.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("ReportDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("ReportDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(53)
             End If
         End If
@@ -387,9 +386,9 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Raises objection 36 when the lease end falls more than six month boundaries
-            ' after the check date. A lease ending in January against a check date in June
+            ' before the check date. A lease ending in June against a check date in January
             ' gives a negative count and raises nothing.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("LeaseEndDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("LeaseEndDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(36)
             End If
         End If
@@ -707,7 +706,7 @@ Public Class NT_Objections
         Else
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 44.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("RegDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("RegDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(44)
             End If
         End If
@@ -724,7 +723,7 @@ Public Class NT_Objections
 
             ayDataRow = ayDataTable.Rows(0)
             ' Uses the same month rule, raising objection 54.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("ReportDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("ReportDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(54)
             End If
         End If
@@ -741,7 +740,7 @@ Public Class NT_Objections
             ayDataRow = ayDataTable.Rows(0)
             ' Reads the same affidavit date as the water affidavit check, so whenever this
             ' raises 56, objection 38 is raised too.
-            If DateDiff(DateInterval.Month, plCheckDate, ayDataRow.Item("AffidavitDate")) > 6 Then 'for all cases
+            If DateDiff(DateInterval.Month, ayDataRow.Item("AffidavitDate"), plCheckDate) > 6 Then 'for all cases
                 InsertObjectionInTable(56)
             End If
         End If
@@ -989,8 +988,10 @@ Public Class NT_Objections
         strObjectionRemark = ""
         'Attorney Composite Area Tallied
 
-        strQuery = " SELECT sum (EO.IndivisualArea) as IndivisualArea, EO.ExtractDetailID, sum (EAD.Area) as Area,ED.UtaraNo   FROM NT_ExtrctOwnerDetails EO , NT_ExtrctAttorDetails EAD,NT_ExtractDetails ED  WHERE EO.ExtractID = EAD.ExtractID AND EAD.ExtractDetailID = ED.ExtractDetailID  AND EO.ExtractDetailID = EAD.ExtractDetailID AND EO.OwnerGroupStatus = 1 AND EO.ProposalID = " & plProposalID & _
-         "group by EO.ExtractDetailID,ED.UtaraNo  "
+        strQuery = " SELECT EO.IndivisualArea, EO.ExtractDetailID, EAD.Area, ED.UtaraNo FROM " & _
+         " (SELECT ExtractID, ExtractDetailID, sum (IndivisualArea) as IndivisualArea FROM NT_ExtrctOwnerDetails WHERE OwnerGroupStatus = 1 AND ProposalID = " & plProposalID & " group by ExtractID, ExtractDetailID) EO , " & _
+         " (SELECT ExtractID, ExtractDetailID, sum (Area) as Area FROM NT_ExtrctAttorDetails group by ExtractID, ExtractDetailID) EAD, NT_ExtractDetails ED " & _
+         " WHERE EO.ExtractID = EAD.ExtractID AND EAD.ExtractDetailID = ED.ExtractDetailID AND EO.ExtractDetailID = EAD.ExtractDetailID "
         ayDataTable = clsDataAccessFunctions.GetData(strQuery).Tables(0)
         If ayDataTable.Rows.Count = 0 Then
             InsertObjectionInTable(101)
@@ -1077,13 +1078,13 @@ Public Class NT_Objections
         If ayDataTable.Rows.Count = 0 Then
             InsertObjectionInTable(101)
         Else
-            ' Only the first card row is dated. A CardDate of 1 January plus six months is 1
-            ' July, which is later than a check date of 1 May, so the card is listed under
-            ' objection 13. A CardDate of 1 October gives 1 April, which is not later, so
+            ' Only the first card row is dated. A CardDate of 1 October plus six months is 1
+            ' April, which is earlier than a check date of 1 May, so the card is listed under
+            ' objection 13. A CardDate of 1 January gives 1 July, which is not earlier, so
             ' nothing is raised. DateAdd clamps month ends, so 31 August gives the end of
             ' February.
             ayDataRow = ayDataTable.Rows(0)
-            If DateAdd(DateInterval.Month, 6, ayDataRow.Item("CardDate")) > plCheckDate Then
+            If DateAdd(DateInterval.Month, 6, ayDataRow.Item("CardDate")) < plCheckDate Then
                 strObjectionRemark = strObjectionRemark & "Extract" & ayDataRow("CardNo") & ","
                 blnIsBINotChecked = True
             End If
@@ -1285,7 +1286,10 @@ Public Class NT_Objections
         strObjectionRemark = ""
         ' Only owners with OwnerSignStatus 1 take part. Their area total per card detail must
         ' equal the attorney area total, or objection 22 is raised.
-        strQuery = " SELECT PCO.CardDetailID , sum (PCO.IndivisualArea) as IndivisualArea , sum (PAD.Area) as Area,PCD.CardNo  FROM NT_PrpCrdOwnerDetails PCO , NT_PrpCrdAttorDetails PAD, NT_PropCardDetails PCD  WHERE PCO.CardID = PAD.CardID AND PCO.CardDetailID = PAD.CardDetailID AND PCO.CardDetailID = PCD.CardDetailID AND PCO.OwnerSignStatus = 1 AND PCO.ProposalID =" & plProposalID & " Group by PCO.CardDetailID,PCD.CardNo "
+        strQuery = " SELECT PCO.CardDetailID , PCO.IndivisualArea , PAD.Area, PCD.CardNo FROM " & _
+         " (SELECT CardID, CardDetailID, sum (IndivisualArea) as IndivisualArea FROM NT_PrpCrdOwnerDetails WHERE OwnerSignStatus = 1 AND ProposalID =" & plProposalID & " group by CardID, CardDetailID) PCO , " & _
+         " (SELECT CardID, CardDetailID, sum (Area) as Area FROM NT_PrpCrdAttorDetails group by CardID, CardDetailID) PAD, NT_PropCardDetails PCD " & _
+         " WHERE PCO.CardID = PAD.CardID AND PCO.CardDetailID = PAD.CardDetailID AND PCO.CardDetailID = PCD.CardDetailID "
         ayDataTable = clsDataAccessFunctions.GetData(strQuery).Tables(0)
         If ayDataTable.Rows.Count = 0 Then
             InsertObjectionInTable(101)
@@ -1383,7 +1387,7 @@ Public Class NT_Objections
     ''' Decides whether a proposal may move to the stage given by plType. abRetVal comes back
     ''' True when every check for that stage passes. Each failing check sets it False and adds
     ''' one Description row, so the returned table lists all reasons. If an exception is raised,
-    ''' it returns Nothing and abRetVal keeps whatever value it had reached.
+    ''' it is logged, abRetVal is set False and Nothing is returned.
     ''' </summary>
     Public Function chkSendStatusOfDocument(ByVal plType As chkSendStatusType, ByVal plProposalID As Long, ByRef abRetVal As Boolean, Optional ByVal piDeptId As Integer = 0) As DataSet
         Dim objPropApdxA As New ProposalAppendixA
@@ -1556,6 +1560,8 @@ Public Class NT_Objections
             dsDataSet = Nothing
             ayDTChkSendStatus = Nothing
         Catch ex As Exception
+            abRetVal = False
+            clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_Objections", "chkSendStatusOfDocument", ex.Message)
         Finally
             objPropApdxA = Nothing
             dsTCChallan = Nothing
