@@ -239,7 +239,7 @@ Public Class NT_PlotExtractDetails
         Dim lbtranstarted As Boolean
         Dim lssql As String
         Try
-            lbtranstarted = BeginTrans("DataSource")
+            lbtranstarted = BeginTrans("TCDataSource")
             lssql = "UPDATE NT_PlotExtractDetails SET "
             lssql = lssql & " PlotExtactID = " & mlPlotExtactID & "," & vbCrLf & _
                             " PlotDesc = " & GetQuote(msPlotDesc, False) & "," & vbCrLf & _
@@ -252,10 +252,10 @@ Public Class NT_PlotExtractDetails
 
             UpdateData(lssql, "TCDataSource", Nothing)
 
-            CommitTrans(True, "DataSource")
+            CommitTrans(lbtranstarted, "TCDataSource")
             Exit Function
         Catch ex As Exception
-            RollBackTrans(True, "DataSource")
+            RollBackTrans(lbtranstarted, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "NT_PlotExtractDetails", "Update", ex.Message)
         Finally
             lssql = Nothing
