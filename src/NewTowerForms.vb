@@ -72,9 +72,9 @@ Public Class NTPlotSubdivision
             blnStarted = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlDivisionID = DataAccess.clsDataAccessFunctions.AddData(sSQL.ToString(), "NT_PlotSubdivision", "TCDataSource", Nothing)
             CreateNTPlotSubdivision = mlDivisionID
-            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "TCDataSource")
         Catch ex As Exception
-            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "TCDataSource")
             CreateNTPlotSubdivision = 0
             mlDivisionID = 0
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTPlotSubdivision", "CreateNTPlotSubdivision", ex.Message)
@@ -121,9 +121,9 @@ Public Class NTPlotSubdivision
             sSQL.Append("UPDATE NT_PlotSubdivision ").Append("SET ProposalID = ").Append(mlProposalID & ", ").Append("OutwardNo = ").Append(DataAccess.clsFunctions.GetQuote(msOutwardNo, False) & ", ").Append("PlotArea = ").Append(mdPlotArea & ", ").Append("DivisionDate = ").Append(DataAccess.clsFunctions.GetQuote(mdDivisionDate, False) & ", ").Append("DivisionRemarks = ").Append(DataAccess.clsFunctions.GetQuote(msDivisionRemarks, False)).Append(" WHERE DivisionID  = ").Append(mlDivisionID)
             blnStarted = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTPlotSubdivision = DataAccess.clsDataAccessFunctions.UpdateData(sSQL.ToString, "TCDataSource", Nothing)
-            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "TCDataSource")
         Catch ex As Exception
-            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "TCDataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTPlotSubdivision", "UpdateNTPlotSubdivision", ex.Message)
         End Try
     End Function
@@ -213,9 +213,9 @@ Public Class NTPlotAmalgamation
             blnStarted = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlAmlgID = DataAccess.clsDataAccessFunctions.AddData(sSQL.ToString(), "NT_PlotAmalgamation", "TCDataSource", Nothing)
             CreateNTPlotAmalgamation = mlAmlgID
-            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "TCDataSource")
         Catch ex As Exception
-            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "TCDataSource")
             CreateNTPlotAmalgamation = 0
             mlAmlgID = 0
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTPlotAmalgamation", "CreateNTPlotAmalgamation", ex.Message)
@@ -262,9 +262,9 @@ Public Class NTPlotAmalgamation
             sSQL.Append("UPDATE NT_PlotAmalgamation ").Append("SET ProposalID = ").Append(mlProposalID & ", ").Append("OutwardNo = ").Append(DataAccess.clsFunctions.GetQuote(msOutwardNo, False) & ", ").Append("PlotArea = ").Append(mdPlotArea & ", ").Append("AmlgDate = ").Append(DataAccess.clsFunctions.GetQuote(mdAmlgDate, False) & ", ").Append("AmlgRemarks = ").Append(DataAccess.clsFunctions.GetQuote(msAmlgRemarks, False)).Append(" WHERE AmlgID  = ").Append(mlAmlgID)
             blnStarted = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTPlotAmalgamation = DataAccess.clsDataAccessFunctions.UpdateData(sSQL.ToString, "TCDataSource", Nothing)
-            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "TCDataSource")
         Catch ex As Exception
-            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "TCDataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTPlotAmalgamation", "UpdateNTPlotAmalgamation", ex.Message)
         End Try
     End Function
@@ -345,9 +345,9 @@ Public Class NTOwnerPAHAffidavitWater
             blnStarted = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             mlWaterAffidavitID = DataAccess.clsDataAccessFunctions.AddData(sSQL.ToString(), "NT_OwnerPAHAffdvtWater", "TCDataSource", Nothing)
             CreateNTWaterAffidavit = mlWaterAffidavitID
-            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "TCDataSource")
         Catch ex As Exception
-            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "TCDataSource")
             CreateNTWaterAffidavit = 0
             mlWaterAffidavitID = 0
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTWaterAffidavit", "CreateNTWaterAffidavit", ex.Message)
@@ -393,9 +393,9 @@ Public Class NTOwnerPAHAffidavitWater
             sSQL.Append("UPDATE NT_OwnerPAHAffdvtWater ").Append("SET ProposalID = ").Append(mlProposalID & ", ").Append("OutwardNo = ").Append(DataAccess.clsFunctions.GetQuote(msOutwardNo, False) & ", ").Append("AffidavitDate = ").Append(DataAccess.clsFunctions.GetQuote(msAffidavitDate, False) & ", ").Append("AffidavitRemarks = ").Append(DataAccess.clsFunctions.GetQuote(msAffidavitRemarks, False)).Append(" WHERE AffidavitID  = ").Append(mlWaterAffidavitID)
             blnStarted = DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
             UpdateNTWaterAffidavit = DataAccess.clsDataAccessFunctions.UpdateData(sSQL.ToString, "TCDataSource", Nothing)
-            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.CommitTrans(blnStarted, "TCDataSource")
         Catch ex As Exception
-            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "DataSource")
+            DataAccess.clsDataAccessFunctions.RollBackTrans(blnStarted, "TCDataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTWaterAffidavit", "UpdateNTWaterAffidavit", ex.Message)
         End Try
     End Function
