@@ -125,9 +125,9 @@ Public Class NTAuthorityLetter
             ' row instead of inserting another one.
             mlAuthorityLetterID = AddData(lsSQL.ToString, "NT_AuthorityLetter", "TCDataSource")
             CreateNTAuthorityLetter = mlAuthorityLetterID
-            Call CommitTrans(lblnIsTransSuccessful, "DataSource")
+            Call CommitTrans(lblnIsTransSuccessful, "TCDataSource")
         Catch ex As Exception
-            Call RollBackTrans(lblnIsTransSuccessful, "DataSource")
+            Call RollBackTrans(lblnIsTransSuccessful, "TCDataSource")
             ' On any failure the ID is reset to 0, so the object still counts as unsaved and the
             ' next Save tries the insert again.
             CreateNTAuthorityLetter = 0
@@ -303,9 +303,9 @@ Public Class NTAuthorityLetter
             ' Returns whatever UpdateData returns. If an exception is raised, nothing is assigned
             ' and the result is Nothing.
             UpdateNTAuthorityLetter = UpdateData(lsSQL.ToString, "TCDataSource")
-            Call CommitTrans(lblnIsTransSuccessful, "DataSource")
+            Call CommitTrans(lblnIsTransSuccessful, "TCDataSource")
         Catch ex As Exception
-            Call RollBackTrans(lblnIsTransSuccessful, "DataSource")
+            Call RollBackTrans(lblnIsTransSuccessful, "TCDataSource")
             Call ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTAuthorityLetter", "UpdateNTAuthorityLetter", ex.Message)
         End Try
     End Function
