@@ -325,6 +325,7 @@ Public Class PELNETIX_ObjectionCheckList
             End If
         Catch lExcep As Exception
             clsFunctions.ErrorLog(Today, "GETOBJECTIONDETAILS", "PELNETIX_OBJECTIONCHECKLIST ", "GETOBJECTIONDETAILS", lExcep.Message)
+            Throw
 
         Finally
             lsSQL = Nothing
@@ -343,6 +344,7 @@ Public Class PELNETIX_ObjectionCheckList
             Create = miObjectionID
         Catch lExcep As Exception
             clsFunctions.ErrorLog(Today, "Create", "PELNETIX_OBJECTIONCHECKLIST ", "Create", lExcep.Message)
+            Throw
 
         Finally
             lsSQL = Nothing
@@ -360,6 +362,7 @@ Public Class PELNETIX_ObjectionCheckList
 
         Catch lExcep As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.PELNETIX_OBJECTIONCHECKLIST", "PELNETIX_OBJECTIONCHECKLIST", "Update", lExcep.Message)
+            Throw
         Finally
         End Try
     End Sub
