@@ -76,12 +76,12 @@ Public Class Person_RateCard
 
             lsSql = "Insert Into Person_RateCard " & _
                     "(PersonID, Rate, ValidFrom, ValidTo  ) " & _
-                    " Values (" & miPersonID & "," & mdRate & "," & clsFunctions.GetQuote(mdtValidFrom, False) & _
+                    " Values (" & miPersonID & "," & mdRate.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & clsFunctions.GetQuote(mdtValidFrom, False) & _
                     "," & clsFunctions.GetQuote(mdtValidTo, False) & ")"
             miId = clsDataAccessFunctions.AddData(lsSql.ToString, "Person_RateCard", "TCDataSource", Nothing)
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "Person_RateCard", "Save", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -99,6 +99,7 @@ Public Class Person_RateCard
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "Person_Security", "GetMyDetail", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             lsDs = Nothing
@@ -137,7 +138,7 @@ Public Class Person_RateCard
         Dim lsSql As New System.Text.StringBuilder
         Try
             lsSql.Append(" Update Person_RateCard set  ") _
-                 .Append(" Rate = ").Append(mdRate).Append(",") _
+                 .Append(" Rate = ").Append(mdRate.ToString(System.Globalization.CultureInfo.InvariantCulture)).Append(",") _
                  .Append(" ValidFrom = ").Append(clsFunctions.GetQuote(mdtValidFrom, False)).Append(",") _
                  .Append(" ValidTo = ").Append(clsFunctions.GetQuote(mdtValidTo, False)).Append("") _
                  .Append(" Where  Id= ").Append(Id)
