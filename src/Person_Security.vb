@@ -246,8 +246,8 @@ Public Class Person_Security
                     "," & miIsActive & "," & clsFunctions.GetQuote(msMachineName, False) & "," & menDeviceType & "," & clsFunctions.GetQuote(msPublicKey, False) & ")"
             miId = clsDataAccessFunctions.AddData(lsSql.ToString, "Person_Security", "TCDataSource", Nothing)
         Catch ex As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "Person_Security", "Save", ex.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
         End Try
     End Function
 
