@@ -87,6 +87,7 @@ Public Class Post_Condition_Mapping
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS", "Post_Condition_Mapping", "GetMyDetail", ex.Message)
+            Throw
         Finally
             sSql = Nothing
             oDataSet = Nothing
@@ -115,6 +116,7 @@ Public Class Post_Condition_Mapping
             GetList = pdsPost_Condition_Mappings
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS", "Post_Condition_Mapping", "GetList", ex.Message)
+            Throw
         Finally
             ' Only the local variable is cleared. The dataset already assigned to GetList is
             ' still returned.
@@ -124,7 +126,7 @@ Public Class Post_Condition_Mapping
 
     ''' <summary>
     ''' The row must carry all six columns under these names. A DBNull in any of them makes the
-    ''' conversion throw. When called from GetMyDetail, that exception is caught and logged
+    ''' conversion throw. When called from GetMyDetail, that exception is logged and rethrown
     ''' there, and some properties may already have been set.
     ''' </summary>
     Friend Sub Ini_Process(ByVal pyDataRow As DataRow)
@@ -155,9 +157,11 @@ Public Class Post_Condition_Mapping
             sSql = sSql & ")"
             miID = AddData(sSql.ToString, "Post_Condition_Mapping", "TCDataSource")
             CommitTrans(True, "DataSource")
+            Return miID
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "Post_Condition_Mapping", "Save", ex.Message)
+            Return 0
         Finally
         End Try
     End Function
@@ -179,9 +183,11 @@ Public Class Post_Condition_Mapping
             sSql = sSql & " WHERE ID = " & miID
             UpdateData(sSql, "TCDataSource")
             CommitTrans(True, "DataSource")
+            Return True
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "Post_Condition_Mapping", "Update", ex.Message)
+            Return False
         Finally
             sSql = Nothing
         End Try
