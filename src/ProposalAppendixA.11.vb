@@ -262,11 +262,9 @@ Partial Public Class ProposalAppendixA
       lsSql &= ")" & vbCrLf
 
       clsDataAccessFunctions.AddData(lsSql, "BP_ProposalMessages", "TCDataSource", Nothing)
-      lbLocalTrans = True
       clsDataAccessFunctions.CommitTrans(lbLocalTrans, "DataSource")
       Return mlProposalID
     Catch objException As Exception
-      lbLocalTrans = True
       clsDataAccessFunctions.RollBackTrans(lbLocalTrans, "DataSource")
       clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ProposalAppendixA", "CreateProposalMessage", objException.Message)
       Return 0
