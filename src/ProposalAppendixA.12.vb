@@ -60,7 +60,7 @@ Partial Public Class ProposalAppendixA
             End If
             If psBCPNOLike.Trim <> "" Then
                 lsSQL.Append(" AND ( UPPER(PROP.BCPNO) Like UPPER('%" & psBCPNOLike.Trim.Replace("'", "''") & "%') OR " & _
-                                            " UPPER(PROP.TEMPNO) Like UPPER('" & psTEMPNoLike.Trim.Replace("'", "''") & "%' )) ")
+                                            " ('" & psTEMPNoLike.Trim.Replace("'", "''") & "' <> '' AND UPPER(PROP.TEMPNO) Like UPPER('" & psTEMPNoLike.Trim.Replace("'", "''") & "%' ))) ")
             End If
             If psCTSNO.Trim <> "" Then
                 lsSQL.Append(" AND ( UPPER(PROP.CTSNo) Like UPPER('%" & psCTSNO.Trim.Replace("'", "''") & "%') ) ")
@@ -138,19 +138,22 @@ Partial Public Class ProposalAppendixA
                         lsSQL.Append(" AND BPS.OtherSubStatus IN (").Append(psFinalState).Append(") ")
                     End If
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.ConstructionPeriod Then
-                    lsSQL.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(psSubState).Append(") ")
                     If psFinalState <> "" Then
                         lsSQL.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(psFinalState).Append(") ")
+                    Else
+                        lsSQL.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(psSubState).Append(") ")
                     End If
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.CourtCases Then
-                    lsSQL.Append(" AND BPS.CourtCasesStatus  IN (").Append(psSubState).Append(") ")
                     If psFinalState <> "" Then
                         lsSQL.Append(" AND BPS.CourtCasesStatus  IN (").Append(psFinalState).Append(") ")
+                    Else
+                        lsSQL.Append(" AND BPS.CourtCasesStatus  IN (").Append(psSubState).Append(") ")
                     End If
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.OwnershipVerification Then
-                    lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psSubState).Append(") ")
                     If psFinalState <> "" Then
                         lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
+                    Else
+                        lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psSubState).Append(") ")
                     End If
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.MiscRejection Then
                     lsSQL.Append(" AND BPS.MiscRejectionStatus IN (").Append(psSubState).Append(") ")
@@ -172,6 +175,7 @@ Partial Public Class ProposalAppendixA
             Return GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "ProposalAppendixA", "getProposalMessages", ex.Message())
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -249,6 +253,7 @@ Partial Public Class ProposalAppendixA
             Return CType(GetValue(lsSQL.ToString, "TCDataSource", Nothing), Int16)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "ProposalAppendixA", "getProposalCount", ex.Message())
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -261,6 +266,7 @@ Partial Public Class ProposalAppendixA
             Return CType(GetValue(lsSQL.ToString, "TCDataSource", Nothing), Integer)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "ProposalAppendixA", "getProposalID", ex.Message())
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -278,6 +284,7 @@ Partial Public Class ProposalAppendixA
             DeleteData(lsSQL, "TCDataSource", Nothing)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS", "DeleteMessages", "Delete", ex.Message())
+            Throw
         Finally
 
         End Try
