@@ -86,6 +86,7 @@ Partial Public Class ProposalAppendixA
 
         Catch ex As Exception
             ErrorLog(Today, "Message", "B_ProjectDetails", "GetProposalForCitizenSeach", ex.Message)
+            Throw
         End Try
     End Function
     Public Shared Function GetApplicationSeach(Optional ByVal piMsgTypId As Integer = -1, Optional ByVal piMsgSubTypId As Integer = -1, Optional ByVal psState As String = "", Optional ByVal psSortBy As String = "ProposalId", Optional ByVal pbSortAscending As Boolean = False, Optional ByVal pdtStartFromDate As Date = #1/1/1900#, Optional ByVal pdtStartToDate As Date = #1/1/1900#, Optional psFileNo As String = "", Optional psTEMPNo As String = "", Optional psCTSNO As String = "", Optional psTikaNo As String = "", Optional psPlotNo As String = "", Optional psArchitectName As String = "", Optional psApplicantName As String = "", Optional msWardID As String = "", Optional msZoneId As String = "", Optional ByVal psHissaNo As String = "", Optional ByVal psArchitectId As String = "", Optional ByVal pdtInwardFromDate As Date = #1/1/1900#, Optional ByVal pdtInwardToDate As Date = #1/1/1900#) As DataTable
@@ -173,6 +174,7 @@ Partial Public Class ProposalAppendixA
 
         Catch ex As Exception
             ErrorLog(Today, "Message", "B_ProjectDetails", "GetApplicationSeach", ex.Message)
+            Throw
         End Try
     End Function
     'CR# 53788
@@ -218,7 +220,7 @@ Partial Public Class ProposalAppendixA
                   & " Prop.AutoDCRRunKey,isnull(Prop.ApplicantName, '') as ApplicantName, Prop.CaseSubType, Msg.MsgCreateDt, Msg.StartDate, Msg.LastModified, Msg.Resolved, Msg.MsgSrcId," _
                   & "Msg.MsgId,Msg.ThreadId, Msg.Subject,LastAccessed, Msg.State,Msg.MsgTypId, Msg.MsgSubTypId, Prop.ApplicantName as ApplicantName,Prop.ArchitectTypeName as ArchitectTypeName,Prop.OwnerFName,Prop.OwnerMName, Prop.OwnerLName, Prop.InwardDate, Prop.ApprovalDate , Prop.ArchitectId" _
                   & " From ELLANO_TemplateProposals Prop Inner Join Message Msg On Msg.MsgId=Prop.DocId" _
-                  & " Where Prop.ProposalID IN (" & sProposalIDs & "," & iProposalId & "," & iParentProposalID & ")"
+                  & " Where Prop.ProposalID IN (" & If(String.IsNullOrEmpty(sProposalIDs), "", sProposalIDs & ",") & iProposalId & "," & iParentProposalID & ")"
 
 
             If iMsgTypId <> "-1" Then sSql += " And Msg.MsgTypId=" & iMsgTypId
@@ -231,6 +233,7 @@ Partial Public Class ProposalAppendixA
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "getProposalHistory", "getProposalID", ex.Message)
+            Throw
         Finally
             sSql = Nothing
         End Try
