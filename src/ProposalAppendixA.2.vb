@@ -456,6 +456,7 @@ Partial Public Class ProposalAppendixA
         Catch ex As Exception
             RollBackTrans(blnToBeRollBacked, "DataSource")
             Call ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAProposalAppendixA", "CreateProposalAnnexureA", ex.Message)
+            Throw
         Finally
             sSql = Nothing
         End Try
