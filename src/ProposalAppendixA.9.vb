@@ -51,10 +51,9 @@ Partial Public Class ProposalAppendixA
             oDataTable = oDataSet.Tables(0)
 
             ' Defaults for a new counter row: it spans 1 January of this year to 31 December of
-            ' next year. Because + binds tighter than &, the year is incremented before it is
-            ' joined to the text.
+            ' next year.
             dtFromDatePrev = CDate("01/01/" & Year(Now))
-            dtFromDate = CDate("12/31/" & Year(Now()) + 1)
+            dtFromDate = New DateTime(Year(Now()) + 1, 12, 31)
 
             ' No row covers today, so a new counter starts at 1. LocId and DeptID get the caller's
             ' values, including the defaults 0 and -1.
@@ -82,10 +81,11 @@ Partial Public Class ProposalAppendixA
                 dtFromDatePrev = oDataTable.Rows(0).Item(2)
                 dtFromDate = oDataTable.Rows(0).Item(3)
 
-                ' The row is matched on exact LocId and DeptID, including the defaults 0 and -1,
-                ' plus today's date range.
-                msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE LocId = " & piSectionID & " AND Type = " & piCategoryID
-                msSQL = msSQL & " AND DeptID = " & plDepartmentID
+                ' The row is matched with the same LocId and DeptID filters as the lookup, plus
+                ' today's date range.
+                msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE Type = " & piCategoryID
+                If piSectionID <> 0 Then msSQL = msSQL & " AND LocId = " & piSectionID
+                If plDepartmentID <> -1 Then msSQL = msSQL & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -180,7 +180,7 @@ Partial Public Class ProposalAppendixA
             oDataTable = oDataSet.Tables(0)
 
             dtFromDatePrev = CDate("01/01/" & Year(Now))
-            dtFromDate = CDate("12/31/" & Year(Now()) + 1)
+            dtFromDate = New DateTime(Year(Now()) + 1, 12, 31)
 
             If oDataTable.Rows.Count = 0 Then
 
@@ -202,8 +202,9 @@ Partial Public Class ProposalAppendixA
                 dtFromDatePrev = oDataTable.Rows(0).Item(2)
                 dtFromDate = oDataTable.Rows(0).Item(3)
 
-                msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE LocId = " & piSectionID & " AND Type = " & piCategoryID
-                msSQL = msSQL & " AND DeptID = " & plDepartmentID
+                msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE Type = " & piCategoryID
+                If piSectionID <> 0 Then msSQL = msSQL & " AND LocId = " & piSectionID
+                If plDepartmentID <> -1 Then msSQL = msSQL & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -300,7 +301,7 @@ Partial Public Class ProposalAppendixA
             oDataTable = oDataSet.Tables(0)
 
             dtFromDatePrev = CDate("01/01/" & Year(Now))
-            dtFromDate = CDate("12/31/" & Year(Now()) + 1)
+            dtFromDate = New DateTime(Year(Now()) + 1, 12, 31)
             ' Only non-zero categories may create a counter row.
             If piCategoryID <> 0 Then
                 If oDataTable.Rows.Count = 0 Then
@@ -323,8 +324,9 @@ Partial Public Class ProposalAppendixA
                     dtFromDatePrev = oDataTable.Rows(0).Item(2)
                     dtFromDate = oDataTable.Rows(0).Item(3)
 
-                    msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE LocId = " & piZoneId & " AND Type = " & piCategoryID
-                    msSQL = msSQL & " AND DeptID = " & plDepartmentID
+                    msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE Type = " & piCategoryID
+                    If piZoneId <> 0 Then msSQL = msSQL & " AND LocId = " & piZoneId
+                    If plDepartmentID <> -1 Then msSQL = msSQL & " AND DeptID = " & plDepartmentID
 
                     Select Case UCase(clsDataAccessFunctions.GetDataSourceType())
                         Case "ORACLE"
@@ -348,8 +350,9 @@ Partial Public Class ProposalAppendixA
                 dtFromDatePrev = oDataTable.Rows(0).Item(2)
                 dtFromDate = oDataTable.Rows(0).Item(3)
 
-                msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE LocId = " & piZoneId & " AND Type = " & piCategoryID
-                msSQL = msSQL & " AND DeptID = " & plDepartmentID
+                msSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llCurentCount & " WHERE Type = " & piCategoryID
+                If piZoneId <> 0 Then msSQL = msSQL & " AND LocId = " & piZoneId
+                If plDepartmentID <> -1 Then msSQL = msSQL & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -372,7 +375,7 @@ Partial Public Class ProposalAppendixA
                 lsZone = clsDataAccessFunctions.GetValue(msSQL, "DataSource", Nothing)
             End If
 
-            If piZoneId <> 0 Then
+            If piWardId <> 0 Then
                 msSQL = " select LocationShortName from Record$location where locationid = " & piWardId
                 lsWard = clsDataAccessFunctions.GetValue(msSQL, "DataSource", Nothing)
             End If
