@@ -903,6 +903,7 @@ Public Class ProposalAppendixB
         Catch ex As Exception
             RollBackTrans(lbRollBack, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAProposalAppendixB", "CreateProposalAnnexureB", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -1301,6 +1302,7 @@ Public Class ProposalAppendixB
         Catch ex As Exception
             RollBackTrans(lbRollBack, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAProposalAppendixB", "updateProposalAnnexureB", ex.Message)
+            Throw
         Finally
         End Try
     End Function
