@@ -193,9 +193,8 @@ Public Class ProposalAppendixC
 #Region "User Define Methods"
 
     ''' <summary>
-    ''' Inserts the current field values as a new row. Failures are logged and not rethrown, and
-    ''' no result is assigned, so a caller always gets Nothing back and cannot tell success from
-    ''' failure.
+    ''' Inserts the current field values as a new row. Failures are logged and rethrown, and
+    ''' no result is assigned, so a caller gets Nothing back on success.
     ''' </summary>
     Public Function Save()
         Dim lsSql As String
@@ -246,6 +245,7 @@ Public Class ProposalAppendixC
             liInsertedRow = clsDataAccessFunctions.AddData(lsSql, "BP_Project_AnnexureC", "TCDataSource", Nothing)
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "BP_Project_AnnexureC", "Save", ex.Message)
+            Throw
         Finally
 
         End Try
@@ -255,7 +255,7 @@ Public Class ProposalAppendixC
     ''' <summary>
     ''' Overwrites every stored column of the row whose ProposalId matches; ProposalId itself is
     ''' only used to find the row. If no row matches, nothing is written and no row is created,
-    ''' so a new proposal goes through Save instead. Errors are logged, not rethrown, and the
+    ''' so a new proposal goes through Save instead. Errors are logged and rethrown, and the
     ''' result is always Nothing.
     ''' </summary>
     Public Function Update()
@@ -289,12 +289,13 @@ Public Class ProposalAppendixC
             lsSql = lsSql & " WHERE ProposalId = " & miProposalId
             clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
             ' Commit is reached only after UpdateData returns without an exception.
-            CommitTrans(True, "DataSource")
+            CommitTrans(tran, "DataSource")
         Catch ex As Exception
             ' Rollback comes before logging so the transaction is already closed if ErrorLog
             ' itself throws.
-            RollBackTrans(True, "DataSource")
+            RollBackTrans(tran, "DataSource")
             ErrorLog(Today(), "RALNETEC.BPAMS", "BP_Project_AnnexureC", "Update", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
         End Try
