@@ -280,7 +280,7 @@ Public Class ProposalConditions
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "ProposalConditions", "GetDetailByID", ex.Message)
         Finally
-            loDataSet.Dispose()
+            If loDataSet IsNot Nothing Then loDataSet.Dispose()
             loDataSet = Nothing
             lsSQL = Nothing
         End Try
@@ -484,7 +484,7 @@ Public Class ProposalConditions
         Try
             lsSQL = "SELECT isNUll(MessageID,0)as MessageID,SubCategoryType,CondID,isNUll(ProposalId,0) as ProposalId, " & vbCrLf & _
                     "BPMST.ConditionID, BP.CreatedOn,Remarks,BPMST.DESCRIPTION,IsComplied,AERemarks,EERemarks,condiAttacht," & vbCrLf & _
-                    "EEIsComplied,Remarks,SERemarks,AEIsComplied as CompliedRemarks,BP.ObjectionType, BP.Pro_COND_SR_No , " & vbCrLf & _
+                    "EEIsComplied,NULL as CompliedRemarks,SERemarks,AEIsComplied,BP.ObjectionType, BP.Pro_COND_SR_No , " & vbCrLf & _
                     "CategoryName as subcategory, Version, BP.PageNo, BP.Initiator " & vbCrLf & _
                     "FROM BPMST_Conditions BPMST LEFT OUTER JOIN BP_ProposalConditions BP ON BP.Conditionid = BPMST.Conditionid WHERE " & vbCrLf & _
                     "ProposalId = " & piProposalId & " AND MessageID = " & piMessageID
@@ -786,7 +786,7 @@ Public Class ProposalConditions
         Dim loDataTable As DataTable
 
         Try
-            lsSQL = "SELECT isNUll(MessageID,0)as MessageID,SubCategoryType,CondID,isNUll(ProposalId,0) as ProposalId, " & _
+            lsSQL = "SELECT isNUll(MessageID,0)as MessageID,(Select SubCategoryType From BPMST_Conditions Where ConditionID = BP.ConditionID) as SubCategoryType,CondID,isNUll(ProposalId,0) as ProposalId, " & _
                     " Isnull(ConditionID,0) as ConditionID," & vbCrLf & _
                     "CreatedOn, Pro_COND_SR_No,Remarks,AERemarks,EERemarks,condiAttacht,EEIsComplied,SERemarks,AEIsComplied," & vbCrLf & _
                     "IsComplied,ObjectionType,isNUll(CreatedByPostID,0) as CreatedByPostID, CategoryName,Version, PageNo, DocumentId, Initiator " & vbCrLf & _
