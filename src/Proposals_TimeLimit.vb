@@ -82,6 +82,7 @@ Public Class Proposals_TimeLimit
                     cmdOra.Connection = connection
 
                     connection.Open()
+                    Try
 
                     cmdOra.CommandText = "GetTimeLimit"
                     cmdOra.CommandType = Data.CommandType.StoredProcedure
@@ -147,7 +148,7 @@ Public Class Proposals_TimeLimit
                     paramOverDue.Direction = Data.ParameterDirection.Output
                     cmdOra.Parameters.Add(paramOverDue)
 
-                    cmdOra.ExecuteReader()
+                    cmdOra.ExecuteNonQuery()
 
                     ' Each output is turned into text and then into Integer. A NULL output becomes
                     ' an empty string, which fails that conversion and lands in the Catch, leaving
@@ -155,6 +156,9 @@ Public Class Proposals_TimeLimit
                     miPending = cmdOra.Parameters("iPending").Value.ToString()
                     miAttention = cmdOra.Parameters("iAttention").Value.ToString()
                     miOverDue = cmdOra.Parameters("iOverDue").Value.ToString()
+                    Finally
+                        connection.Close()
+                    End Try
 
                 Case Else
                     Dim connection As SqlClient.SqlConnection
@@ -170,6 +174,7 @@ Public Class Proposals_TimeLimit
                     cmd.Connection = connection
 
                     connection.Open()
+                    Try
 
                     cmd.CommandText = "USP_GetTimeLimit"
                     cmd.CommandType = Data.CommandType.StoredProcedure
@@ -228,10 +233,13 @@ Public Class Proposals_TimeLimit
                     cmd.Parameters.Add(paramSOverDue)
 
 
-                    cmd.ExecuteReader()
+                    cmd.ExecuteNonQuery()
                     miPending = cmd.Parameters("@iPending").Value.ToString()
                     miAttention = cmd.Parameters("@iAttention").Value.ToString()
                     miOverDue = cmd.Parameters("@iOverDue").Value.ToString()
+                    Finally
+                        connection.Close()
+                    End Try
 
             End Select
         Catch ex As Exception
@@ -260,6 +268,7 @@ Public Class Proposals_TimeLimit
             cmd.Connection = connection
 
             connection.Open()
+            Try
 
             cmd.CommandText = "USP_GetFileTimeLimit"
             cmd.CommandType = Data.CommandType.StoredProcedure
@@ -315,7 +324,7 @@ Public Class Proposals_TimeLimit
             paramTotal.Direction = Data.ParameterDirection.Output
             cmd.Parameters.Add(paramTotal)
 
-            cmd.ExecuteReader()
+            cmd.ExecuteNonQuery()
             ' The procedure's InTime output feeds Pending and Warning feeds Attention; the other
             ' outputs match their property names.
             miPending = cmd.Parameters("@InTime").Value.ToString()
@@ -324,6 +333,9 @@ Public Class Proposals_TimeLimit
             miRejected = cmd.Parameters("@Rejected").Value.ToString()
             miApproved = cmd.Parameters("@Approved").Value.ToString()
             miTotal = cmd.Parameters("@Total").Value.ToString()
+            Finally
+                connection.Close()
+            End Try
 
 
         Catch ex As Exception
