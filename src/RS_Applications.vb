@@ -86,7 +86,7 @@ Public Class RS_FirmDetail
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "B_GIFT_UtilityRemarks", "GetRemarksByProposalId", ex.Message)
         Finally
-            dsDataSet.Dispose()
+            If dsDataSet IsNot Nothing Then dsDataSet.Dispose()
             dsDataSet = Nothing
             msSQLSelectString = Nothing
         End Try
