@@ -121,7 +121,7 @@ Public Class Receipts_PaySummary
 			msSQLInsertString = "INSERT INTO Receipts_PaySummary(ReceiptID, ChallanID, PaymentMode, InstrumentNo, BankName, BranchName, Amount, ReceiptDate "
 			msSQLInsertString += ")" & ControlChars.CrLf & "VALUES ("
 			msSQLInsertString += miReceiptID & "," & miChallanID & "," & miPaymentMode & "," & clsFunctions.GetQuote(msInstrumentNo) & ","
-			msSQLInsertString += clsFunctions.GetQuote(msBankName) & "," & clsFunctions.GetQuote(msBranchName) & "," & mdAmount & "," & clsFunctions.GetQuote(mdtReceiptDate) & ")"
+			msSQLInsertString += clsFunctions.GetQuote(msBankName) & "," & clsFunctions.GetQuote(msBranchName) & "," & mdAmount.ToString(CultureInfo.InvariantCulture) & "," & clsFunctions.GetQuote(mdtReceiptDate) & ")"
 
 			miId = clsDataAccessFunctions.AddData(msSQLInsertString, "Receipts_PaySummary", "TCDataSource")
 
@@ -143,7 +143,7 @@ Public Class Receipts_PaySummary
 		Try
 			bCommitted = clsDataAccessFunctions.BeginTrans("DataSource")
 			msSQLUpdateString = "UPDATE Receipts_PaySummary SET "
-			msSQLUpdateString += " ReceiptID =" & miReceiptID & "," & ControlChars.CrLf & " ChallanID =" & miChallanID & "," & ControlChars.CrLf & " PaymentMode = " & miPaymentMode & "," & ControlChars.CrLf & " InstrumentNo = " & clsFunctions.GetQuote(msInstrumentNo) & "," & ControlChars.CrLf & " BankName = " & clsFunctions.GetQuote(msBankName) & "," & ControlChars.CrLf & " BranchName = " & clsFunctions.GetQuote(msBranchName) & "," & ControlChars.CrLf & " ReceiptDate = " & clsFunctions.GetQuote(mdtReceiptDate) & "," & ControlChars.CrLf & " Amount = " & mdAmount
+			msSQLUpdateString += " ReceiptID =" & miReceiptID & "," & ControlChars.CrLf & " ChallanID =" & miChallanID & "," & ControlChars.CrLf & " PaymentMode = " & miPaymentMode & "," & ControlChars.CrLf & " InstrumentNo = " & clsFunctions.GetQuote(msInstrumentNo) & "," & ControlChars.CrLf & " BankName = " & clsFunctions.GetQuote(msBankName) & "," & ControlChars.CrLf & " BranchName = " & clsFunctions.GetQuote(msBranchName) & "," & ControlChars.CrLf & " ReceiptDate = " & clsFunctions.GetQuote(mdtReceiptDate) & "," & ControlChars.CrLf & " Amount = " & mdAmount.ToString(CultureInfo.InvariantCulture)
 			msSQLUpdateString += " WHERE ID = " & miId
 
 			clsDataAccessFunctions.UpdateData(msSQLUpdateString, "TCDataSource")
