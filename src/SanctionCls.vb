@@ -332,7 +332,7 @@ Public Class B_SancUnitSerTrack
         Try
             lsSQL.Append("INSERT INTO [B_SancUnitSerTrack]([UnitID],[SERClass],[SRCType],[SRCSubType],[SerRefID],[SerStatus])")
             lsSQL.Append("    VALUES(" & UnitID & "," & SERClass & "," & SRCType & "," & SRCSubType & "," & SerRefID & "," & SerStatus & ")")
-            ID = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_SancUnitStruct")
+            ID = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_SancUnitSerTrack")
 
             Return ID > 0
 
@@ -562,20 +562,20 @@ Public Class B_SanctionUnits
         Dim leException As Exception
 
         Try
-            ' The insert runs between BeginTrans and CommitTrans(True). The error path calls
-            ' CommitTrans(False) instead.
-            lbTransStarted = BeginTrans()
+            ' The insert runs between BeginTrans and CommitTrans; the error path rolls back. Both
+            ' pass the flag BeginTrans returned, so a caller's open transaction is left to the caller.
+            lbTransStarted = BeginTrans("TCDataSource")
             lsSQL = "INSERT INTO B_SanctionUnits(FloorId, UnitNo, Name, Type, Carpet_Area, DeleteStatus, CertificateId, UnitDetails,IsUnitExists, EntityType, UnitBUA, UnitType "
             lsSQL = lsSQL & ")" & vbCrLf & "VALUES (" & mlFloorId & "," & GetQuote(msUnitNo) & "," & GetQuote(msName) & ","
             ' EntityType and UnitType are written as their underlying integers through
             ' GetHashCode, matching how Ini_FlatDetails reads them back.
             lsSQL = lsSQL & GetQuote(menType) & "," & mdCarpet_Area & "," & miDeleteStatus & "," & miCertificateId & "," & GetQuote(msUnitDetails) & "," & miIsUnitExists & "," & menEntityType.GetHashCode & "," & UnitBUA & "," & UnitType.GetHashCode & ")"
             mlUnitId = AddData(lsSQL, "B_SanctionUnits", "TCDataSource")
-            CommitTrans(True)
+            CommitTrans(lbTransStarted, "TCDataSource")
             Return mlUnitId
 
         Catch leException
-            CommitTrans(False)
+            RollBackTrans(lbTransStarted, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionUnits", "SaveSanctionUnits", leException.Message)
             Return 0
         End Try
@@ -729,7 +729,7 @@ Public Class B_SanctionUnits
         Dim lsSQL As String
         Dim leException As Exception
         Try
-            ' BeginTrans and both CommitTrans calls name TCDataSource, the same connection
+            ' BeginTrans, CommitTrans and RollBackTrans name TCDataSource, the same connection
             ' DeleteData uses.
             lbTransStarted = BeginTrans("TCDataSource")
             lsSQL = "Delete From B_SanctionUnits where UnitId = " & plUnitID
@@ -737,11 +737,11 @@ Public Class B_SanctionUnits
                 lsSQL &= " And FloorId=" & plFloorId
             End If
             DeleteData(lsSQL.ToString, "TCDataSource")
-            ' Both the success path and the error path pass the flag that BeginTrans returned.
+            ' Both the commit and the rollback on the error path pass the flag that BeginTrans returned.
             CommitTrans(lbTransStarted, "TCDataSource")
         Catch leException
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionUnits", "DeleteUnits", leException.Message)
-            CommitTrans(lbTransStarted, "TCDataSource")
+            RollBackTrans(lbTransStarted, "TCDataSource")
         Finally
             lsSQL = Nothing
         End Try
