@@ -1205,10 +1205,13 @@ Public Class SiteSurveyReport
             Catch ex As Exception
                 clsFunctions.ErrorLog(DateTime.Now, "RALNETEC.BPAMS", "ClsSiteSurveyReport", "SaveSiteSurveyReport", ex.Message)
                 clsDataAccessFunctions.RollBackTrans(ltTrans, "DataSource")
+                Return False
             End Try
+            Return True
         Catch ex As Exception
             clsFunctions.ErrorLog(DateTime.Now, "RALNETEC.BPAMS", "ClsSiteSurveyReport", "SaveSiteSurveyReport", ex.Message)
             clsDataAccessFunctions.RollBackTrans(ltTrans, "DataSource")
+            Return False
         Finally
             Dim lsSQL As String
             lsSQL = ""
@@ -1253,12 +1256,13 @@ Public Class SiteSurveyReport
             Catch ex As Exception
                 clsFunctions.ErrorLog(DateTime.Now, "RALNETEC.BPAMS", "ClsSiteSurveyReport", "SaveSiteSurveyReport", ex.Message)
                 clsDataAccessFunctions.RollBackTrans(ltTrans2, "DataSource")
-
+                Return False
             End Try
+            Return True
         Catch ex As Exception
             clsFunctions.ErrorLog(DateTime.Now, "RALNETEC.BPAMS", "ClsSiteSurveyReport", "SaveSiteSurveyReport", ex.Message)
             clsDataAccessFunctions.RollBackTrans(ltTrans, "DataSource")
-
+            Return False
         Finally
             Dim lsSQL As String
             lsSQL = ""
