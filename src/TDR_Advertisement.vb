@@ -132,6 +132,7 @@ Public Class TDR_Advertisement
             miID = AddData(sSQL, "TDR_Advertisement", "TCDataSource", Nothing)
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "TDR_Advertisement", "Save", ex.Message)
+            Throw
         Finally
 
         End Try
@@ -152,7 +153,7 @@ Public Class TDR_Advertisement
                                 " From TDR_Advertisement TA" & _
                                 " Inner Join B_FirmDetails FD On FD.FirmId=TA.FirmId" & _
                                 " Where 1 = 1 " & _
-                                   "  And Offer_ValidityDate >='" & Now & "'"
+                                   "  And Offer_ValidityDate >='" & Now.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
 
             If piFirmID > 0 Then
                 sSQL = sSQL & " AND   TA.FirmId = " & piFirmID
@@ -168,6 +169,7 @@ Public Class TDR_Advertisement
             Return dtData
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "TDR_TransactionSummary", "GetDetailById", ex.Message)
+            Throw
         Finally
             sSQL = Nothing
             dtData = Nothing
