@@ -354,7 +354,7 @@ Public Class TDR_TransactionSummary
         Dim lsSQL As String
 
         Try
-            bTrans = clsDataAccessFunctions.BeginTrans("DataSource")
+            bTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
             lsSQL = "UPDATE TDR_TransactionSummary SET "
             lsSQL &= " TrVerificationDate =" & clsFunctions.GetQuote(mdtTrVerificationDate, False) & "," & vbCrLf
             lsSQL &= " TrStatus =" & miTrStatus & "," & vbCrLf
@@ -373,11 +373,9 @@ Public Class TDR_TransactionSummary
             ' key of the loaded row.
             lsSQL &= " WHERE TrID = " & miTrID
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            bTrans = True
-            clsDataAccessFunctions.CommitTrans(bTrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(bTrans, "TCDataSource")
         Catch loEx As Exception
-            bTrans = True
-            clsDataAccessFunctions.RollBackTrans(bTrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(bTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today.Date, "RALNETEC.BPAMS", "TDR_TransactionSummary", "Update", loEx.Message)
         Finally
             lsSQL = Nothing
@@ -750,6 +748,11 @@ Public Class TDR_TransactionSummary
             lsSQL += " And  TrStatus= 3 And IsRevalidate=0 "
             lsSQL += " And  FirmId IN (" & ToIntegerList(psFirmId) & ")"
 
+            Dim lsSectors As String = GetUtilizationSector(iSectorId)
+            If lsSectors <> "" Then
+                lsSQL += " And  BP.AreaCode IN (" & ToIntegerList(lsSectors) & ")"
+            End If
+
             lsSQL += " Group By FirmID,DRCNo, DRCType,ValidityDate,AreaCode,LocationName, MRateCrtDate,ReadyRecRate,CertificateFilePath "
             lsSQL += "  Order by DRCNo, DRCTYPE ASC "
 
@@ -784,7 +787,7 @@ Public Class TDR_TransactionSummary
                 ' "DRCNo, TotalArea" the result is "[DRCNo], [TotalArea] DESC".
                 ' pbSortAscending defaults to False, so a sort column given without that flag
                 ' sorts descending.
-                If pbSortAscending = False Then
+                If pbSortAscending = False AndAlso Not (lsSQL.EndsWith(" ASC") OrElse lsSQL.EndsWith(" DESC")) Then
                     lsSQL += " DESC "
                 End If
             Else
@@ -1300,7 +1303,7 @@ Public Class TDR_TransactionSummary
             End If
             If (ldblArea > 0) Then
                 lsSQL = ""
-                lsSQL = "Select  Isnull(SUM(selling_Area),0) as TotalArea From TDR_Advertisement Where FirmId=" & piFirmId & " And DRCNo='" & Replace(psDRCNo, "'", "''") & "' And DRCType=" & psDRCType & " And Offer_ValidityDate >='" & Now & "'"
+                lsSQL = "Select  Isnull(SUM(selling_Area),0) as TotalArea From TDR_Advertisement Where FirmId=" & piFirmId & " And DRCNo='" & Replace(psDRCNo, "'", "''") & "' And DRCType=" & psDRCType & " And Offer_ValidityDate >='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
                 lodt = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing)
                 If lodt.Tables(0).Rows.Count > 0 Then
                     ldblAdvArea = CDbl(lodt.Tables(0).Rows(0).Item("TotalArea"))
