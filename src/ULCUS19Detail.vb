@@ -72,6 +72,7 @@ Public Class ULCUS19Detail
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
+            Throw ex
 
         Finally
 
@@ -98,7 +99,7 @@ Public Class ULCUS19Detail
     Public Function Update()
         Dim lsSQL As New System.Text.StringBuilder
         Try
-            lsSQL.Append(" UPDate NT_US19Detail set  ").Append(" ULCOrderID = ").Append(ULCOrderID).Append(",").Append(" Exemptions = ").Append(Exemptions)
+            lsSQL.Append(" UPDate NT_US19Detail set  ").Append(" ULCOrderID = ").Append(ULCOrderID).Append(",").Append(" Exemptions = ").Append(Exemptions).Append(",").Append(" Area = ").Append(Area.ToString(System.Globalization.CultureInfo.InvariantCulture))
             lsSQL.Append(" where ULCOrderID = ").Append(ULCOrderID)
 
             clsDataAccessFunctions.UpdateData(lsSQL.ToString(), "TCDataSource", Nothing)
