@@ -68,7 +68,7 @@ Public Class ULCUS19DetailCALRERA
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", lEx.Message)
 
         Finally
-            lds.Dispose()
+            If lds IsNot Nothing Then lds.Dispose()
             lds = Nothing
             lsSQL = Nothing
         End Try
