@@ -95,6 +95,7 @@ Public Class ULCUS20a1
                 lUS20ts.Create()
             Next
         Catch ex As Exception
+            Throw
         End Try
 
     End Function
@@ -156,7 +157,7 @@ Public Class ULCUS20a1
                 lUS20ts.Create()
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -187,6 +188,7 @@ Public Class ULCUS20a1
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "getUS20a1Head", ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
