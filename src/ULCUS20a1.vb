@@ -217,7 +217,7 @@ Public Class ULCUS20a1
         BuildUpAreaSold = pyDataRow("BuildUpAreaSold")
     End Sub
     ''' <summary>
-    ''' Replaces the list in place. If the query fails, the list becomes Nothing.
+    ''' Replaces the list in place. If the query fails, the error is raised and the list is kept.
     ''' </summary>
     Public Function getULCUS20aTableScheme()
         Dim newULCUS20a1 As New ULCUS20a1TableScheme

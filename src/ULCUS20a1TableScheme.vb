@@ -94,7 +94,7 @@ Public Class ULCUS20a1TableScheme
     ''' <summary>
     ''' With ReturnDs True the raw DataSet is returned, including TSDesc. Otherwise an ArrayList of
     ''' ULCUS20a1TableScheme comes back, empty when nothing matches. If the query fails, the error
-    ''' is logged and Nothing is returned.
+    ''' is logged and raised again.
     ''' </summary>
     Public Function getUS20aTableSchemeDetails(ByVal plULCUS20a1ID As Long, Optional ByVal ReturnDs As Boolean = False)
 
@@ -126,6 +126,7 @@ Public Class ULCUS20a1TableScheme
             getUS20aTableSchemeDetails = larrULCUS20a1TableScheme
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1TableScheme", "getUS20aTableSchemeDetails", ex.Message)
+            Throw
         End Try
 
     End Function
@@ -159,6 +160,7 @@ Public Class ULCUS20a1TableScheme
             Return clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1TableScheme", "GetTableSchemMaster", ex.Message)
+            Throw
         Finally
         End Try
     End Function
