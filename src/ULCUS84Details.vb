@@ -824,11 +824,13 @@ Public Class ULCUS84Details
             objDataSet = clsDataAccessFunctions.GetData(mysql.ToString, "", Nothing, "TCDataSource", Nothing)
             If objDataSet.Tables(0).Rows.Count <> 0 Then
                 Ini_NTULCUS84(objDataSet.Tables(0).Rows(0))
+                objULCUS84Details = Me
             Else
                 mlULCOrderID = 0
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS84Details", "GetULCUS84ByID", ex.Message)
+            Throw
         Finally
             If objDataSet IsNot Nothing Then
                 objDataSet.Dispose()
