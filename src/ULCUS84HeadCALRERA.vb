@@ -220,7 +220,7 @@ Public Class ULCUS84HeadCALRERA
             End While
 
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
@@ -273,7 +273,7 @@ Public Class ULCUS84HeadCALRERA
             End While
 
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 #End Region
