@@ -128,8 +128,8 @@ Public Class WR_AppChildDetails
 
             miId = clsDataAccessFunctions.AddData(lsSQL.ToString, "WR_AppChildDetails")
         Catch loEx As Exception
-            Err.Raise(Err.Number, Err.Source, Err.Description)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppChildDetails", "Save", loEx.Message)
+            Err.Raise(Err.Number, Err.Source, Err.Description)
 
         End Try
     End Function
@@ -152,6 +152,7 @@ Public Class WR_AppChildDetails
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "TR_AppHead", "GetTRDetail", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             ds = Nothing
@@ -184,6 +185,7 @@ Public Class WR_AppChildDetails
             Return ds
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "WR_AppChildDetails", "GetWRChildDetailByParentId", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
             ds = Nothing
@@ -216,6 +218,7 @@ Public Class WR_AppChildDetails
             Dim lblnTR As Boolean = True
             clsDataAccessFunctions.RollBackTrans(lblnTR)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppChildDetails", "Update", ex.Message)
+            Throw
         End Try
     End Function
     Public Function Delete(ByVal piId As Integer)
@@ -229,6 +232,7 @@ Public Class WR_AppChildDetails
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppChildDetails", "Delete", ex.Message)
             clsDataAccessFunctions.RollBackTrans(lblnRet, "TCDataSource")
+            Throw
         Finally
             lsSQL = Nothing
         End Try
