@@ -49,6 +49,7 @@ Public Class clsConfiguration
         shh = ustrworkstart(0)
         smm = CInt(Replace(ustrworkstart(1), "AM", ""))
         ehh = ustrworkend(0)
+        If InStr(ustrworkend(1), "PM") > 0 And ehh < 12 Then ehh = ehh + 12
         emm = CInt(Replace(ustrworkend(1), "PM", ""))
 
         hh = mdInwardDate.Hour
@@ -72,7 +73,7 @@ Public Class clsConfiguration
             End If
 
 
-        ElseIf hh >= 0 And hh <= 8 Then
+        ElseIf hh >= 0 And hh < shh Then
             hh = 9
             mm = 30
             ldGetInwardDate = mdInwardDate.Date
@@ -83,7 +84,7 @@ Public Class clsConfiguration
         End If
 
         lsSql = ""
-        lsSql = " select " & DataAccess.clsDataAccessFunctions.DBUser & "isWorkingDay('" & ldGetInwardDate & "') "
+        lsSql = " select " & DataAccess.clsDataAccessFunctions.DBUser & "isWorkingDay('" & ldGetInwardDate.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & "') "
 
         ldfilingdate = DataAccess.clsDataAccessFunctions.GetValue(lsSql, "DataSource", Nothing)
         If ldfilingdate <> ldGetInwardDate Then
@@ -121,7 +122,7 @@ Public Class clsConfiguration
                     " And StartDate<>'1900-01-01 12:00:00.000' "
 
             If piNoOfDays > 0 Then
-                lsSql = lsSql & " And dbo.CountPendingDays(Msg.StartDate,'" & Date.Now & "') >" & piNoOfDays
+                lsSql = lsSql & " And dbo.CountPendingDays(Msg.StartDate,'" & Date.Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "') >" & piNoOfDays
             End If
 
             If Trim(psDocumentStatus) <> "" Then
@@ -151,6 +152,7 @@ Public Class clsConfiguration
 
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "clsConfiguration", "GetPendingProposals", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -178,7 +180,7 @@ Public Class clsConfiguration
                            " And MFA.AttachId IN ( select Top 1 (AttachId) From " & msDataBaseName & "." & DataAccess.clsDataAccessFunctions.DBUser & "Message_Flow_Attachments MFA1 Where MFA1.MSGID=msg.MSGID And AttachedFileName Like'%.pdf' Order By AttachId DESC) "
 
                 If piNoOfDays > 0 Then
-                    lsSql = lsSql & " And dbo.CountPendingDays(MFA.AttachedOn,'" & Date.Now & "') > " & piNoOfDays
+                    lsSql = lsSql & " And dbo.CountPendingDays(MFA.AttachedOn,'" & Date.Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "') > " & piNoOfDays
                 End If
 
 
@@ -199,7 +201,7 @@ Public Class clsConfiguration
                     "Where MFT.FLOWID IN ( select Top 1 (FlowID) From " & msDataBaseName & "." & DataAccess.clsDataAccessFunctions.DBUser & "Message_Flow_Target MT  Where MT.MSGID=msg.MSGID Order By FlowID DESC) "
 
                 If piNoOfDays > 0 Then
-                    lsSql = lsSql & " And dbo.CountPendingDays(Msg.LastModified,'" & Date.Now & "') > " & piNoOfDays
+                    lsSql = lsSql & " And dbo.CountPendingDays(Msg.LastModified,'" & Date.Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "') > " & piNoOfDays
                 End If
 
             End If
