@@ -121,6 +121,7 @@ Public Class B_SanctionUnitRooms
             End If
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionUnitRooms", "GetUnitRoomById", ex.Message)
+            Throw
         End Try
     End Function
     Friend Sub Ini_FlatDetails(ByVal pyDataRow As DataRow)
@@ -308,8 +309,10 @@ Public Class B_SanctionPlottedArea
             lsSQL += GetQuote(PworkName, False) & "," & GetQuote(BldgName, False) & "," & INDPlotNo & ","
             lsSQL += GetQuote(PlotCode, False) & "," & GrossPlotArea & "," & NetPlotArea & ")"
             INDPlotID = AddData(lsSQL, "B_SanctionPlottedArea", "TCDataSource", Nothing)
+            Return INDPlotID
         Catch vException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlottedArea", "Save", vException.Message)
+            Return 0
         Finally
         End Try
     End Function
@@ -336,9 +339,11 @@ Public Class B_SanctionPlottedArea
 
             UpdateData(vStrsql, "TCDataSource", Nothing)
             CommitTrans(True, "DataSource")
+            Return True
         Catch vException As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "B_SanctionPlottedArea", "Update", vException.Message)
+            Return False
         Finally
             vStrsql = Nothing
         End Try
@@ -356,6 +361,7 @@ Public Class B_SanctionPlottedArea
             End If
         Catch vException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_SanctionPlottedArea", "GetMyDetail", vException.Message)
+            Throw
         Finally
             strSql = Nothing
             dtb = Nothing
@@ -401,9 +407,11 @@ Public Class B_SanctionPlottedArea
             vStrsql = "Delete From B_SanctionPlottedArea WHERE SancPlotID = " & miSancPlotID
             DeleteData(vStrsql, "TCDataSource", Nothing)
             CommitTrans(True, "DataSource")
+            Return True
         Catch vException As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "B_SanctionPlottedArea", "Delete", vException.Message)
+            Return False
         Finally
         End Try
     End Function
