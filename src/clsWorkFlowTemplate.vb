@@ -32,7 +32,7 @@ Public Class clsWorkFlowTemplate
     Enum enFlowType
         [General] = 0
         Designation = 1
-        Post = 1
+        Post = 2
         Indevidual = 3
     End Enum
     ''' <summary>
@@ -126,20 +126,20 @@ Public Class clsWorkFlowTemplate
             miAreaID = piInputAreaID
         End Set
     End Property
-    Public Property PlotArea() As Integer
+    Public Property PlotArea() As Double
         Get
             Return mdPlotArea
         End Get
-        Set(ByVal piInputPlotArea As Integer)
-            mdPlotArea = piInputPlotArea
+        Set(ByVal pdInputPlotArea As Double)
+            mdPlotArea = pdInputPlotArea
         End Set
     End Property
-    Public Property PlotAreaTo() As Integer
+    Public Property PlotAreaTo() As Double
         Get
             Return mdPlotAreaTo
         End Get
-        Set(ByVal piInputPlotAreaTo As Integer)
-            mdPlotAreaTo = piInputPlotAreaTo
+        Set(ByVal pdInputPlotAreaTo As Double)
+            mdPlotAreaTo = pdInputPlotAreaTo
         End Set
     End Property
     Public Property FlowType() As Integer
@@ -355,8 +355,8 @@ Public Class clsWorkFlowTemplate
         CreatedOn = pyDataRow("CreatedOn")
         DepartmentID = pyDataRow("DepartmentID")
         AreaID = pyDataRow("AreaID")
-        PlotArea = pyDataRow("PlotArea")
-        PlotAreaTo = pyDataRow("PlotAreaTo")
+        mdPlotArea = pyDataRow("PlotArea")
+        mdPlotAreaTo = pyDataRow("PlotAreaTo")
         FlowType = pyDataRow("FlowType")
         OrgID = pyDataRow("OrgID")
         RandomSeedIndex = pyDataRow("RandomSeedIndex")
