@@ -185,17 +185,7 @@ Partial Public Class clsXML
                                                             Case "EXISTINGUSE"
                                                                 ExistingUse = itemList5.text
                                                             Case Else
-                                                                If Trim(strFloorName) <> "" Then
-                                                                    totpropareaUnit = 0
-                                                                    totcarpetareaUnit = 0
-                                                                    totBuaareaUnit = 0
-                                                                    dblTotBalconyAreaFloor = 0
-                                                                    dblTotTerraceAreaFloor = 0
-                                                                    dblfloorslab = 0
-                                                                    dblfloorheight = 0
-                                                                    dblfloorstair = 0
-                                                                    dblfloorlift = 0
-                                                                End If
+                                                                ' Other children of a FLOOR are not used.
                                                         End Select
                                                     Next
                                                     ' One row is written for each FLOOR element, after
@@ -422,7 +412,7 @@ Partial Public Class clsXML
             Next
         End With
 
-        pvBldgCount = rsBuildingDetails.Rows.Count
+        pvBldgCount = rsOccupationDetails.Rows.Count
         rsOccupationDetails.TableName = "OCCUPATIONDETAILS"
         myDataSet = New DataSet()
         ' A new DataSet is made on each call, so callers do not share tables through it.
