@@ -589,10 +589,17 @@ Partial Public Class clsXML
                     Case "BLDG_DETAIL"
                         oNewRow = .NewRow
                         oNewRow.BeginEdit()
-                        ' None of the per-building variables is reset between BLDG_DETAIL
-                        ' elements. A tag missing from a later building therefore writes the
-                        ' previous building's value, not the default. Defaults apply only until
-                        ' some building has supplied the tag. Order inside a BLDG_DETAIL also
+                        vBuildingId = Nothing : swithIndex = 0 : strPWORKNAME_10 = Nothing : strRefuge_Area = Nothing
+                        strBUILDING_USE = Nothing : strBUILDING_SUBUSE = Nothing : strBALCONY_Coverage = Nothing : strBALCONY_HEIGHT = Nothing
+                        strBALCONY_TERRACE = Nothing : strBALCONY_STAIRCASE = Nothing : strBALCONY_LIFT = Nothing : strBALCONY_PASSAGE = Nothing
+                        strBALCONY_No_Of_Tenemnets = Nothing : strBALCONY_No_Of_Staircases = Nothing : strBALCONY_No_Of_Lifts = Nothing : strBALCONY_Refuge_Area = Nothing
+                        strBLDG_BUA = Nothing : strBuaex = Nothing : strBLDG_FAR = Nothing
+                        strCOMM_FSI = Nothing : strRESIFSI = Nothing : strIND_FSI = Nothing : strSPECIAL_FSI = Nothing
+                        strRESI_BAL = Nothing : strCOMM_BAL = Nothing : strIND_BAL = Nothing : strSPECIAL_BAL = Nothing
+                        strRESI_SLAB = Nothing : strCOMM_SLAB = Nothing : strIND_SLAB = Nothing : strSPECIAL_SLAB = Nothing
+                        ' The per-building variables are reset at the start of each BLDG_DETAIL
+                        ' element, so a tag missing from a building writes the default.
+                        ' Order inside a BLDG_DETAIL also
                         ' matters. Margin rows are filled at the moment MARGIN or MARGINS is
                         ' reached, so only values that appear earlier in the element reach those
                         ' rows. For example, if the first building places NO_OF_PWORK after
@@ -668,9 +675,8 @@ Partial Public Class clsXML
                                         End Select
                                     Next
                                 Case "BALCONY"
-                                    ' Same rules as PROP_FSI: four names matched in any case, last
-                                    ' value wins, and values carry over to later buildings that
-                                    ' omit them.
+                                    ' Same rules as PROP_FSI: four names matched in any case and
+                                    ' last value wins.
                                     For Each oSubNode2 In oSubNode.childNodes
                                         blnBALCONY = False
                                         Select Case UCase(oSubNode2.nodeName)
@@ -701,7 +707,7 @@ Partial Public Class clsXML
                                     Next
                                 Case "MARGIN"
                                     ' Margin rows need a positive NO_OF_PWORK read earlier in this
-                                    ' BLDG_DETAIL or carried over from a previous one. Otherwise
+                                    ' BLDG_DETAIL. Otherwise
                                     ' the whole MARGIN element is skipped and its entries are
                                     ' lost.
                                     If swithIndex > 0 Then
@@ -725,7 +731,7 @@ Partial Public Class clsXML
 
                                                 ' Missing text fields (NAME, FLOOR_NO, BLDG_USE,
                                                 ' BLDG_SUBUSE) get "", and missing figures get "0".
-                                                ' Missing here means no building so far has supplied
+                                                ' Missing here means this building has not supplied
                                                 ' the tag.
                                                 If vBuildingId IsNot Nothing Then
                                                     oNewRow.Item("NAME") = vBuildingId
