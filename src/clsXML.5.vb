@@ -92,8 +92,8 @@ Partial Public Class clsXML
 
         'Building Element
         Dim strID As String
-        ' Building variables are declared once for the whole method. Between BLDG_DETAIL elements
-        ' only strBUILDINGTYPE and strPREMIUMTERRACE are reset, so the rest carry over.
+        ' Building variables are declared once for the whole method. They are cleared at the start
+        ' of each BLDG_DETAIL element.
         Dim strNAME As String
         Dim strNAME_OF_PWORK As String
 
@@ -424,6 +424,7 @@ Partial Public Class clsXML
         ' The plot row is already in its table. Every building row below comes from its own
         ' NewRow.
         theRow = Nothing   'Added On 16/02/2013   'Added For On 10092013
+        Dim lsPlotSubUse As String = lsSearchTextFr
 
         With rsBuildingDetails
             For Each Element In detElement.childNodes
@@ -431,15 +432,26 @@ Partial Public Class clsXML
                 ' skipped.
                 Select Case UCase(Element.nodeName)
                     Case "BLDG_DETAIL"
-                        ' These two are the only values cleared per building. Every other building
-                        ' variable keeps the previous building's value when this building lacks
-                        ' the element. That includes iLotCount, strID and lsSearchTextFr.
+                        ' Every building value is cleared per building, so a building that lacks
+                        ' an element does not keep the previous building's value. BLDG_SUBUSE
+                        ' falls back to the plot's value. Only the margin ID carries over.
                         strBUILDINGTYPE = ""
                         strPREMIUMTERRACE = ""
+                        iLotCount = 0 : lsSearchTextFr = lsPlotSubUse
+                        strNAME = Nothing : strNAME_OF_PWORK = Nothing : strBLDG_USE = Nothing : strFLOOR_No = Nothing
+                        strBLDG_COVERAGE = Nothing : strBuildingHeight = Nothing : strTERRACE = Nothing : strProfOffice = Nothing : strLIFT = Nothing
+                        strBLDG_RESI_FSI = Nothing : strBLDG_COMM_FSI = Nothing : strBLDG_IND_FSI = Nothing : strBLDG_SPECIAL_FSI = Nothing
+                        strSTAIRCASE = Nothing : strRESI_STAIR = Nothing : strCOMM_STAIR = Nothing : strIND_STAIR = Nothing : strSPECIAL_STAIR = Nothing
+                        strPASSAGE = Nothing : strRESI_PASSAGE = Nothing : strCOMM_PASSAGE = Nothing : strIND_PASSAGE = Nothing : strSPECIAL_PASSAGE = Nothing
+                        strRESI_HARDSHIP = Nothing : strCOMM_HARDSHIP = Nothing : strIND_HARDSHIP = Nothing : strSPECIAL_HARDSHIP = Nothing
+                        strRESI_LIFTMACHINE = Nothing : strCOMM_LIFTMACHINE = Nothing : strIND_LIFTMACHINE = Nothing : strSPECIAL_LIFTMACHINE = Nothing
+                        strRESI_BASEMENT = Nothing : strCOMM_BASEMENT = Nothing : strIND_BASEMENT = Nothing : strSPECIAL_BASEMENT = Nothing
+                        strNO_OF_TENEMnets = Nothing : strNO_OF_Staircases = Nothing : strNO_OF_Lifts = Nothing : strREFUGE_AREA = Nothing
+                        strRESI_BAL = Nothing : strCOMM_BAL = Nothing : strIND_BAL = Nothing : strSPECIAL_BAL = Nothing
                         ' Order matters here. Margin rows are built the moment MARGIN or MARGINS
                         ' is reached, from values read so far. NO_OF_PWORK and every other field
                         ' must come before it. A field placed after the margins never reaches this
-                        ' building's rows, but it does carry into the next building.
+                        ' building's rows.
                         For Each subDetElement In Element.childNodes
                             capture = False
                             Select Case UCase(subDetElement.nodeName)
@@ -460,7 +472,7 @@ Partial Public Class clsXML
                                     ' This variable already holds the plot's BLDG_SUBUSE, and the
                                     ' plot row was written above, so reusing it leaves that row
                                     ' unchanged. A building without BLDG_SUBUSE inherits the
-                                    ' plot's value or the previous building's value.
+                                    ' plot's value.
                                     lsSearchTextFr = subDetElement.text
 
                                 Case "COVERAGE"
@@ -620,8 +632,7 @@ Partial Public Class clsXML
                                 Case "MARGIN"
                                     ' No margin rows are written when iLotCount is 0, so a
                                     ' building with NO_OF_PWORK missing, zero or non-numeric
-                                    ' contributes nothing. The exception is a count carried over
-                                    ' from an earlier building. The number of rows equals the
+                                    ' contributes nothing. The number of rows equals the
                                     ' number of MARGIN children, not iLotCount. For example, a
                                     ' count of 4 with 2 children gives 2 rows.
                                     If iLotCount > 0 Then
