@@ -301,13 +301,14 @@ Partial Public Class clsXML
 
         ' Only the first element with this tag name is read, and only its direct children are
         ' examined. Later matches and deeper nesting are ignored. If no element has this name,
-        ' item(0) is Nothing and the loop below throws.
+        ' item(0) is Nothing and the loop below is skipped, leaving an empty table.
         objOverallMaster = objXML.getElementsByTagName(psNodeName).item(0)
 
         ' A fresh table is built on every call. A table returned by an earlier call keeps its rows
         ' and is not cleared or reused here.
         Call CreateRecordSetDESCRETIONS()
         With rsDiscretion
+            If objOverallMaster IsNot Nothing Then
             For Each objChild In objOverallMaster.childNodes
                 ' Text nodes, comment nodes and any other element names fall through the empty
                 ' Case Else and are skipped.
@@ -356,6 +357,7 @@ Partial Public Class clsXML
                     Case Else
                 End Select
             Next objChild
+            End If
         End With
         ' The returned table is the same object as rsDiscretion until the next call replaces that
         ' field.
