@@ -540,10 +540,15 @@ Partial Public Class clsXML_Old
                         lrwBuildingDetail = .NewRow()
 
                         lrwBuildingDetail.BeginEdit()
-                        ' The building variables are never cleared between BLDG_DETAIL elements. A
-                        ' field that one building leaves out keeps the value from the building
-                        ' before it. NO_OF_PWORK, the FSI and balcony figures and the margin ID
-                        ' carry over the same way.
+                        ' The building variables are cleared at the start of each BLDG_DETAIL
+                        ' element, so a field that one building leaves out takes its default. Only
+                        ' the margin ID carries over from the building before it.
+                        lsBldgName = Nothing : lsNo_Of_PWork = 0 : lsNameOfPWork = Nothing : lsFloorNo = Nothing
+                        lsBldgUse = Nothing : lsBldgSubUse = Nothing : lsBldgCoverage = Nothing : lsHeight = Nothing
+                        lsTerrace = Nothing : lsStaircase = Nothing : lsLift = Nothing : lsPassage = Nothing
+                        lsNo_Of_Tenemnets = Nothing : lsBldgComm_Fsi = Nothing : lsBldgResi_Fsi = Nothing
+                        lsBldgInd_Fsi = Nothing : lsBldgSpecial_Fsi = Nothing : lsResi_Bal = Nothing
+                        lsComm_Bal = Nothing : lsInd_Bal = Nothing : lsSpecial_Bal = Nothing
                         For Each lnNodesForMargin In llNodeForPlotdetails.childNodes
 
                             blnField = False
@@ -649,13 +654,11 @@ Partial Public Class clsXML_Old
                                 ' Margin rows are built at the moment the MARGIN element is
                                 ' reached, using the building values read so far. A field that
                                 ' comes after MARGIN inside the same BLDG_DETAIL is not in these
-                                ' rows. It only shows up in rows of a later building that does not
-                                ' repeat that field.
+                                ' rows.
                                 Case "MARGIN"
                                     ' Margin entries are read only when a positive NO_OF_PWORK
-                                    ' came earlier in this building, or was carried over from an
-                                    ' earlier one. Otherwise the whole margin list is skipped and
-                                    ' the building adds no row.
+                                    ' came earlier in this building. Otherwise the whole margin
+                                    ' list is skipped and the building adds no row.
                                     If lsNo_Of_PWork > 0 Then
                                         Select Case UCase(lnNodesForMargin.nodeName)
 
@@ -686,8 +689,7 @@ Partial Public Class clsXML_Old
 
                                                     ' These use the same defaults as the plot row: ""
                                                     ' for text and "0" for figures, but only when the
-                                                    ' element never appeared in this or an earlier
-                                                    ' building.
+                                                    ' element never appeared in this building.
                                                     If lsBldgName IsNot Nothing Then
                                                         lrwBuildingDetail("NAME") = lsBldgName
                                                     Else
