@@ -200,7 +200,7 @@ Partial Public Class clsXML_Old
             'Here node is set to that attribute
             Dim xmlElem As Xml.XmlElement
             ' indexOfNode is zero-based. If it is out of range, xmlElem is Nothing, SetAttribute
-            ' throws, the Catch ends the Sub, and the file is not saved.
+            ' throws, the Catch passes the exception on, and the file is not saved.
             xmlElem = XMLNode.Item(indexOfNode)
 
             'Attribute is set to that node
@@ -210,6 +210,7 @@ Partial Public Class clsXML_Old
             OXMLDocument1.Save(msXMLPath)
             Exit Sub
         Catch ex As Exception
+            Throw
         Finally
         End Try
     End Sub
