@@ -300,9 +300,16 @@ Public Class ReceiptTests
         ' One row gives one object, two rows an array of them.
         Dim lobjOne As LORRETORReconChallan = lobjLoaded.GetReconciliationChallanRecord(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalID, 8)
         Assert.Equal(750.0, lobjOne.ChallanAmount)
+        ' Inside the caller's transaction the update leaves the commit to the caller, so the caller's rollback undoes it.
+        Dim lbOuter As Boolean = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
+        lobjOne.ChallanAmount = 900
+        lobjOne.UpdateReconciliationChallan(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalIDwithChallanID, 8, 81)
+        RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbOuter, "DataSource")
+        Assert.Equal(750.0, CDbl(Run("SELECT ChallanAmount FROM ELLANO_RECONCILCHALLAN WHERE ChallanId = 81")))
         Dim lobjSecond As New LORRETORReconChallan With {.ChallanId = 82, .ProposalID = 8, .ChallanNo = "L/82", .PaymentDate = #3/6/2024#}
         lobjSecond.CreateReconciliationChallan()
         Dim lobjMany As LORRETORReconChallan() = lobjLoaded.GetReconciliationChallanRecord(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalID, 8)
+        Assert.Equal(2, lobjMany.Length)
         Assert.Equal("L/81,L/82", String.Join(",", lobjMany.Where(Function(o) o IsNot Nothing).OrderBy(Function(o) o.ChallanId).Select(Function(o) o.ChallanNo)))
     End Sub
 
