@@ -99,7 +99,10 @@ Public Class CertificateTests
         ' The proposal's sanction data is made here, then moved to schema olddb, which the stand-in reaches for olddb..Table.
         Dim liProposal As Integer = AddProposal("T/34")
         Dim llSanction As Long = AddPrevSanction(liProposal, 640)
-        Dim llFloor As Long = AddUnit(llSanction, Floor, "Ground", AddUnit(llSanction, Building, "Wing C"), 4)
+        Dim llBuilding As Long = AddUnit(llSanction, Building, "Wing C")
+        ' A second building stored between Wing C and Wing C's floor: the floor still goes under the copy of Wing C.
+        AddUnit(llSanction, Building, "Wing D")
+        Dim llFloor As Long = AddUnit(llSanction, Floor, "Ground", llBuilding, 4)
         Call New BP_FlatDetails With {.ProposalID = liProposal, .BuildingName = "Wing C", .FloorName = "Ground", .FlatNo = "G1", .UnitID = CInt(llFloor)}.Create()
         For Each lsTable As String In {"ELLANO_PrevSanctionData", "ELLANO_SANCTIONBUILDINGFLR", "BP_FlatDetails"}
             Run("CREATE SCHEMA IF NOT EXISTS olddb; DROP TABLE IF EXISTS olddb." & lsTable & "; CREATE TABLE olddb." & lsTable & " AS SELECT * FROM " & lsTable)
@@ -112,9 +115,9 @@ Public Class CertificateTests
         lobjCopied.GetPreviousSanctionData(liNewProposal)
         Assert.Equal(640.0, lobjCopied.TotalBuildUpArea)
         Dim lobjUnits As DataTable = Table("SELECT UnitID, ParentID, UnitName FROM ELLANO_SANCTIONBUILDINGFLR WHERE PrevSanctionID = @p0 ORDER BY UnitID", CInt(lobjCopied.PrevSanctionID))
-        Assert.Equal({"Wing C", "Ground"}, lobjUnits.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("UnitName"))))
-        Assert.Equal(lobjUnits.Rows(0)("UnitID"), lobjUnits.Rows(1)("ParentID"))
-        Assert.Equal(lobjUnits.Rows(1)("UnitID"), Run("SELECT UnitID FROM BP_FlatDetails WHERE ProposalID = @p0 AND FlatNo = 'G1'", liNewProposal))
+        Assert.Equal({"Wing C", "Wing D", "Ground"}, lobjUnits.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("UnitName"))))
+        Assert.Equal(lobjUnits.Rows(0)("UnitID"), lobjUnits.Rows(2)("ParentID"))
+        Assert.Equal(lobjUnits.Rows(2)("UnitID"), Run("SELECT UnitID FROM BP_FlatDetails WHERE ProposalID = @p0 AND FlatNo = 'G1'", liNewProposal))
     End Sub
 
     <Fact>
@@ -156,6 +159,8 @@ Public Class CertificateTests
         Assert.Equal("Wing B", lobjBuildings.Rows(0)("UnitName"))
         Dim lobjFloors As DataTable = lobjUnits.GetSanctionBuildingDetailsAll(llSanction, Floor, plParentID:=llBuilding).Tables(0)
         Assert.Equal({"Wing B", "Wing B"}, lobjFloors.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("ParentUnitName"))).ToArray())
+        ' A sort column with the default direction, Ascending, sorts ascending.
+        Assert.Equal({"First", "Second"}, lobjUnits.GetSanctionBuildingDetailsAll(llSanction, Floor, plParentID:=llBuilding, SortOrder:="A.UnitName").Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("UnitName"))).ToArray())
         Assert.Equal(2, lobjUnits.GetFloorDetailsByBuildingId(llBuilding).Tables(0).Rows.Count)
         Assert.Equal(10.0, CDbl(lobjUnits.GetNoOfTenement(liProposal, LORRETORSanctBuildingFloor.enFSIType.Resi)))
         Assert.Equal(150.0, CDbl(lobjUnits.GetSlabArea(liProposal).Tables(0).Rows(0)("Total")))
