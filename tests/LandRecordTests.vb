@@ -221,6 +221,13 @@ Public Class LandRecordTests
         Dim lobjCheck As New NT_PlotExtractDetails
         lobjCheck.GetPlotExtractDetails(lobjPlot.PlotID)
         Assert.Equal("Plot B-1", lobjCheck.PlotDesc)
+        ' Inside a caller's transaction the update is the caller's to commit or undo.
+        Dim lbOuter As Boolean = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("TCDataSource")
+        lobjPlot.PlotDesc = "Plot B-2"
+        lobjPlot.Update()
+        RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbOuter, "TCDataSource")
+        lobjCheck.GetPlotExtractDetails(lobjPlot.PlotID)
+        Assert.Equal("Plot B-1", lobjCheck.PlotDesc)
         Assert.True(lobjCheck.DeletePlotExtractDetail(CInt(lobjPlot.PlotID)))
         Assert.True(lobjHead.DeletePlotExtractByID(907))
         Dim lobjGone As New NT_PlotExtractHead
