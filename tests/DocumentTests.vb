@@ -181,6 +181,12 @@ Public Class DocumentTests
         Dim lobjList As DataRow = lobjRead.GetAttachmentwithDocumentCheckList(NewCase.ToString(), plProposalID:=60).Tables(0).Rows(0)
         Assert.Equal("Title deed", lobjList("DocumentName"))
         Assert.Equal(liAttach, lobjList("AttachID"))
+        ' A version filter keeps the checklist rows of that version.
+        Call New NT_DocumentMaster().SaveDocmentCheckList(61, liDeed, 1, 0, 1, NewCase, plDepartmentID:=3, piVersion:=2)
+        Dim liSecond As Integer = New NT_DocumentAttachment With {.ProposaID = 61, .DocumentId = liDeed, .AttachmentPath = "/docs/61/deed.pdf",
+            .AttachedFileName = "deed.pdf", .Extension = ".pdf", .AttachedOn = #5/2/2024#, .Type = 1}.Save()
+        Assert.Equal(liSecond, lobjRead.GetAttachmentwithDocumentCheckList(NewCase.ToString(), plProposalID:=61, piVersion:=2).Tables(0).Rows(0)("AttachID"))
+        Assert.Equal(0, lobjRead.GetAttachmentwithDocumentCheckList(NewCase.ToString(), plProposalID:=61, piVersion:=1).Tables(0).Rows.Count)
         Assert.Equal(1, lobjRead.GetAttachmentCount(60, liDeed.ToString()))
         lobjRead.DeleteByAttachID(liAttach)
         Assert.Equal(0, lobjRead.GetAttachmentCount(60))
