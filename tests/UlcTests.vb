@@ -76,7 +76,7 @@ Public Class UlcTests
         lobjUS19.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 3, .Area = 420.25})
         lobjUS19.ULCUS84.Add(New ULCUS84Details With {.SurplusArea = 99})
         lobjUS19.ULDData.Add(New NTULDDATA With {.CaseNo = "ULD/7", .ULDYear = 1998, .Name = "R. Joshi", .Village = "Baner", .SGatNo = "22", .Area = "1.2 H", .ULCDocID = 31})
-        lobjUS19.create()
+        Assert.Equal(lobjUlc.ULCID, CLng(lobjUS19.create()))
         Assert.True(lobjUS19.ULCOrderID > 0)
         Assert.Equal(0, Count("NT_US84Details"))
         Dim lobjDoc As NTULDDATA = New NTULDDATA().GetULDDataByID(31)
@@ -126,7 +126,7 @@ Public Class UlcTests
     <Fact>
     Public Sub Section22OrderLoadsItsSection19Detail()
         Dim lobjOrder As New NTULCORDERTMC With {.ULCID = 41, .UnderSection = NTULCORDERTMC.ULCUnderSection.US22, .OrderNo = "ULC/22/1", .Remarks = ""}
-        lobjOrder.create()
+        Assert.Equal(41L, CLng(lobjOrder.create()))
         Dim lobjDetail As New ULCUS19DetailCALRERA With {.ULCOrderID = lobjOrder.ULCOrderID, .Exemptions = 2, .Area = 88}
         lobjDetail.Create()
 
