@@ -249,6 +249,11 @@ Public Class ObjectionTests
         ' DP asks for the title search at any area and no D. P. Opinion; the other-type check adds its letter.
         Assert.Equal({"Development Zoning Map.", "Title Search Report.", "Allotment Letter of Society.", "Letter of intent."},
                      Messages(lobjCheck.CheckVerifyDocument(502)))
+        ' A BP renewal on a TP-scheme plot without the D. P. Opinion lists it once.
+        AddProposal(503, #6/1/2024#, "BP", 300)
+        Run("UPDATE ELLANO_TemplateProposals SET CaseType = '5' WHERE ProposalID = 503")
+        lobjPlot.SavePlotCheckList(503, ProposalAppendixA.PlotDetailsCheckList.IsPlotUnderTPScheme, 1)
+        Assert.Equal(1, Messages(lobjCheck.CheckVerifyDocument(503)).Count(Function(s) s = "D. P. Opinion."))
     End Sub
 
     <Fact>
