@@ -88,9 +88,10 @@ Public Class ObjectionTests
     <Fact>
     Public Sub ObjectionMasterIsCreatedListedAndUpdated()
         Dim lobjMaster As New NT_ObjectionMaster With {.ObjectionDescription = "Fire NOC is older than six months"}
-        lobjMaster.CreateObjection()
+        Dim llObjectionID As Long = CLng(lobjMaster.CreateObjection())
         Dim lobjList As DataTable = lobjMaster.GetObjection()
         Assert.Equal(1, lobjList.Rows.Count)
+        Assert.Equal(llObjectionID, CLng(lobjList.Rows(0)("ObjectionID")))
         Assert.Equal("Fire NOC is older than six months", lobjList.Rows(0)("ObjectionDesciption"))
 
         lobjMaster.ObjectionID = lobjList.Rows(0)("ObjectionID")
