@@ -139,6 +139,7 @@ Public Class LQ_AppHead
             End With
         Catch lerrException As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "FR_AppHead", "GetLAQDetail", lerrException.Message)
+            Id = 0
         Finally
             lsSQL = Nothing
             lItem_DataSet = Nothing
@@ -150,8 +151,7 @@ Public Class LQ_AppHead
     'Purpose : Function to set the values to properties from data row collection
     Friend Sub Initialize_Data(ByVal pyDataRow As DataRow)
         ' Column names must match the SELECT that produced the row. A DBNull in any column throws
-        ' on conversion, and because GetLAQDetail catches that, the object is left with only the
-        ' fields assigned before the failing one.
+        ' on conversion; GetLAQDetail catches that and sets Id to 0, as for a row not found.
         With pyDataRow
             Id = .Item("Id")
             ProposalId = .Item("ProposalID")
@@ -180,6 +180,7 @@ Public Class LQ_AppHead
             Return lItem_DataSet
         Catch lerrException As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "FR_AppHead", "GetGetLAQDetailByProposalId", lerrException.Message)
+            Throw
         Finally
             lsSQL = Nothing
             lItem_DataSet = Nothing
@@ -208,10 +209,10 @@ Public Class LQ_AppHead
             lsSQL = lsSQL & " WHERE Id = " & Id & ""
             'Execute sql query
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            Call clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
+            Call clsDataAccessFunctions.CommitTrans(lblnBeginTrans, "TCDataSource")
             'COMMIT TRANS
         Catch lerrException As Exception
-            Call clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
+            Call clsDataAccessFunctions.RollBackTrans(lblnBeginTrans, "TCDataSource")
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LQ_AppHead", "Update", lerrException.Message)
             Throw
         End Try
