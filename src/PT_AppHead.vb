@@ -136,8 +136,8 @@ Public Class PT_AppHead
 #End Region
 
 	''' <summary>
-	''' Loads one record into the properties. When no row matches, Id is set to 0 so callers can
-	''' test for "not found". The other properties keep their earlier values.
+	''' Loads one record into the properties. When no row matches or the load fails, Id is set to 0
+	''' so callers can test for "not found". The other properties keep their earlier values.
 	''' </summary>
 	Public Function GetPTDetail(piId As Integer)
 		Dim msSQLSelectString As String
@@ -151,6 +151,7 @@ Public Class PT_AppHead
 				Id = 0
 			End If
 		Catch ex As Exception
+			Id = 0
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "PT_AppHead", "GetPTDetail", ex.Message)
 		Finally
 			msSQLSelectString = Nothing
@@ -177,7 +178,7 @@ Public Class PT_AppHead
 
 	''' <summary>
 	''' A proposal may have several rows, so the whole DataSet is returned. On an error, this logs
-	''' and returns Nothing.
+	''' and rethrows.
 	''' </summary>
 	Public Function GetPTDetailByProposalId(ByVal piProposalId As Integer) As DataSet
 		Dim msSQLSelectString As String
@@ -188,6 +189,7 @@ Public Class PT_AppHead
 			Return dsDataSet
 		Catch ex As Exception
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "FR_AppHead", "GetPTDetailByProposalId", ex.Message)
+			Throw
 		Finally
 			msSQLSelectString = Nothing
 			dsDataSet = Nothing
@@ -207,10 +209,8 @@ Public Class PT_AppHead
 			msSQLUpdateString = msSQLUpdateString & " PropertyTaxNo = " & clsFunctions.GetQuote(PropertyTaxNo) & "," & ControlChars.CrLf & " IsCurrentYearBillPaid = " & IsCurrentYearBillPaid & "," & ControlChars.CrLf & " ReceiptNo = " & clsFunctions.GetQuote(ReceiptNo) & "," & ControlChars.CrLf & " OwnerName = " & clsFunctions.GetQuote(OwnerName) & "," & ControlChars.CrLf & " Dues = " & Dues & "," & ControlChars.CrLf & " PaymentMode = " & clsFunctions.GetQuote(PaymentMode) & "," & ControlChars.CrLf & " PaymentStatus = " & clsFunctions.GetQuote(PaymentStatus) & "," & ControlChars.CrLf & " ReceiptDate = " & clsFunctions.GetQuote(ReceiptDate)
 			msSQLUpdateString = msSQLUpdateString & " WHERE Id = " & Id & ""
 			clsDataAccessFunctions.UpdateData(msSQLUpdateString, "TCDataSource")
-			bCommitted = True
 			clsDataAccessFunctions.CommitTrans(bCommitted, "TCDataSource")
 		Catch ex As Exception
-			bCommitted = True
 			clsDataAccessFunctions.RollBackTrans(bCommitted, "TCDataSource")
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "PT_AppHead", "Update", ex.Message)
 			Throw
@@ -228,8 +228,8 @@ Public Class PT_AppHead
 			bCommitted = clsDataAccessFunctions.BeginTrans("TCDataSource")
 			msSQLDeleteString = " Delete From PT_AppHead Where ProposalId = " & piProposalId
 			clsDataAccessFunctions.DeleteData(msSQLDeleteString.ToString, "TCDataSource")
-			' Unlike the other methods, bCommitted here is exactly what BeginTrans returned. It is
-			' passed unchanged to both commit and rollback.
+			' As in Update, bCommitted is exactly what BeginTrans returned and is passed unchanged to
+			' both commit and rollback.
 			clsDataAccessFunctions.CommitTrans(bCommitted, "TCDataSource")
 		Catch ex As Exception
 			clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "PT_AppHead", "Delete", ex.Message)
