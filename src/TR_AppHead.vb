@@ -117,6 +117,7 @@ Public Class TR_AppHead
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "TR_AppHead", "GetTRDetail", ex.Message)
+            Me.Id = 0
         Finally
             strSql = Nothing
             lds = Nothing
@@ -143,6 +144,7 @@ Public Class TR_AppHead
             Return lds
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "FR_AppHead", "GetTRDetailByProposalId", ex.Message)
+            Throw
         Finally
             strSql = Nothing
             lds = Nothing
@@ -151,9 +153,9 @@ Public Class TR_AppHead
 
     Public Function Update()
 
-        Try
+        Dim lblnTransFlag As Boolean
 
-            Dim lblnTransFlag As Boolean
+        Try
 
             lblnTransFlag = clsDataAccessFunctions.BeginTrans("TCDataSource")
 
@@ -175,11 +177,11 @@ Public Class TR_AppHead
 
             clsDataAccessFunctions.UpdateData(strSql, "TCDataSource", Nothing)
 
-            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
+            clsDataAccessFunctions.CommitTrans(lblnTransFlag, "TCDataSource")
 
 
         Catch objExp As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
+            clsDataAccessFunctions.RollBackTrans(lblnTransFlag, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "TR_AppHead", "Update", objExp.Message)
             Throw
         End Try
