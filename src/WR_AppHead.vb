@@ -105,6 +105,7 @@ Public Class WR_AppHead
             End If
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "WR_AppHead", "GetFRDetails", ex.Message)
+            Id = 0
 
         Finally
             lsSql = Nothing
@@ -140,6 +141,7 @@ Public Class WR_AppHead
 
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "WR_AppHead", "GetWRDetailByProposalId", ex.Message)
+            Throw
 
         Finally
 
@@ -163,9 +165,9 @@ Public Class WR_AppHead
                             "," & vbCrLf & " JurisdictionId = " & JurisdictionId
             lsSql = lsSql & " WHERE Id = " & Id & ""
             RALNETEC.DataAccess.clsDataAccessFunctions.UpdateData(lsSql, "TCDataSource", Nothing)
-            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.CommitTrans(lblnTxn, "TCDataSource")
         Catch ex As Exception
-            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
+            RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lblnTxn, "TCDataSource")
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppHead", "Update", ex.Message)
             Throw
 
