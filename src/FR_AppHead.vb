@@ -83,8 +83,8 @@ Public Class FR_AppHead
 
 
     ''' <summary>
-    ''' Loads the row whose Id matches into this instance. When nothing matches, Id becomes 0 but
-    ''' the other properties keep their earlier values, so callers should test Id = 0.
+    ''' Loads the row whose Id matches into this instance. When nothing matches or the load fails, Id
+    ''' becomes 0 but the other properties keep their earlier values, so callers should test Id = 0.
     ''' </summary>
     Public Function GetFRDetail(ByVal piId As Integer)
         Dim lsSQL As String
@@ -101,9 +101,8 @@ Public Class FR_AppHead
             End If
 
         Catch lobjException As Exception
-            ' Errors are logged and not rethrown, so a failed load looks the same as a completed
-            ' call.
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "FR_AppHead", "GetFRDetails", lobjException.Message)
+            Id = 0
         Finally
             lsSQL = Nothing
             lDataSet = Nothing
@@ -124,8 +123,8 @@ Public Class FR_AppHead
     End Sub
 
     ''' <summary>
-    ''' Returns every header for the proposal in ascending Id order. On an error it logs and returns
-    ''' Nothing.
+    ''' Returns every header for the proposal in ascending Id order. On an error it logs and
+    ''' rethrows.
     ''' </summary>
     Public Function GetFRDetailByProposalId(ByVal piProposalId As Integer) As DataSet
         Dim lsSQL As String
@@ -138,6 +137,7 @@ Public Class FR_AppHead
             Return lDataSet
         Catch lobjException As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "FR_AppHead", "GetFRDetailByProposalId", lobjException.Message)
+            Throw
         Finally
             ' Clearing the local variables here does not affect the DataSet already handed back by
             ' Return.
@@ -153,7 +153,6 @@ Public Class FR_AppHead
     Public Function Update()
         Dim lbBeginTrans As Boolean
         Dim lsSQL As String
-        Dim lbCommit As Boolean
         Try
 
             lbBeginTrans = BeginTrans("TCDataSource")
@@ -164,11 +163,9 @@ Public Class FR_AppHead
 
             UpdateData(lsSQL, "TCDataSource", Nothing)
 
-            lbCommit = True
-            CommitTrans(lbCommit, "TCDataSource")
+            CommitTrans(lbBeginTrans, "TCDataSource")
         Catch lobjException As Exception
-            lbCommit = True
-            RollBackTrans(lbCommit, "TCDataSource")
+            RollBackTrans(lbBeginTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "FR_AppHead", "Update", lobjException.Message)
             Throw
         Finally
