@@ -212,11 +212,9 @@ Public Class WR_AppChildDetails
             lsSQL = lsSQL & " WHERE Id = " & Id & ""
 
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource")
-            Dim lblnTR As Boolean = True
-            clsDataAccessFunctions.CommitTrans(lblnTR)
+            clsDataAccessFunctions.CommitTrans(lblnRet, "TCDataSource")
         Catch ex As Exception
-            Dim lblnTR As Boolean = True
-            clsDataAccessFunctions.RollBackTrans(lblnTR)
+            clsDataAccessFunctions.RollBackTrans(lblnRet, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "WR_AppChildDetails", "Update", ex.Message)
             Throw
         End Try
