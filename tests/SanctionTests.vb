@@ -208,6 +208,11 @@ Public Class SanctionTests
         Assert.Equal(3, lobjUnit.GetUnitsByCertificateId(7).Tables(0).Rows.Count)
         Assert.Equal(2, lobjUnit.GetUnitsOnFloor(CInt(llIds(3))).Tables(0).Rows.Count)
         Assert.Equal(CInt(llIds(3)), lobjUnit.GetFloorId(CInt(llIds(0)), "A", "G"))
+        ' A unit saved inside the caller's transaction (as the authority copy saves units) goes with the caller's rollback.
+        Dim lbOuter As Boolean = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
+        AddUnit(llIds(3), "9", 7)
+        RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbOuter, "DataSource")
+        Assert.Equal(2, lobjUnit.GetUnitsOnFloor(CInt(llIds(3))).Tables(0).Rows.Count)
 
         Dim lobjRoom As New B_SanctionUnitRooms With {.UnitID = CInt(llIds(4)), .RmGroup = clsEnums.enRoomGroupType.Kitchen, .RmName = "Kitchen",
             .RmArea = 9.5, .RmWidth = 2.5, .RmDepth = 3.8}
