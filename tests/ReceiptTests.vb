@@ -142,6 +142,21 @@ Public Class ReceiptTests
         Assert.Equal("DD-2", Column(lobjDD, "InstrumentNo"))
         Assert.Equal(1100.0, CDbl(lobjDD.Rows(0)("Amount")))
         Assert.Equal("1", Column(lobjLoaded.GetDetailByChallanId(llChallan, piReceiptID:=32), "PaymentMode"))
+
+        ' Fractional amounts saved and updated under a comma-decimal culture keep their values.
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Call New Receipts_PaySummary With {.ReceiptID = 33, .ChallanID = CInt(llChallan), .PaymentMode = clsEnums.enPaymentMode.Cash,
+                .Amount = 250.75, .ReceiptDate = #3/17/2024#}.Save()
+            lobjLoaded.Amount = 1100.5
+            lobjLoaded.Update()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
+        Assert.Equal(250.75, CDbl(lobjLoaded.GetDetailByChallanId(llChallan, piReceiptID:=33).Rows(0)("Amount")))
+        lobjLoaded.GetDetailById(lobjLoaded.ID)
+        Assert.Equal(1100.5, lobjLoaded.Amount)
     End Sub
 
     <Fact>
