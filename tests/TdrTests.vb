@@ -9,7 +9,7 @@ Public Class TdrTests
 
     Public Sub New()
         Empty("TDR_TransactionSummary", "TDR_Advertisement", "BP_TDROwnerDetails", "BP_TDRSurveyReport",
-              "B_FirmDetails", "BP_SanctionDetails", "ELLANO_TemplateProposals")
+              "B_FirmDetails", "BP_SanctionDetails", "ELLANO_TemplateProposals", "Record$Location")
     End Sub
 
     ''' <summary>A proposal (made outside this library) whose sanction issued DRC psDRCNo of type Reservation.</summary>
@@ -103,6 +103,7 @@ Public Class TdrTests
         Assert.Equal(0, lobjCredit.GetAvailableDRC(CStr(liSeller)).Rows.Count)
         lobjCredit.ApproveTransection(liBase, Today.AddYears(2), TDR_TransactionSummary.enTransactionStatus.Transaction_Approved)
         Assert.Equal(1000.0, CDbl(lobjCredit.GetAvailableDRC(CStr(liSeller)).Rows(0)("TotalArea")))
+        Assert.Equal(1000.0, CDbl(lobjCredit.GetAvailableDRC(CStr(liSeller), "DRCNo desc").Rows(0)("TotalArea")))
         Assert.Equal(1000.0, lobjCredit.GetAvailableArea(liSeller, "DRC/7", TDR_TransactionSummary.enDRCType.Reservation))
 
         Offer(liSeller, 300, Today.AddDays(30))
@@ -122,6 +123,19 @@ Public Class TdrTests
         Assert.Equal(Today.AddYears(2), lobjRead.ValidityDate)
         lobjRead.Delete(liBase, CStr(lobjCredit.TrID))
         Assert.Equal(-300.0, lobjRead.GetAvailableArea(liSeller, "DRC/7", TDR_TransactionSummary.enDRCType.Reservation))
+    End Sub
+
+    <Fact>
+    Public Sub UtilizationListsOnlyRightsOfTheSectorsItMayUse()
+        Dim liFirm As Integer = AddFirm("Holder U")
+        For Each liArea As Integer In {1, 10}
+            Run("INSERT INTO Record$Location (LocationID, LocationName) VALUES (@p0, @p1)", liArea, "Sector " & liArea)
+            Entry(liFirm, CInt(Run("INSERT INTO ELLANO_TemplateProposals (BCPNO, AreaCode) VALUES ('BCP/U', @p0) RETURNING ProposalID", CStr(liArea))),
+                  100 * liArea, Today.AddYears(1))
+        Next
+        Dim lobjRights As DataTable = New TDR_TransactionSummary().GetAvailableDRCForUtilization(CStr(liFirm), 1)
+        Assert.Equal(1, lobjRights.Rows.Count)
+        Assert.Equal(100.0, CDbl(lobjRights.Rows(0)("TotalArea")))
     End Sub
 
     <Fact>
