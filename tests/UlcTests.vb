@@ -112,10 +112,12 @@ Public Class UlcTests
         Dim lobj19 As ULCUS19Detail = lobjRead19.ULCUS19(0)
         Assert.Equal(420.25, lobj19.Area)
         lobj19.Exemptions = 4
+        lobj19.Area = 430.5
         lobjRead19.Update()
         Dim lobjCheck As New ULCUS19Detail
         lobjCheck.GetULCUS19ByID(lobjRead19.ULCOrderID)
         Assert.Equal(4, lobjCheck.Exemptions)
+        Assert.Equal(430.5, lobjCheck.Area)
         lobjRead19.Delete()
         lobjRead.Delete()
         Assert.Equal(0, Count("NT_ULCOrder"))
