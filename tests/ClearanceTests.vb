@@ -83,6 +83,13 @@ Public Class ClearanceTests
         Assert.Equal("5", lobjRead.NoOfTreePlanted)
         Assert.Equal("Access road", lobjRead.ReasonForTreeCut)
         Assert.Equal(7, lobjRead.PrabhagId)
+        ' An update made inside the caller's transaction goes with the caller's rollback.
+        Dim lbOuter As Boolean = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
+        lobjHead.NoOfTreeCut = 4
+        lobjHead.Update()
+        RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbOuter, "DataSource")
+        lobjRead.GetTRDetail(lobjRead.Id)
+        Assert.Equal(3S, lobjRead.NoOfTreeCut)
         lobjHead.Delete(803)
         Assert.Equal(0, lobjHead.GetTRDetailByProposalId(803).Tables(0).Rows.Count)
     End Sub
