@@ -63,11 +63,11 @@ Partial Public Class ProposalAppendixA
         ' These periods are stored only when a new counter row is created. The financial year runs
         ' from 1 April to 31 March of the next year.
         If pbFinYear Then
-            ldtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-            ldtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+            ldtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+            ldtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Else
             ldtFrom = CDate("01/01/" & Year(Now))
-            ldtTo = CDate("12/31/" & Year(Now) + 1)
+            ldtTo = New DateTime(Year(Now) + 1, 12, 31)
         End If
         Try
             If ldt.Rows.Count = 0 Then
@@ -195,11 +195,11 @@ Partial Public Class ProposalAppendixA
         lsSQL &= " AND LocId = " & pyLocId
         ldt = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
         If pbFinYear Then
-            ldtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-            ldtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+            ldtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+            ldtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Else
             ldtFrom = CDate("01/01/" & Year(Now))
-            ldtTo = CDate("12/31/" & Year(Now) + 1)
+            ldtTo = New DateTime(Year(Now) + 1, 12, 31)
         End If
         Try
             If ldt.Rows.Count = 0 Then
@@ -300,8 +300,8 @@ Partial Public Class ProposalAppendixA
 
         ldt = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
         ' This variant always uses the April-to-March financial year.
-        ldtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        ldtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        ldtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        ldtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             If ldt.Rows.Count = 0 Then
                 llNewID = 1
