@@ -35,8 +35,8 @@ Partial Public Class ProposalAppendixA
         ' The default window is the April-to-March financial year that holds today, e.g. from
         ' April 2024 to March 2025 it is 04/01/2024 to 03/31/2025; it is stored only when a new
         ' counter row is inserted.
-        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        dtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        dtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             ' With no row for the current window, a new counter starts at 1 and stores 1, so the
             ' next call returns 2.
@@ -134,8 +134,8 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        dtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        dtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
@@ -240,8 +240,8 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        dtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        dtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
@@ -331,7 +331,7 @@ Partial Public Class ProposalAppendixA
             ' The default window runs from January 1 of this year to December 31 of the next, e.g.
             ' 01/01/2024 to 12/31/2025.
             dtFrom = CDate("01/01/" & Year(Now))
-            dtTo = CDate("12/31/" & Year(Now) + 1)
+            dtTo = New DateTime(Year(Now) + 1, 12, 31)
 
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
