@@ -58,7 +58,7 @@ Partial Public Class ProposalAppendixA
                ' These dates are only used when a new counter row is inserted; an existing row's
                ' own dates replace them. Run in 2024, the row covers 01/01/2024 to 12/31/2025.
                ldFromDate = CDate("01/01/" & Year(Now))
-               ldToDate = CDate("12/31/" & Year(Now) + 1)
+               ldToDate = New DateTime(Year(Now) + 1, 12, 31)
 
                ' No counter row covers today, so numbering restarts at 1 and a new row is stored
                ' with the period dates computed above.
@@ -202,11 +202,11 @@ Partial Public Class ProposalAppendixA
                If pbIsFinYear = True Then
                    ' Financial-year period holding today, e.g. run from April 2024 to March 2025 it
                    ' covers 04/01/2024 to 03/31/2025.
-                   ldFromDate = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-                   ldToDate = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+                   ldFromDate = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+                   ldToDate = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
                Else
                    ldFromDate = CDate("01/01/" & Year(Now))
-                   ldToDate = CDate("12/31/" & Year(Now) + 1)
+                   ldToDate = New DateTime(Year(Now) + 1, 12, 31)
                End If
 
                If ldtTable.Rows.Count = 0 Then
@@ -348,7 +348,7 @@ Partial Public Class ProposalAppendixA
                ldFromDate = CDate("01/01/" & Year(Now))
                ' This period ends on January 31 of the following year, e.g. 01/01/2024 to
                ' 01/31/2025.
-               ldToDate = CDate("01/31/" & Year(Now) + 1)
+               ldToDate = New DateTime(Year(Now) + 1, 1, 31)
 
                If ldtTable.Rows.Count = 0 Then
                    llNewSerialCount = 1
