@@ -149,11 +149,11 @@ Partial Public Class ProposalAppendixA
         ' year Y, the range runs from 1 January Y to 31 December Y+1. These dates are used only
         ' when a new config row is inserted.
         If pbFinYear Then
-            ldtFinFromDate = CDate("04/01/" & CStr(Year(Now) - IIf(Month(Now) < 4, 1, 0)))
-            ldtFinToDate = CDate("03/31/" & CStr(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0)))
+            ldtFinFromDate = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+            ldtFinToDate = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Else
             ldtFinFromDate = CDate("01/01/" & CStr(Year(Now)))
-            ldtFinToDate = CDate("12/31/" & CStr(Year(Now) + 1))
+            ldtFinToDate = New DateTime(Year(Now) + 1, 12, 31)
         End If
 
 
