@@ -262,11 +262,11 @@ Partial Public Class ProposalAppendixA
                 ' With pbIsFinYear the period is the financial year (1 April to 31 March) holding
                 ' today; otherwise it is the calendar year. These bounds are stored only when a
                 ' new config row is inserted. An existing row supplies its own dates below.
-                sCurrentFinYear = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-                sCurrentFinYearTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+                sCurrentFinYear = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+                sCurrentFinYearTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
             Else
                 sCurrentFinYear = CDate("01/01/" & Year(Now))
-                sCurrentFinYearTo = CDate("12/31/" & Year(Now))
+                sCurrentFinYearTo = New DateTime(Year(Now), 12, 31)
             End If
 
             ' When no config row covers the current period, numbering starts at 1 with a new row.
