@@ -229,6 +229,7 @@ Partial Public Class ProposalAppendixA
             'CATCH ANY ERROR AND RETURN WITH ERROR FROM FUNCTION
             RollBackTrans(bTrans, "DataSource")
             Call ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "CALRERAProposalAppendixA", "updateProposalAnnexureA", ex.Message)
+            Throw
         Finally
             sSQL = Nothing
         End Try
