@@ -64,9 +64,8 @@ Partial Public Class ProposalAppendixA
                 dtTo = Rs.Rows(0).Item(3)
                 'After the function completes the document no assignment  the current count in table(Proposal_Config) will update by adding ‘1’ to it.
                 sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE Type = " & piCategoryID
-                ' DeptID is always filtered here, even when it is -1; rows inserted without a
-                ' department store -1, so they still match.
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                ' DeptID is filtered as in the select, so the row the count was read from is updated.
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -150,7 +149,7 @@ Partial Public Class ProposalAppendixA
                 dtTo = Rs.Rows(0).Item(3)
                 'After the function completes the document no assignment  the current count in table(Proposal_Config) will update by adding ‘1’ to it.
                 sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE LocId = 0 AND Type = " & piCategoryID
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -256,7 +255,7 @@ Partial Public Class ProposalAppendixA
                 dtTo = Rs.Rows(0).Item(3)
                 'After the function completes the document no assignment  the current count in table(Proposal_Config) will update by adding ‘1’ to it.
                 sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE LocId = 0 AND Type = " & piCategoryID
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -345,8 +344,9 @@ Partial Public Class ProposalAppendixA
                 dtFrom = Rs.Rows(0).Item(2)
                 dtTo = Rs.Rows(0).Item(3)
 
-                sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE LocId = " & piZoneId & " AND Type = " & piCategoryID
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE Type = " & piCategoryID
+                If Not piZoneId = 0 Then sSqlStr = sSqlStr & " AND LocId = " & piZoneId
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
