@@ -88,11 +88,12 @@ Partial Public Class ProposalAppendixA
                    ldFromDate = ldtTable.Rows(0)(2)
                    ldToDate = ldtTable.Rows(0)(3)
 
-                   ' Unlike the select, the update always filters on LocId and DeptID, so it only
-                   ' changes the row stored with exactly these values, 0 and -1 included.
-                   lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewSerialCount & " WHERE LocId = " & piZoneId & " AND Type = " & piCategoryID
+                   ' The update filters LocId and DeptID as the select does, so it changes the row
+                   ' the count was read from.
+                   lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewSerialCount & " WHERE Type = " & piCategoryID
+                   If piZoneId <> 0 Then lsSQL += " AND LocId = " & piZoneId
 
-                   lsSQL += " AND DeptID = " & plDepartmentID
+                   If plDepartmentID <> -1 Then lsSQL += " AND DeptID = " & plDepartmentID
 
                    Dim lsDBName As String
                    lsDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
@@ -226,9 +227,10 @@ Partial Public Class ProposalAppendixA
                    ldFromDate = ldtTable.Rows(0)(2)
                    ldToDate = ldtTable.Rows(0)(3)
 
-                   lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewSerialCount & " WHERE LocId = " & piZoneId & " AND Type = " & piCategoryID
+                   lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewSerialCount & " WHERE Type = " & piCategoryID
+                   If piZoneId <> 0 Then lsSQL += " AND LocId = " & piZoneId
 
-                   lsSQL += " AND DeptID = " & plDepartmentID
+                   If plDepartmentID <> -1 Then lsSQL += " AND DeptID = " & plDepartmentID
                    Dim lsDBName As String
                    lsDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
                    If lsDBName = "ORACLE" Then
@@ -366,9 +368,10 @@ Partial Public Class ProposalAppendixA
                    ldFromDate = ldtTable.Rows(0)(2)
                    ldToDate = ldtTable.Rows(0)(3)
 
-                   lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewSerialCount & " WHERE LocId = " & piSPAId & " AND Type = " & piCategoryID
+                   lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewSerialCount & " WHERE Type = " & piCategoryID
+                   If piSPAId <> 0 Then lsSQL += " AND LocId = " & piSPAId
 
-                   lsSQL += " AND DeptID = " & plDepartmentID
+                   If plDepartmentID <> -1 Then lsSQL += " AND DeptID = " & plDepartmentID
 
                    Dim lsDBName As String
                    lsDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
