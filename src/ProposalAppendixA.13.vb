@@ -173,12 +173,12 @@ Partial Public Class ProposalAppendixA
                 End If
                 ldtFinFromDate = ldtData.Rows(0).Item(2)
                 ldtFinToDate = ldtData.Rows(0).Item(3)
-                ' This update always filters on DeptID, while the select above skips that filter
-                ' when plDepartmentID is -1. The inserted row stores -1 in that case.
+                ' This update filters DeptID as the select above does, skipping it when
+                ' plDepartmentID is -1.
                 lsSQL = "UPDATE Proposal_Config" & " SET " & "CurrentIncount = " & liCurrentId _
                       & " WHERE LocId = " & pyLocId _
                       & " AND Type = " & piCategoryID
-                lsSQL = lsSQL & " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then lsSQL = lsSQL & " AND DeptID = " & plDepartmentID
                 Dim strDBType1 As String = UCase(clsDataAccessFunctions.GetDataSourceType)
                 ' Must use the same date test as the select, so the row that gets updated is the
                 ' row the counter was read from.
