@@ -294,7 +294,7 @@ Partial Public Class ProposalAppendixA
                         "CurrentIncount = " & lCurrentIncount & _
                         " WHERE LocId = 0 AND Type = " & piCategoryID
 
-                sSqlString += " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then sSqlString += " AND DeptID = " & plDepartmentID
 
 
                 Dim sDBType As String
