@@ -38,7 +38,7 @@ Partial Public Class ProposalAppendixA
             If plTargetId > 0 Then strBuild.Append(" AND MFT.TargetId = " & plTargetId)
             If psState <> "" Then strBuild.Append(" AND Msg.State IN (" & psState & ") ")
             If psResponderActive <> "" Then strBuild.Append(" AND MFT.ResponderActive IN (" & clsFunctions.GetQuoteForIn(psResponderActive) & ") ")
-            If psBCPNOLike.Trim <> "" Then strBuild.Append(" AND ( UPPER(PROP.BCPNO) Like UPPER('%" & psBCPNOLike.Trim.Replace("'", "''") & "%') OR  UPPER(PROP.TEMPNO) Like UPPER('" & psTEMPNoLike.Trim.Replace("'", "''") & "%' )) ")
+            If psBCPNOLike.Trim <> "" Then strBuild.Append(" AND ( UPPER(PROP.BCPNO) Like UPPER('%" & psBCPNOLike.Trim.Replace("'", "''") & "%') OR ('" & psTEMPNoLike.Trim.Replace("'", "''") & "' <> '' AND UPPER(PROP.TEMPNO) Like UPPER('" & psTEMPNoLike.Trim.Replace("'", "''") & "%' ))) ")
             If psCTSNO.Trim <> "" Then strBuild.Append(" AND ( UPPER(PROP.CTSNo) Like UPPER('%" & psCTSNO.Trim.Replace("'", "''") & "%') ) ")
             If psTikaNo.Trim <> "" Then strBuild.Append(" AND ( UPPER(PROP.TikaNo) Like UPPER('%" & psTikaNo.Trim.Replace("'", "''") & "%') ) ")
             If plMsgId > 0 Then strBuild.Append(" AND Msg.MsgId = " & plMsgId)
@@ -77,15 +77,12 @@ Partial Public Class ProposalAppendixA
                     strBuild.Append(" AND BPS.OtherStatus IN (").Append(CInt(psSubState)).Append(") ")
                     If psFinalState <> "" Then strBuild.Append(" AND BPS.OtherSubStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.ConstructionPeriod Then
-                    strBuild.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(CInt(psSubState)).Append(") ")
-                    If psFinalState <> "" Then strBuild.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(psFinalState).Append(") ")
+                    If psFinalState <> "" Then strBuild.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(psFinalState).Append(") ") Else strBuild.Append(" AND BPS.ConstructionPeriodStatus  IN (").Append(CInt(psSubState)).Append(") ")
 
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.CourtCases Then
-                    strBuild.Append(" AND BPS.CourtCasesStatus  IN (").Append(CInt(psSubState)).Append(") ")
-                    If psFinalState <> "" Then strBuild.Append(" AND BPS.CourtCasesStatus  IN (").Append(psFinalState).Append(") ")
+                    If psFinalState <> "" Then strBuild.Append(" AND BPS.CourtCasesStatus  IN (").Append(psFinalState).Append(") ") Else strBuild.Append(" AND BPS.CourtCasesStatus  IN (").Append(CInt(psSubState)).Append(") ")
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.OwnershipVerification Then
-                    strBuild.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(CInt(psSubState)).Append(") ")
-                    If psFinalState <> "" Then strBuild.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
+                    If psFinalState <> "" Then strBuild.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ") Else strBuild.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(CInt(psSubState)).Append(") ")
                 ElseIf psSubState = BP_Proposal_Status.enProposalScrutiny.MiscRejection Then
                     strBuild.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(CInt(psSubState)).Append(") ")
                     If psFinalState <> "" Then strBuild.Append(" AND BPS.MiscRejectionSubStatus IN (").Append(psFinalState).Append(") ")
