@@ -140,7 +140,7 @@ Public Class ObjectionTests
     Public Sub ProposalIsCheckedAndItsObjectionsRecordedAndListed()
         AddObjectionMasters()
         AddLandRecords(401, #1/20/2024#, #1/20/2024#, "Ravi Patil", "Ravi Patil")
-        Dim lobjNOC As New NTFireNOC With {.ProposalID = 401, .FireNOCDate = #8/1/2024#}
+        Dim lobjNOC As New NTFireNOC With {.ProposalID = 401, .FireNOCDate = #6/1/2023#}
         lobjNOC.Save()
 
         Dim lobjEngine As New NT_Objections
@@ -154,11 +154,11 @@ Public Class ObjectionTests
         lobjHead.getNTObjectionHead(plProposalID:=401)
         Assert.Equal(43, CInt(lobjHead.NTObjectionDetails.Cast(Of NTObjectionDetails)().Single().ObjectionID))
 
-        ' Once the NOC is renewed a new run records nothing: the latest header comes back alone,
-        ' while the run's own list still holds every header this user raised.
-        lobjNOC.FireNOCDate = #7/1/2024#
+        ' Once the NOC is renewed a new run records nothing and returns nothing of the earlier
+        ' run: the latest header comes back alone, while the list still holds every header this user raised.
+        lobjNOC.FireNOCDate = #7/1/2023#
         lobjNOC.Save()
-        Assert.Equal(1, lobjEngine.CheckProposalforObjections(401, 9).Tables(0).Rows.Count)
+        Assert.Equal(0, lobjEngine.CheckProposalforObjections(401, 9).Tables(0).Rows.Count)
         lobjList = lobjEngine.GetObjectionList(401).Tables(0)
         Assert.Equal(-1, lobjList.Rows.Cast(Of DataRow)().Single()("ObjHeadIDChk"))
         Assert.Equal(0, lobjEngine.GetObjectionList(401, 24).Tables(0).Rows.Count)
