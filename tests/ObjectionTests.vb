@@ -167,12 +167,12 @@ Public Class ObjectionTests
     <Fact>
     Public Sub DocumentDatesAreCheckedAgainstTheInwardDate()
         AddObjectionMasters()
-        ' Six month boundaries from September to a March NOC pass; seven, to April, do not.
+        ' Six month boundaries from a March NOC to September pass; seven, from February, do not.
         ' An extract dated before InwardDate less six months is stale; one dated on that day is not.
         AddLandRecords(402, #9/15/2024#, #3/14/2024#, "Ravi Patil", "Ravi Patil")
-        Call New NTFireNOC With {.ProposalID = 402, .FireNOCDate = #3/31/2025#}.Save()
+        Call New NTFireNOC With {.ProposalID = 402, .FireNOCDate = #3/1/2024#}.Save()
         AddLandRecords(403, #9/15/2024#, #3/15/2024#, "Ravi Patil", "Ravi Patil")
-        Call New NTFireNOC With {.ProposalID = 403, .FireNOCDate = #4/1/2025#}.Save()
+        Call New NTFireNOC With {.ProposalID = 403, .FireNOCDate = #2/29/2024#}.Save()
 
         Assert.Equal({1}, Raise(402))
         Assert.Equal({43}, Raise(403))
