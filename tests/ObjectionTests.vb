@@ -199,8 +199,8 @@ Public Class ObjectionTests
         AddProposal(407, #1/20/2024#)
         Attach(407, 24)
         Attach(407, 55)
-        Call New NTFireNOC With {.ProposalID = 407, .FireNOCDate = #10/1/2024#}.Save()
-        Call New NTWaterPortabilityReport With {.ProposalID = 407, .ReportDate = #10/1/2024#}.Save()
+        Call New NTFireNOC With {.ProposalID = 407, .FireNOCDate = #6/1/2023#}.Save()
+        Call New NTWaterPortabilityReport With {.ProposalID = 407, .ReportDate = #6/1/2023#}.Save()
 
         Assert.Equal({43, 54}, Raise(407))
     End Sub
