@@ -104,15 +104,16 @@ Public Class SerialNumberTests
 
     <Fact>
     Public Sub RowOfDepartmentZeroAdvancesForAnyDepartment()
-        For Each liType As Integer In {11, 12, 13, 14}
+        For Each liType As Integer In {11, 12, 13, 14, 15}
             Assert.True(CLng(New Proposal_Config With {.Type = liType, .Prefix = "BP/", .CurrentIncount = 41, .FromDate = #4/1/2025#, .ToDate = #12/31/2099#}.Create()) > 0)
         Next
         Dim lobjProposal As New ProposalAppendixA
-        lobjProposal.getDocumentSerialNo(11) : lobjProposal.getDocumentSerialNoZALVERO(12) : lobjProposal.getDocumentSerialNoVELLETIX(13) : lobjProposal.getTransferUtilizationSerialNo(14)
+        lobjProposal.getDocumentSerialNo(11) : lobjProposal.getDocumentSerialNoZALVERO(12) : lobjProposal.getDocumentSerialNoVELLETIX(13) : lobjProposal.getTransferUtilizationSerialNo(14) : lobjProposal.getDocumentSerialNoBRAREVEX(15)
         Assert.Equal("BP/0043/25", lobjProposal.getDocumentSerialNo(11))
         Assert.Equal("BP/0043///2025", lobjProposal.getDocumentSerialNoZALVERO(12))
         Assert.Equal("BP/0043/25", lobjProposal.getDocumentSerialNoVELLETIX(13))
         Assert.Equal("BP/0043/25", lobjProposal.getTransferUtilizationSerialNo(14))
+        Assert.Equal("BP/0043/", lobjProposal.getDocumentSerialNoBRAREVEX(15))
     End Sub
 
     <Fact>
