@@ -90,10 +90,14 @@ Public Class ConditionTests
         Assert.Equal(1, lobjFence.GetListOfAppPropConditions(901, plIsComplied:=ProposalConditions.IsCompliedEnum.Yes, psCATEGORYNAME:="Before commencement").Rows.Count)
         Assert.Equal(2, lobjFence.GetSubCategory(1).Rows.Count)
 
-        Call New BP_DiscretionCondition With {.ProposalID = 901, .DiscretionID = 5, .ConditionId = llFence, .Remarks = "Side margin relaxed"}.CreateProposalConditions()
+        Dim lobjDiscretion As New BP_DiscretionCondition With {.ProposalID = 901, .DiscretionID = 5, .ConditionId = llFence, .Remarks = "Side margin relaxed"}
+        lobjDiscretion.CreateProposalConditions()
+        lobjDiscretion.CompliedRemarks = "margin kept"
+        lobjDiscretion.Update()
         Dim lobjWithDiscretion As DataTable = lobjFence.GetListOfAppPropDiscretionConditions(901, 21)
         Assert.Equal(3, lobjWithDiscretion.Rows.Count)
         Assert.Equal(1, lobjWithDiscretion.Select("DESCRIPTION = 'Side margin relaxed'").Length)
+        Assert.Equal("margin kept", lobjWithDiscretion.Select("DESCRIPTION = 'Side margin relaxed'")(0)("CompliedRemarks"))
 
         lobjTrees.Delete()
         Assert.Equal(1, lobjFence.GetListOfProposalConditions(901).Rows.Count)
