@@ -151,6 +151,7 @@ Public Class NTULCNOC
             GetULCNOCByID = larrULCNOC
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
+            Throw
         Finally
 
             If ldsData IsNot Nothing Then
