@@ -984,6 +984,7 @@ Public Class NTExtract
         Dim strSQL As New StringBuilder
         Try
             Dim ldsULCList As New DataSet
+            Dim lyHeadExtract As NTExtract = Nothing
             Dim lynewNTULC As New NTULCTMC
             ldsULCList = lynewNTULC.GetULCList(plProposalID, plExtractDetailID)
             ' Any row in the first ULC table blocks the delete, so the caller must remove the
@@ -1015,15 +1016,19 @@ Public Class NTExtract
                         ' remaining rows. For example, a count of 3 becomes 2.
                         strSQL.Append(" DELETE FROM NT_ExtractDetails WHERE Proposalid = ").Append(plProposalID)
                         strSQL.Append(" AND ExtractDetailID = ").Append(plExtractDetailID)
-                        lynewNTExtract.UtaraCount -= 1
-                        ' The reduced count is committed by Save before the delete statement
-                        ' below is issued, not in the same transaction.
-                        lynewNTExtract.Save()
+                        ' The reduced count is saved only after the delete statement below has
+                        ' removed this detail row, not in the same transaction.
+                        Dim ldtDetail As DataTable = GetNTExtractDetailsByID(plExtractDetailID)
+                        If ldtDetail.Rows.Count > 0 AndAlso ldtDetail.Rows(0).Item("ProposalID") = plProposalID Then lyHeadExtract = lynewNTExtract
                     End If
                 End If
 
                 ' The result of DeleteData becomes the method result.
                 DeleteExtractByID = DeleteData(strSQL.ToString, "TCDataSource")
+                If lyHeadExtract IsNot Nothing AndAlso DeleteExtractByID AndAlso GetNTExtractDetailsByID(plExtractDetailID).Rows.Count = 0 Then
+                    lyHeadExtract.UtaraCount -= 1
+                    lyHeadExtract.Save()
+                End If
             Else
                 ' This is always False here, because the ULC check blocked the delete.
                 DeleteExtractByID = lbCanBeDeleted
