@@ -132,6 +132,14 @@ Public Class ObjectionTests
         lobjHead.getNTObjectionHead(lobjRead.ObjHeadID)
         Assert.Equal("second scrutiny", lobjHead.Remarks2)
 
+        ' An update whose lines cannot be written leaves the head and its lines as they were.
+        lobjRead.Remarks2 = "third scrutiny"
+        lobjRead.NTObjectionDetails = Nothing
+        Assert.ThrowsAny(Of Exception)(Sub() lobjRead.Update())
+        Assert.Equal("extract still old", lobjRead.getHeadDetails(lobjRead.ObjHeadID).Tables(0).Rows.Cast(Of DataRow)().Single()("Remarks"))
+        lobjHead.getNTObjectionHead(lobjRead.ObjHeadID)
+        Assert.Equal("second scrutiny", lobjHead.Remarks2)
+
         Call New NTObjectionDetails With {.ObjHeadID = lobjRead.ObjHeadID}.Delete()
         Assert.Equal(0, lobjRead.getHeadDetails(lobjRead.ObjHeadID).Tables(0).Rows.Count)
     End Sub
