@@ -98,6 +98,17 @@ Public Class LandRecordTests
 
         Assert.True(lobjCard.DeletePRCByID(902))
         Assert.Equal(0L, lobjCard.GetNTPropertyCardHeadByID(902).CardID)
+
+        ' Deleting a detail card a second time leaves the card count as it is.
+        Dim lobjTwice As New NTPropertyCard With {.ProposalID = 909, .CardCount = 3, .CardRemarks = "PRC"}
+        lobjTwice.Save()
+        lobjTwice.CreateNTPropertyCardDetails(909, 1, "40", "1", #5/6/2021#, 1, 800, "2", 0, 0, 0, 1)
+        Dim llSecond As Long = lobjTwice.CreateNTPropertyCardDetails(909, 2, "41", "1", #5/6/2021#, 1, 800, "2", 0, 0, 0, 1)
+        lobjTwice.CreateNTPropertyCardDetails(909, 3, "42", "1", #5/6/2021#, 1, 800, "2", 0, 0, 0, 1)
+        Assert.True(lobjTwice.DeletePRCByID(909, llSecond))
+        lobjTwice.DeletePRCByID(909, llSecond)
+        Assert.Equal(2, lobjTwice.GetNTPropertyCardHeadByID(909).CardCount)
+        Assert.Equal(2, lobjTwice.GetNTPropertyCardDetailsByID(plProposalID:=909).Rows.Count)
     End Sub
 
     <Fact>
@@ -188,6 +199,16 @@ Public Class LandRecordTests
         Call New NTULCTMC().DeleteULCByID(906)
         Assert.True(lobjExtract.DeleteExtractByID(906, llFirst, lsMessage))
         Assert.Equal(0L, lobjExtract.GetNTExtractHeadByID(906).ExtractID)
+
+        ' Deleting a detail a second time leaves the head's count as it is.
+        Dim lobjTwice As NTExtract = NewExtract(908, 3)
+        AddUtara(lobjTwice, 1, 2, 0, "A:1")
+        Dim llTwice As Long = AddUtara(lobjTwice, 2, 2, 0, "B:1")
+        AddUtara(lobjTwice, 3, 2, 0, "C:1")
+        Assert.True(lobjTwice.DeleteExtractByID(908, llTwice, lsMessage))
+        lobjTwice.DeleteExtractByID(908, llTwice, lsMessage)
+        Assert.Equal(2, lobjTwice.GetNTExtractHeadByID(908).UtaraCount)
+        Assert.Equal(2, lobjTwice.GetNTExtractDetailsByID(plProposalID:=908).Rows.Count)
     End Sub
 
     <Fact>
