@@ -70,6 +70,12 @@ Public Class UtilityNocTests
         Assert.Equal("A", lobjList.Rows(0)("BuildingNo"))
         Assert.Equal(17.5D, CDec(lobjList.Rows(0)("Rate")))
         Assert.Equal(20D, CDec(lobjList.Rows(1)("Rate")))
+
+        ' A line saved inside the caller's transaction goes when the caller rolls back.
+        Dim lbBegin As Boolean = BeginTransaction()
+        Call New NTFireBuildingDetails With {.ProposalID = 704, .BuildingNo = "C", .Rate = 25}.Save()
+        RollBackTransaction(lbBegin)
+        Assert.Equal(2, lobjLoaded.GetFireBuildingList(704).Rows.Count)
     End Sub
 
     <Fact>
