@@ -43,6 +43,8 @@ Public Class ConditionTests
         Assert.Equal(3, lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, pBOnlyParent:=True).Rows.Count)
         Assert.Equal(llSecond, CLng(lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, "2", psDescription:="Plinth").Rows(0)("ConditionID")))
         Assert.Equal("Plinth check", lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, psSortOnColumn:="CONDITIONS_SR_No", SortBy:=System.Windows.Forms.SortOrder.Descending).Rows(0)("Description"))
+        ' A last sort column that carries its own direction keeps it.
+        Assert.Equal("Plinth check", lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, psSortOnColumn:="CONDITIONS_SR_No DESC").Rows(0)("Description"))
         Assert.Equal(4, lobjMaster.GetLstOfHeadConditions("1, 4", pBOnlyParent:=True).Rows.Count)
         Assert.Equal(2, lobjMaster.GetMainCondition(MSTConditions.CategorySubTypeEnum.Commencement).Rows.Count)
         Dim lobjById As DataTable = lobjMaster.GetLstOfConditionsByConditionId(llFirst & "," & llSecond).Tables(0)
