@@ -227,6 +227,10 @@ Public Class DocumentTests
         lobjMaster.Update()
         lobjMaster.GetDetailById(liPan)
         Assert.Equal("PAN card of the firm", lobjMaster.DocumentName)
+        ' A document whose type was never set is still saved.
+        Dim lobjUntyped As New Mst_MiscDocument_Master With {.DocumentName = "Letter", .DocDescription = "Letter", .CategoryId = 1, .SortId = 2, .Status = 1}
+        lobjUntyped.Save()
+        Assert.True(lobjUntyped.Id > 0)
         ' The sort list is checked before the query runs: anything but column names gives Nothing.
         Assert.Null(lobjMaster.GetDocumentList("1", SortOrder:="SortId; DROP TABLE x"))
     End Sub
@@ -271,6 +275,8 @@ Public Class DocumentTests
         Dim lobjList As DataTable = lobjProcess.GetDocumentProcessList(7, piVarifiedFlag:=1).Tables(0)
         Assert.Equal(liPan, lobjList.Rows(0)("DocumentId"))
         Assert.Equal(1, lobjProcess.GetMISCDocumentProcessList(7).Tables(0).Select("DocumentId = " & liGst & " AND Id = 0").Length)
+        ' A document type filter limits the master documents listed.
+        Assert.Equal(0, lobjProcess.GetMISCDocumentProcessList(7, msDocumentType:="2").Tables(0).Rows.Count)
         Assert.Equal(1, lobjProcess.GetDocumentList(51, iAttachBy:=9).Tables(0).Rows.Count)
 
         Assert.True(lobjProcess.DeleteByProcessId(7))
