@@ -120,7 +120,7 @@ Public Class CitizenTests
             .Location = "Hall", .MeetingStatus = MeetingDetails.enMeetingStatus.Pending, .NoticeStatus = MeetingDetails.enNoticeStatus.Draft,
             .AgendaSubject = "Agenda", .AttachmentID = 33, .NoticeNumber = "", .ChairmanRemarks = "",
             .SentToChairman = MeetingDetails.enSentToChairman.NotSent, .MeetingType = MeetingDetails.enMeetingType.Layout}
-        lobjMeeting.SaveData()
+        Assert.True(lobjMeeting.SaveData())
         Dim liFirst As Integer = lobjMeeting.ID
         Assert.True(liFirst > 0)
         Dim lobjSecond As New MeetingDetails With {.MeetingNumber = "M/2", .Subject = "Buildings", .AttachmentID = 33}
