@@ -61,6 +61,9 @@ Public Class DashboardTests
         Assert.Equal(#6/11/2024 9:30:00 AM#, lobjConfig.GetInwardDate(#6/10/2024 10:00:00 PM#))
         Assert.Equal(#6/13/2024 9:30:00 AM#, lobjConfig.GetInwardDate(#6/12/2024 11:00:00 AM#))
         Assert.Equal(#6/13/2024 9:30:00 AM#, lobjConfig.GetInwardDate(#6/11/2024 7:00:00 PM#))
+        ' A closing time kept with PM is an afternoon hour.
+        Run("UPDATE Org_Config SET WorkEnd = '06:00PM'")
+        Assert.Equal(#6/10/2024 2:15:20 PM#, lobjConfig.GetInwardDate(#6/10/2024 2:15:20 PM#))
     End Sub
 
     <Fact>
