@@ -75,6 +75,11 @@ Public Class WorkflowTests
         lobjLoaded.Description = "Scrutiny small plots"
         Assert.True(lobjLoaded.Update())
         Assert.Equal("Scrutiny small plots", lobjLoaded.GetAllWorkFlowTemplate(psDescription:="Scrutiny small plots").Tables(0).Rows(0)("Description"))
+        ' A fractional plot area bound survives a load and an update.
+        Run("UPDATE BP_WorkFlow_Template SET PlotAreaTo = 200.5 WHERE ID = @p0", lobjTemplate.ID)
+        lobjLoaded.GetMyDetail(lobjTemplate.ID)
+        Assert.True(lobjLoaded.Update())
+        Assert.Equal(200.5D, CDec(Run("SELECT PlotAreaTo FROM BP_WorkFlow_Template WHERE ID = @p0", lobjTemplate.ID)))
         Assert.True(lobjLoaded.Delete(CStr(lobjTemplate.ID)))
         Assert.Equal(0, lobjLoaded.GetAllWorkFlowTemplate().Tables(0).Rows.Count)
     End Sub
@@ -137,6 +142,7 @@ Public Class WorkflowTests
         Dim lobjNext As DataTable = lobjPostFlow.GetNextWorkflowlevel(301, 1, 2, clsWorkFlowTemplate.enWorkType.Scrutiny).Tables(0)
         Assert.Equal("Ravi$Kumar", lobjNext.Rows(0)("Name"))
         Assert.Equal("Post 112", lobjNext.Rows(0)("PostName"))
+        Assert.Equal("Post 112", lobjPostFlow.GetNextWorkflowlevel(301, 1, clsWorkFlowTemplate.enFlowType.Post, clsWorkFlowTemplate.enWorkType.Scrutiny).Tables(0).Rows(0)("PostName"))
         Assert.Equal(0, lobjPostFlow.GetNextWorkflowlevel(301, 2, 2, clsWorkFlowTemplate.enWorkType.Scrutiny).Tables(0).Rows.Count)
         ' A designation flow finds the persons of the designation, with no post.
         lobjNext = lobjPostFlow.GetNextWorkflowlevel(1, clsWorkFlowTemplate.enWorkType.IOD, 10, 20, 30, 0, 250, 1, clsWorkFlowTemplate.enFlowType.Designation).Tables(0)
