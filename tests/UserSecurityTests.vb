@@ -139,5 +139,15 @@ Public Class UserSecurityTests
         Assert.Equal(1, lobjList.Rows.Count)
         Assert.Equal(1400D, CDec(lobjList.Rows(0)("Rate")))
         Assert.Equal(#3/31/2026#, lobjList.Rows(0)("ValidTo"))
+        ' A fractional rate is written as a number where the culture uses a decimal comma.
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            lobjRead.Rate = 1400.5
+            lobjRead.Update()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
+        Assert.Equal(1400.5D, CDec(lobjCard.GetPerson_RateCard(12).Tables(0).Rows(0)("Rate")))
     End Sub
 End Class
