@@ -140,16 +140,6 @@ Partial Public Class clsXML_Old
                                             dblFloorAreaFSI = CDbl(objGrandChildNode.text)
                                         ElseIf strNodeAttribute = "FLOOR_BUA" Then
                                             dblFLoorAreaBUA = CDbl(objGrandChildNode.text)
-                                        ElseIf Trim(strFloorName) <> "" Then
-                                            dblTotalProp = 0
-                                            dblTotalCarpet = 0
-                                            dblTotalBUA = 0
-                                            dblTotalBalcony = 0
-                                            dblTotalTerrace = 0
-                                            dblFloorAreaFAR = 0
-                                            dblTotalSlab = 0
-                                            dblTotalLift = 0
-                                            dblTotalStair = 0
                                         End If
                                     Next
 
@@ -356,7 +346,7 @@ Partial Public Class clsXML_Old
         Next
         rsDataTable = Nothing
 
-        pvBldgCount = rsBuildingDetails.Rows.Count
+        pvBldgCount = rsOccupationDetails.Rows.Count
 
         rsOccupationDetails.TableName = "OCCUPATIONDETAILS"
         Dim returnValue As Data.DataSet = New DataSet()
@@ -503,7 +493,7 @@ Partial Public Class clsXML_Old
         Next
         rsDataTable = Nothing
 
-        pvBldgCount = rsBuildingDetails.Rows.Count
+        pvBldgCount = rsOccupationDetails.Rows.Count
 
         rsOccupationDetails.TableName = "OCCUPATIONDETAILS"
         Dim returnValue As Data.DataSet = New DataSet()
