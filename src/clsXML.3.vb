@@ -291,10 +291,8 @@ Partial Public Class clsXML
         ' This clears only the local alias; rsOccupationDetails keeps the rows and is what
         ' gets returned.
         tblOccupationDetails = Nothing
-        ' The count is read from rsBuildingDetails, not from the BUILDING elements walked
-        ' above. This method adds no rows to that table, so the value depends only on what the
-        ' table already holds. The caller receives it through the ByRef Object.
-        pvBldgCount = rsBuildingDetails.Rows.Count
+        ' The caller receives the number of occupation rows through the ByRef Object.
+        pvBldgCount = rsOccupationDetails.Rows.Count
         rsOccupationDetails.TableName = "OCCUPATIONDETAILS"
         readOccupationDetailsLORRETOR = New DataSet
         ' Tables.Add throws if the table already belongs to another DataSet, so
