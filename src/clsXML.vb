@@ -516,19 +516,6 @@ FoundNode:
                                                     End If
                                                 Next
 
-                                            Else
-                                                ' Any other child of FLOOR zeroes the area totals
-                                                ' gathered so far once a floor name is known, but
-                                                ' leaves liCounterForFlat alone. Flats listed before
-                                                ' such a child therefore still count as units, yet
-                                                ' add no area.
-                                                If Trim(lsFloorName) <> "" Then
-                                                    lfPropArea = 0
-                                                    lfCarpetArea = 0
-                                                    lfBuiltUpArea = 0
-                                                    lfBalconyArea = 0
-                                                    lfTotalTerraceArea = 0
-                                                End If
                                             End If
                                         Next
 
