@@ -512,18 +512,6 @@ SaveXML_Exit:
 
                                                     End Select
                                                 Next
-                                            Case Else
-                                                ' Any other child that comes after NAME wipes the
-                                                ' sums gathered so far on this floor, but not the
-                                                ' unit count. So the order of children inside FLOOR
-                                                ' changes the result.
-                                                If Trim(sFloorName) <> "" Then
-                                                    luctotalcoveredareaResi = 0.0
-                                                    luctotalcarpetareaResi = 0.0
-                                                    luctotalarea = 0.0
-                                                    luctotalbalconyarea = 0.0
-                                                    luctotalterracearea = 0.0
-                                                End If
                                         End Select
                                     Next
 
