@@ -356,15 +356,25 @@ Partial Public Class clsXML_Old
         'Creating Table ADOR with BLDG_DETAILS Node
         '---------------------------------------------------------------
         objDataRow = Nothing
+        Dim lsPlotSubUse As String = lsSubUseNew
         With rsBuildingDetails
             For Each objChildNode In objPlotDetailsNode.childNodes
                 Select Case UCase(objChildNode.nodeName)
                     Case "BLDG_DETAIL"
 
-                        ' No building variable is reset between BLDG_DETAIL nodes. A detail
-                        ' that omits a tag inherits the value from the previous detail, and
-                        ' the first detail can inherit BLDG_SUBUSE from PLOT_DETAILS because
-                        ' lsSubUseNew is shared.
+                        ' The building variables are reset for each BLDG_DETAIL node, so a
+                        ' detail that omits a tag does not inherit the previous detail's value.
+                        ' BLDG_SUBUSE falls back to the one of PLOT_DETAILS.
+                        lsTempName = Nothing : liPWpork = 0 : lsNAME_OF_PWORK = Nothing : lsFLOOR_NO = Nothing
+                        lsBldgUse = Nothing : lsSubUseNew = lsPlotSubUse : lsCOVERAGE = Nothing : lsHEIGHT = Nothing
+                        lsTERRACE = Nothing : lsLIFT = Nothing : lsNO_OF_TENEMNETS = Nothing : lsPROF_OFF = Nothing
+                        lsCOMM_FSI = Nothing : lsRESI_FSI = Nothing : lsIND_FSI = Nothing : lsSPECIAL_FSI = Nothing
+                        lsRESI_BAL = Nothing : lsCOMM_BAL = Nothing : lsIND_BAL = Nothing : lsSPECIAL_BAL = Nothing
+                        lsSTAIRCASE = Nothing : lsRESI_STAIR = Nothing : lsCOMM_STAIR = Nothing : lsIND_STAIR = Nothing : lsSPECIAL_STAIR = Nothing
+                        lsPASSAGE = Nothing : lsRESI_PASSAGE = Nothing : lsCOMM_PASSAGE = Nothing : lsIND_PASSAGE = Nothing : lsSPECIAL_PASSAGE = Nothing
+                        lsRESI_HARDSHIP = Nothing : lsCOMM_HARDSHIP = Nothing : lsIND_HARDSHIP = Nothing : lsSPECIAL_HARDSHIP = Nothing
+                        lsRESI_LIFTMACHINE = Nothing : lsCOMM_LIFTMACHINE = Nothing : lsIND_LIFTMACHINE = Nothing : lsSPECIAL_LIFTMACHINE = Nothing
+                        lsRESI_BASEMENT = Nothing : lsCOMM_BASEMENT = Nothing : lsIND_BASEMENT = Nothing : lsSPECIAL_BASEMENT = Nothing
                         For Each objChildNode1 In objChildNode.childNodes
                             lbIsNodeChanged = False
                             Select Case UCase(objChildNode1.nodeName)
@@ -519,16 +529,12 @@ Partial Public Class clsXML_Old
                                     Next
                                 ' Rows are written only when MARGIN is reached, using whatever
                                 ' values have been read so far. Tags that come after MARGIN
-                                ' inside the same BLDG_DETAIL do not reach these rows. They
-                                ' carry into the next detail's rows unless that detail sets
-                                ' them again. So NO_OF_PWORK and every building value must
-                                ' come before MARGIN.
+                                ' inside the same BLDG_DETAIL do not reach these rows. So
+                                ' NO_OF_PWORK and every building value must come before MARGIN.
                                 Case "MARGIN"
                                     ' When NO_OF_PWORK is 0 or non-numeric, liPWpork is 0 and
                                     ' this detail adds no row. The same happens when
-                                    ' NO_OF_PWORK is absent from the first detail. When it is
-                                    ' absent from a later detail, that detail keeps the
-                                    ' previous detail's count.
+                                    ' NO_OF_PWORK is absent from the detail.
                                     If liPWpork > 0 Then
                                         lsMARGIN = UCase(objChildNode1.nodeName)
                                         If lsMARGIN = "MARGIN" Then
