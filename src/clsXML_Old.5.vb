@@ -301,9 +301,8 @@ Partial Public Class clsXML_Old
         Dim objChildNode As IXMLDOMNode
         Dim objSubChildNode As IXMLDOMNode
         ' Only the first element named psNodeName is read, and any later element with the same tag
-        ' is ignored. objXML must already hold the loaded report and the tag must be present,
-        ' because item(0) gives Nothing when no element matches and the loop below then has no
-        ' node to walk.
+        ' is ignored. objXML must already hold the loaded report. When no element matches,
+        ' item(0) gives Nothing and the table is returned empty.
         objParentNode = objXML.getElementsByTagName(psNodeName).item(0)
         Dim lsID, lsName As String
         Dim lsSubChildNode As String
@@ -314,6 +313,7 @@ Partial Public Class clsXML_Old
         ' returned by an earlier call stays with its caller and is not cleared.
         CreateRecordSetDESCRETIONS()
         With rsDiscretion
+            If objParentNode IsNot Nothing Then
             For Each objChildNode In objParentNode.childNodes
                 ' Element names are upper-cased before comparing, so "Discretion" or "discretion"
                 ' also match. Only direct children are examined, and text or comment nodes are
@@ -362,6 +362,7 @@ Partial Public Class clsXML_Old
                     Next
                 End If
             Next
+            End If
         End With
 
         ' The returned table is the same object the field holds, so the caller's edits are seen by
