@@ -229,10 +229,11 @@ Partial Public Class clsXML
             ' If fewer matching elements exist, Item returns Nothing and the next line throws.
             oNode = oNodeList.Item(indexOfNode)
             oNode.SetAttribute(AttributeName, AttributeValue)
-            ' The result overwrites the file it was loaded from. Any failure above is caught and
-            ' ignored, leaving the file unchanged and the caller uninformed.
+            ' The result overwrites the file it was loaded from. Any failure above leaves the
+            ' file unchanged and is passed on to the caller.
             XmDoc1.Save(msXMLPath)
         Catch ex As Exception
+            Throw
         Finally
         End Try
 
