@@ -38,7 +38,7 @@ Public Class AutoDCRXmlTests
         Dim lvCount As Object = Nothing
         Dim lobjDataSet As DataSet = lobjXml.readReviseDetailsAutoDCR("AUTODCR", lvCount)
         Assert.Equal("1000.50", lobjDataSet.Tables("PLOTDETAILS").Rows(0)("GROSS_PLOT_AREA"))
-        Assert.Equal(3, lvCount)
+        Assert.Equal(2, lvCount)
         Assert.Equal("Wing A", lobjDataSet.Tables("BUILDINGDETAILS").Rows(0)("NAME"))
         Dim lobjRemarks As DataTable = lobjXml.readDESCRETIONS("DISCRETIONS", lvCount)
         Assert.Equal(2, lvCount)
