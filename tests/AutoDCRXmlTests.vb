@@ -84,7 +84,8 @@ Public Class AutoDCRXmlTests
     End Sub
 
     ''' <summary>Missing tags default, DEDUCTION tags match in upper case only, one row per margin entry
-    ''' with building values carried over, a blank margin ID keeps the last one.</summary>
+    ''' with its building's values, a blank margin ID keeps the last one, a building whose
+    ''' NO_OF_PWORK comes after its margins adds no row.</summary>
     <Fact>
     Public Sub ReviseDetailsMapPlotAndMarginRows()
         Dim lobjDataSet As DataSet = Loaded("AutoDCR.xml").readReviseDetailsAutoDCR("AUTODCR", Nothing)
@@ -92,12 +93,10 @@ Public Class AutoDCRXmlTests
         Assert.Equal(New Object() {"", "0", "40", "0", "7", "2"}, {lobjPlot("PLOT_STRUCTURE"), lobjPlot("TDR_AREA"),
             lobjPlot("DEDUCTION_DP_ROAD"), lobjPlot("DEDUCTION_OPEN_SPACE_AREA"), lobjPlot("ADDITION_DP_ROAD"), lobjPlot("RECHARGING_PIT")})
         Dim lobjRows As DataRowCollection = lobjDataSet.Tables("BUILDINGDETAILS").Rows
-        Assert.Equal(3, lobjRows.Count)
+        Assert.Equal(2, lobjRows.Count)
         Assert.Equal(New Object() {"M1", "4", "1.2", "0", "P1", "3", "1.5"}, {lobjRows(0)("ID"), lobjRows(0)("FLOOR_NO"),
             lobjRows(0)("RESI_FSI"), lobjRows(0)("COMM_FSI"), lobjRows(0)("NAME_OF_PWORK"), lobjRows(0)("FRONT"), lobjRows(0)("REAR")})
         Assert.Equal(New Object() {"M1", "2", DBNull.Value}, {lobjRows(1)("ID"), lobjRows(1)("SIDE1"), lobjRows(1)("FRONT")})
-        Assert.Equal(New Object() {"M3", "Wing B", "1", "15", "4"}, {lobjRows(2)("ID"), lobjRows(2)("NAME"),
-            lobjRows(2)("NO_OF_PWORK"), lobjRows(2)("HEIGHT"), lobjRows(2)("FRONT")})
     End Sub
 
     ''' <summary>Revise-case plot columns, a STAIRCASE of several children split per use, NO_OF_TENEMS
