@@ -67,8 +67,8 @@ Public Class AutoDCRXmlTests
         Dim lvCount As Object = Nothing
         Dim lobjDataSet As DataSet = lobjXml.readReviseDetailsAutoDCR("AUTODCR", lvCount)
         Assert.Equal("7", lobjDataSet.Tables("PLOTDETAILS").Rows(0)("ADDITION_DP_ROAD"))
-        Assert.Equal(3, lvCount)
-        Assert.Equal("Wing B", lobjDataSet.Tables("BUILDINGDETAILS").Rows(2)("NAME"))
+        Assert.Equal(2, lvCount)
+        Assert.Equal("Wing A", lobjDataSet.Tables("BUILDINGDETAILS").Rows(1)("NAME"))
         Assert.Equal(2, lobjXml.readDESCRETIONS("DISCRETIONS", lvCount).Rows.Count)
 
         lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
