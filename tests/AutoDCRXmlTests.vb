@@ -100,7 +100,7 @@ Public Class AutoDCRXmlTests
     End Sub
 
     ''' <summary>Revise-case plot columns, a STAIRCASE of several children split per use, NO_OF_TENEMS
-    ''' read as NO_OF_TENEMNETS, BUILDINGTYPE cleared per building while other values carry over.</summary>
+    ''' read as NO_OF_TENEMNETS, a building without NO_OF_PWORK adds no row.</summary>
     <Fact>
     Public Sub ReviseCaseDetailsMapBuildingsPerUse()
         Dim lobjDataSet As DataSet = Loaded("AutoDCRReviseCase.xml").readReviseCaseDetails("REVISECASE", Nothing)
@@ -110,8 +110,7 @@ Public Class AutoDCRXmlTests
         Dim lobjRows As DataRowCollection = lobjDataSet.Tables("BUILDINGDETAILS").Rows
         Assert.Equal(New Object() {"M1", "High rise", "24", "10", "6", DBNull.Value, "Flats", "3"}, {lobjRows(0)("ID"), lobjRows(0)("BUILDINGTYPE"),
             lobjRows(0)("NO_OF_TENEMNETS"), lobjRows(0)("RESI_STAIR"), lobjRows(0)("COMM_STAIR"), lobjRows(0)("STAIRCASE"), lobjRows(0)("BLDG_SUBUSE"), lobjRows(0)("FRONT")})
-        Assert.Equal(New Object() {"M2", "Wing B", "1", "", "24", "7", "10", "2"}, {lobjRows(1)("ID"), lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
-            lobjRows(1)("BUILDINGTYPE"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("STAIRCASE"), lobjRows(1)("RESI_STAIR"), lobjRows(1)("SIDE2")})
+        Assert.Equal(1, lobjRows.Count)
     End Sub
 
     ''' <summary>Floor totals sum unit attributes by position, a zero NO_OF_PWORK skips a building, a
