@@ -113,8 +113,9 @@ Public Class AutoDCRXmlTests
         Assert.Equal(1, lobjRows.Count)
     End Sub
 
-    ''' <summary>Floor totals sum unit attributes by position, a zero NO_OF_PWORK skips a building, a
-    ''' parking floor gets a placeholder row, LORRETOR units get TYPE codes by their group.</summary>
+    ''' <summary>Floor totals sum unit attributes by position, a comment after the units keeps them,
+    ''' a zero NO_OF_PWORK skips a building, a parking floor gets a placeholder row, LORRETOR units get
+    ''' TYPE codes by their group, the occupation readers count the rows they return.</summary>
     <Fact>
     Public Sub FloorReadersSumAndListUnits()
         Dim lobjXml As clsXML = Loaded("AutoDCRFloors.xml")
@@ -128,6 +129,7 @@ Public Class AutoDCRXmlTests
 
         Dim lobjUnits As DataRowCollection = lobjXml.readOccupationDetails("PBUILDINGSTRUC", lvCount).Tables("OCCUPATIONDETAILS").Rows
         Assert.Equal(4, lobjUnits.Count)
+        Assert.Equal(4, lvCount)
         Assert.Equal(New Object() {"Tower A", "B1", "Stilt Parking", "", "0"}, {lobjUnits(0)("NAME"), lobjUnits(0)("BUILDNAME"),
             lobjUnits(0)("FLOORNAME"), lobjUnits(0)("NO"), lobjUnits(0)("TYPE")})
         Assert.Equal(New Object() {"S1", "20", "2"}, {lobjUnits(3)("NO"), lobjUnits(3)("NETPROPAREA"), lobjUnits(3)("TYPE")})
@@ -136,11 +138,13 @@ Public Class AutoDCRXmlTests
         Assert.Equal(New Object() {"1", "L1", "100", "2", "3"}, {lobjFloor("BUILDINGNO"), lobjFloor("BuildingName"),
             lobjFloor("TOTALPROPAREA"), lobjFloor("TotalTerraceArea"), lobjFloor("TotalNoOFUnits")})
         lobjUnits = lobjXml.readOccupationDetailsLORRETOR("LORRETOR", lvCount).Tables(0).Rows
+        Assert.Equal(3, lvCount)
         Assert.Equal(New Object() {"1", "2", "3"}, {lobjUnits(0)("TYPE"), lobjUnits(1)("TYPE"), lobjUnits(2)("TYPE")})
         Assert.Equal("2", lobjUnits(0)("TerraceArea"))
     End Sub
 
-    ''' <summary>The older reader fills the stair, lift, BUA and FSI floor columns as clsXML does.</summary>
+    ''' <summary>The older reader fills the stair, lift, BUA and FSI floor columns as clsXML does, and
+    ''' counts the occupation rows it returns.</summary>
     <Fact>
     Public Sub XmlOldFloorTotalsMatchTheirTags()
         Dim lobjXml As New clsXML_Old
@@ -149,6 +153,9 @@ Public Class AutoDCRXmlTests
         Dim lobjFloor As DataRow = lobjXml.readBuildingDetails("PBUILDINGSTRUC", Nothing).Tables(0).Rows(1)
         Assert.Equal(New Object() {"145.5", "12", "4", "1.5", "157"}, {lobjFloor("TOTALPROPAREA"), lobjFloor("TotalStair"),
             lobjFloor("TotalLift"), lobjFloor("TotFSI"), lobjFloor("TotBUA")})
+        Dim lvCount As Object = Nothing
+        Assert.Equal(4, lobjXml.readOccupationDetails("PBUILDINGSTRUC", lvCount).Tables(0).Rows.Count)
+        Assert.Equal(4, lvCount)
     End Sub
 
     ''' <summary>Property-tax tables (building name from the second attribute, a row per flat child),
