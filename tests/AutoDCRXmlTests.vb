@@ -97,6 +97,17 @@ Public Class AutoDCRXmlTests
         Assert.Equal(New Object() {"M1", "4", "1.2", "0", "P1", "3", "1.5"}, {lobjRows(0)("ID"), lobjRows(0)("FLOOR_NO"),
             lobjRows(0)("RESI_FSI"), lobjRows(0)("COMM_FSI"), lobjRows(0)("NAME_OF_PWORK"), lobjRows(0)("FRONT"), lobjRows(0)("REAR")})
         Assert.Equal(New Object() {"M1", "2", DBNull.Value}, {lobjRows(1)("ID"), lobjRows(1)("SIDE1"), lobjRows(1)("FRONT")})
+
+        ' A second building that leaves out tags the first one gave gets the defaults.
+        lobjRows = Loaded("AutoDCRBuildings.xml").readReviseDetailsAutoDCR("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"M2", "Wing B", "1", "", "0", "0", "0", "", "4"}, {lobjRows(1)("ID"), lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
+        Dim lobjOld As New clsXML_Old
+        lobjOld.XMLFilePath = DataFile("AutoDCRBuildings.xml")
+        lobjOld.LoadXML()
+        lobjRows = lobjOld.readReviseDetailsAutoDCR("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"M2", "Wing B", "1", "", "0", "0", "0", "", "4"}, {lobjRows(1)("ID"), lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
     End Sub
 
     ''' <summary>Revise-case plot columns, a STAIRCASE of several children split per use, NO_OF_TENEMS
@@ -111,6 +122,18 @@ Public Class AutoDCRXmlTests
         Assert.Equal(New Object() {"M1", "High rise", "24", "10", "6", DBNull.Value, "Flats", "3"}, {lobjRows(0)("ID"), lobjRows(0)("BUILDINGTYPE"),
             lobjRows(0)("NO_OF_TENEMNETS"), lobjRows(0)("RESI_STAIR"), lobjRows(0)("COMM_STAIR"), lobjRows(0)("STAIRCASE"), lobjRows(0)("BLDG_SUBUSE"), lobjRows(0)("FRONT")})
         Assert.Equal(1, lobjRows.Count)
+
+        ' A second building that leaves out tags the first one gave gets none of its values, and
+        ' BLDG_SUBUSE falls back to the plot's.
+        lobjRows = Loaded("AutoDCRBuildings.xml").readReviseCaseDetails("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"Wing B", "1", DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, "Flats", "4"}, {lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
+        Dim lobjOld As New clsXML_Old
+        lobjOld.XMLFilePath = DataFile("AutoDCRBuildings.xml")
+        lobjOld.LoadXML()
+        lobjRows = lobjOld.readReviseCaseDetails("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"Wing B", "1", DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, "Flats", "4"}, {lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
     End Sub
 
     ''' <summary>Floor totals sum unit attributes by position, a comment after the units keeps them,
