@@ -44,6 +44,9 @@ Public Class AutoDCRXmlTests
         Assert.Equal(2, lvCount)
         Assert.Equal(New Object() {"D1", "Parking", "Car", "7", "Car spaces", "10", "12"}, lobjRemarks.Rows(0).ItemArray)
         Assert.Equal("0.0", lobjRemarks.Rows(1)("AUTODCRID"))
+        Assert.Equal(0, lobjXml.readDESCRETIONS("NODISCRETIONS", lvCount).Rows.Count)
+        Assert.Equal(0, lvCount)
+        Assert.ThrowsAny(Of Exception)(Sub() lobjXml.addAttribute("NOSUCHNODE", "Checked", "Y"))
 
         lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
         lobjXml.addNode("TDR_AREA", "12.5", "PLOT_DETAILS")
@@ -70,6 +73,9 @@ Public Class AutoDCRXmlTests
         Assert.Equal(2, lvCount)
         Assert.Equal("Wing A", lobjDataSet.Tables("BUILDINGDETAILS").Rows(1)("NAME"))
         Assert.Equal(2, lobjXml.readDESCRETIONS("DISCRETIONS", lvCount).Rows.Count)
+        Assert.Equal(0, lobjXml.readDESCRETIONS("NODISCRETIONS", lvCount).Rows.Count)
+        Assert.Equal(0, lvCount)
+        Assert.ThrowsAny(Of Exception)(Sub() lobjXml.addAttribute("NOSUCHNODE", "Checked", "Y"))
 
         lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
         lobjXml.RemoveNode("RECHARGING_PIT")
