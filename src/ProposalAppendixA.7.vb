@@ -35,8 +35,8 @@ Partial Public Class ProposalAppendixA
         ' The default window is the April-to-March financial year that holds today, e.g. from
         ' April 2024 to March 2025 it is 04/01/2024 to 03/31/2025; it is stored only when a new
         ' counter row is inserted.
-        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        dtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        dtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             ' With no row for the current window, a new counter starts at 1 and stores 1, so the
             ' next call returns 2.
@@ -64,9 +64,8 @@ Partial Public Class ProposalAppendixA
                 dtTo = Rs.Rows(0).Item(3)
                 'After the function completes the document no assignment  the current count in table(Proposal_Config) will update by adding ‘1’ to it.
                 sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE Type = " & piCategoryID
-                ' DeptID is always filtered here, even when it is -1; rows inserted without a
-                ' department store -1, so they still match.
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                ' DeptID is filtered as in the select, so the row the count was read from is updated.
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -134,8 +133,8 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        dtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        dtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
@@ -150,7 +149,7 @@ Partial Public Class ProposalAppendixA
                 dtTo = Rs.Rows(0).Item(3)
                 'After the function completes the document no assignment  the current count in table(Proposal_Config) will update by adding ‘1’ to it.
                 sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE LocId = 0 AND Type = " & piCategoryID
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -240,8 +239,8 @@ Partial Public Class ProposalAppendixA
         Dim DsData As Data.DataSet
         DsData = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSqlStr, "", Nothing, "TCDataSource", Nothing)
         Rs = DsData.Tables(0)
-        dtFrom = CDate("04/01/" & Year(Now) - IIf(Month(Now) < 4, 1, 0))
-        dtTo = CDate("03/31/" & Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0))
+        dtFrom = New DateTime(Year(Now) - IIf(Month(Now) < 4, 1, 0), 4, 1)
+        dtTo = New DateTime(Year(Now) + 1 - IIf(Month(Now) < 4, 1, 0), 3, 31)
         Try
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
@@ -256,7 +255,7 @@ Partial Public Class ProposalAppendixA
                 dtTo = Rs.Rows(0).Item(3)
                 'After the function completes the document no assignment  the current count in table(Proposal_Config) will update by adding ‘1’ to it.
                 sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE LocId = 0 AND Type = " & piCategoryID
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"
@@ -331,7 +330,7 @@ Partial Public Class ProposalAppendixA
             ' The default window runs from January 1 of this year to December 31 of the next, e.g.
             ' 01/01/2024 to 12/31/2025.
             dtFrom = CDate("01/01/" & Year(Now))
-            dtTo = CDate("12/31/" & Year(Now) + 1)
+            dtTo = New DateTime(Year(Now) + 1, 12, 31)
 
             If Rs.Rows.Count = 0 Then
                 lNewIncID = 1
@@ -345,8 +344,9 @@ Partial Public Class ProposalAppendixA
                 dtFrom = Rs.Rows(0).Item(2)
                 dtTo = Rs.Rows(0).Item(3)
 
-                sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE LocId = " & piZoneId & " AND Type = " & piCategoryID
-                sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
+                sSqlStr = "UPDATE Proposal_Config SET CurrentIncount = " & lNewIncID & " WHERE Type = " & piCategoryID
+                If Not piZoneId = 0 Then sSqlStr = sSqlStr & " AND LocId = " & piZoneId
+                If plDepartmentID <> -1 Then sSqlStr = sSqlStr & " AND DeptID = " & plDepartmentID
 
                 Select Case UCase(RALNETEC.DataAccess.clsDataAccessFunctions.GetDataSourceType())
                     Case "ORACLE"

@@ -95,6 +95,7 @@ Public Class ULCUS20a1
                 lUS20ts.Create()
             Next
         Catch ex As Exception
+            Throw
         End Try
 
     End Function
@@ -156,7 +157,7 @@ Public Class ULCUS20a1
                 lUS20ts.Create()
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -187,6 +188,7 @@ Public Class ULCUS20a1
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "getUS20a1Head", ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -215,7 +217,7 @@ Public Class ULCUS20a1
         BuildUpAreaSold = pyDataRow("BuildUpAreaSold")
     End Sub
     ''' <summary>
-    ''' Replaces the list in place. If the query fails, the list becomes Nothing.
+    ''' Replaces the list in place. If the query fails, the error is raised and the list is kept.
     ''' </summary>
     Public Function getULCUS20aTableScheme()
         Dim newULCUS20a1 As New ULCUS20a1TableScheme

@@ -38,12 +38,15 @@ Public Class AutoDCRXmlTests
         Dim lvCount As Object = Nothing
         Dim lobjDataSet As DataSet = lobjXml.readReviseDetailsAutoDCR("AUTODCR", lvCount)
         Assert.Equal("1000.50", lobjDataSet.Tables("PLOTDETAILS").Rows(0)("GROSS_PLOT_AREA"))
-        Assert.Equal(3, lvCount)
+        Assert.Equal(2, lvCount)
         Assert.Equal("Wing A", lobjDataSet.Tables("BUILDINGDETAILS").Rows(0)("NAME"))
         Dim lobjRemarks As DataTable = lobjXml.readDESCRETIONS("DISCRETIONS", lvCount)
         Assert.Equal(2, lvCount)
         Assert.Equal(New Object() {"D1", "Parking", "Car", "7", "Car spaces", "10", "12"}, lobjRemarks.Rows(0).ItemArray)
         Assert.Equal("0.0", lobjRemarks.Rows(1)("AUTODCRID"))
+        Assert.Equal(0, lobjXml.readDESCRETIONS("NODISCRETIONS", lvCount).Rows.Count)
+        Assert.Equal(0, lvCount)
+        Assert.ThrowsAny(Of Exception)(Sub() lobjXml.addAttribute("NOSUCHNODE", "Checked", "Y"))
 
         lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
         lobjXml.addNode("TDR_AREA", "12.5", "PLOT_DETAILS")
@@ -67,9 +70,12 @@ Public Class AutoDCRXmlTests
         Dim lvCount As Object = Nothing
         Dim lobjDataSet As DataSet = lobjXml.readReviseDetailsAutoDCR("AUTODCR", lvCount)
         Assert.Equal("7", lobjDataSet.Tables("PLOTDETAILS").Rows(0)("ADDITION_DP_ROAD"))
-        Assert.Equal(3, lvCount)
-        Assert.Equal("Wing B", lobjDataSet.Tables("BUILDINGDETAILS").Rows(2)("NAME"))
+        Assert.Equal(2, lvCount)
+        Assert.Equal("Wing A", lobjDataSet.Tables("BUILDINGDETAILS").Rows(1)("NAME"))
         Assert.Equal(2, lobjXml.readDESCRETIONS("DISCRETIONS", lvCount).Rows.Count)
+        Assert.Equal(0, lobjXml.readDESCRETIONS("NODISCRETIONS", lvCount).Rows.Count)
+        Assert.Equal(0, lvCount)
+        Assert.ThrowsAny(Of Exception)(Sub() lobjXml.addAttribute("NOSUCHNODE", "Checked", "Y"))
 
         lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
         lobjXml.RemoveNode("RECHARGING_PIT")
@@ -84,7 +90,8 @@ Public Class AutoDCRXmlTests
     End Sub
 
     ''' <summary>Missing tags default, DEDUCTION tags match in upper case only, one row per margin entry
-    ''' with building values carried over, a blank margin ID keeps the last one.</summary>
+    ''' with its building's values, a blank margin ID keeps the last one, a building whose
+    ''' NO_OF_PWORK comes after its margins adds no row.</summary>
     <Fact>
     Public Sub ReviseDetailsMapPlotAndMarginRows()
         Dim lobjDataSet As DataSet = Loaded("AutoDCR.xml").readReviseDetailsAutoDCR("AUTODCR", Nothing)
@@ -92,16 +99,25 @@ Public Class AutoDCRXmlTests
         Assert.Equal(New Object() {"", "0", "40", "0", "7", "2"}, {lobjPlot("PLOT_STRUCTURE"), lobjPlot("TDR_AREA"),
             lobjPlot("DEDUCTION_DP_ROAD"), lobjPlot("DEDUCTION_OPEN_SPACE_AREA"), lobjPlot("ADDITION_DP_ROAD"), lobjPlot("RECHARGING_PIT")})
         Dim lobjRows As DataRowCollection = lobjDataSet.Tables("BUILDINGDETAILS").Rows
-        Assert.Equal(3, lobjRows.Count)
+        Assert.Equal(2, lobjRows.Count)
         Assert.Equal(New Object() {"M1", "4", "1.2", "0", "P1", "3", "1.5"}, {lobjRows(0)("ID"), lobjRows(0)("FLOOR_NO"),
             lobjRows(0)("RESI_FSI"), lobjRows(0)("COMM_FSI"), lobjRows(0)("NAME_OF_PWORK"), lobjRows(0)("FRONT"), lobjRows(0)("REAR")})
         Assert.Equal(New Object() {"M1", "2", DBNull.Value}, {lobjRows(1)("ID"), lobjRows(1)("SIDE1"), lobjRows(1)("FRONT")})
-        Assert.Equal(New Object() {"M3", "Wing B", "1", "15", "4"}, {lobjRows(2)("ID"), lobjRows(2)("NAME"),
-            lobjRows(2)("NO_OF_PWORK"), lobjRows(2)("HEIGHT"), lobjRows(2)("FRONT")})
+
+        ' A second building that leaves out tags the first one gave gets the defaults.
+        lobjRows = Loaded("AutoDCRBuildings.xml").readReviseDetailsAutoDCR("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"M2", "Wing B", "1", "", "0", "0", "0", "", "4"}, {lobjRows(1)("ID"), lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
+        Dim lobjOld As New clsXML_Old
+        lobjOld.XMLFilePath = DataFile("AutoDCRBuildings.xml")
+        lobjOld.LoadXML()
+        lobjRows = lobjOld.readReviseDetailsAutoDCR("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"M2", "Wing B", "1", "", "0", "0", "0", "", "4"}, {lobjRows(1)("ID"), lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
     End Sub
 
     ''' <summary>Revise-case plot columns, a STAIRCASE of several children split per use, NO_OF_TENEMS
-    ''' read as NO_OF_TENEMNETS, BUILDINGTYPE cleared per building while other values carry over.</summary>
+    ''' read as NO_OF_TENEMNETS, a building without NO_OF_PWORK adds no row.</summary>
     <Fact>
     Public Sub ReviseCaseDetailsMapBuildingsPerUse()
         Dim lobjDataSet As DataSet = Loaded("AutoDCRReviseCase.xml").readReviseCaseDetails("REVISECASE", Nothing)
@@ -111,12 +127,24 @@ Public Class AutoDCRXmlTests
         Dim lobjRows As DataRowCollection = lobjDataSet.Tables("BUILDINGDETAILS").Rows
         Assert.Equal(New Object() {"M1", "High rise", "24", "10", "6", DBNull.Value, "Flats", "3"}, {lobjRows(0)("ID"), lobjRows(0)("BUILDINGTYPE"),
             lobjRows(0)("NO_OF_TENEMNETS"), lobjRows(0)("RESI_STAIR"), lobjRows(0)("COMM_STAIR"), lobjRows(0)("STAIRCASE"), lobjRows(0)("BLDG_SUBUSE"), lobjRows(0)("FRONT")})
-        Assert.Equal(New Object() {"M2", "Wing B", "1", "", "24", "7", "10", "2"}, {lobjRows(1)("ID"), lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
-            lobjRows(1)("BUILDINGTYPE"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("STAIRCASE"), lobjRows(1)("RESI_STAIR"), lobjRows(1)("SIDE2")})
+        Assert.Equal(1, lobjRows.Count)
+
+        ' A second building that leaves out tags the first one gave gets none of its values, and
+        ' BLDG_SUBUSE falls back to the plot's.
+        lobjRows = Loaded("AutoDCRBuildings.xml").readReviseCaseDetails("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"Wing B", "1", DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, "Flats", "4"}, {lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
+        Dim lobjOld As New clsXML_Old
+        lobjOld.XMLFilePath = DataFile("AutoDCRBuildings.xml")
+        lobjOld.LoadXML()
+        lobjRows = lobjOld.readReviseCaseDetails("AUTODCR", Nothing).Tables("BUILDINGDETAILS").Rows
+        Assert.Equal(New Object() {"Wing B", "1", DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, "Flats", "4"}, {lobjRows(1)("NAME"), lobjRows(1)("NO_OF_PWORK"),
+            lobjRows(1)("FLOOR_NO"), lobjRows(1)("HEIGHT"), lobjRows(1)("RESI_FSI"), lobjRows(1)("NO_OF_TENEMNETS"), lobjRows(1)("BLDG_SUBUSE"), lobjRows(1)("FRONT")})
     End Sub
 
-    ''' <summary>Floor totals sum unit attributes by position, a zero NO_OF_PWORK skips a building, a
-    ''' parking floor gets a placeholder row, LORRETOR units get TYPE codes by their group.</summary>
+    ''' <summary>Floor totals sum unit attributes by position, a comment after the units keeps them,
+    ''' a zero NO_OF_PWORK skips a building, a parking floor gets a placeholder row, LORRETOR units get
+    ''' TYPE codes by their group, the occupation readers count the rows they return.</summary>
     <Fact>
     Public Sub FloorReadersSumAndListUnits()
         Dim lobjXml As clsXML = Loaded("AutoDCRFloors.xml")
@@ -130,6 +158,7 @@ Public Class AutoDCRXmlTests
 
         Dim lobjUnits As DataRowCollection = lobjXml.readOccupationDetails("PBUILDINGSTRUC", lvCount).Tables("OCCUPATIONDETAILS").Rows
         Assert.Equal(4, lobjUnits.Count)
+        Assert.Equal(4, lvCount)
         Assert.Equal(New Object() {"Tower A", "B1", "Stilt Parking", "", "0"}, {lobjUnits(0)("NAME"), lobjUnits(0)("BUILDNAME"),
             lobjUnits(0)("FLOORNAME"), lobjUnits(0)("NO"), lobjUnits(0)("TYPE")})
         Assert.Equal(New Object() {"S1", "20", "2"}, {lobjUnits(3)("NO"), lobjUnits(3)("NETPROPAREA"), lobjUnits(3)("TYPE")})
@@ -138,11 +167,13 @@ Public Class AutoDCRXmlTests
         Assert.Equal(New Object() {"1", "L1", "100", "2", "3"}, {lobjFloor("BUILDINGNO"), lobjFloor("BuildingName"),
             lobjFloor("TOTALPROPAREA"), lobjFloor("TotalTerraceArea"), lobjFloor("TotalNoOFUnits")})
         lobjUnits = lobjXml.readOccupationDetailsLORRETOR("LORRETOR", lvCount).Tables(0).Rows
+        Assert.Equal(3, lvCount)
         Assert.Equal(New Object() {"1", "2", "3"}, {lobjUnits(0)("TYPE"), lobjUnits(1)("TYPE"), lobjUnits(2)("TYPE")})
         Assert.Equal("2", lobjUnits(0)("TerraceArea"))
     End Sub
 
-    ''' <summary>The older reader fills the stair, lift, BUA and FSI floor columns as clsXML does.</summary>
+    ''' <summary>The older reader fills the stair, lift, BUA and FSI floor columns as clsXML does, and
+    ''' counts the occupation rows it returns.</summary>
     <Fact>
     Public Sub XmlOldFloorTotalsMatchTheirTags()
         Dim lobjXml As New clsXML_Old
@@ -151,6 +182,9 @@ Public Class AutoDCRXmlTests
         Dim lobjFloor As DataRow = lobjXml.readBuildingDetails("PBUILDINGSTRUC", Nothing).Tables(0).Rows(1)
         Assert.Equal(New Object() {"145.5", "12", "4", "1.5", "157"}, {lobjFloor("TOTALPROPAREA"), lobjFloor("TotalStair"),
             lobjFloor("TotalLift"), lobjFloor("TotFSI"), lobjFloor("TotBUA")})
+        Dim lvCount As Object = Nothing
+        Assert.Equal(4, lobjXml.readOccupationDetails("PBUILDINGSTRUC", lvCount).Tables(0).Rows.Count)
+        Assert.Equal(4, lvCount)
     End Sub
 
     ''' <summary>Property-tax tables (building name from the second attribute, a row per flat child),

@@ -43,6 +43,8 @@ Public Class ConditionTests
         Assert.Equal(3, lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, pBOnlyParent:=True).Rows.Count)
         Assert.Equal(llSecond, CLng(lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, "2", psDescription:="Plinth").Rows(0)("ConditionID")))
         Assert.Equal("Plinth check", lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, psSortOnColumn:="CONDITIONS_SR_No", SortBy:=System.Windows.Forms.SortOrder.Descending).Rows(0)("Description"))
+        ' A last sort column that carries its own direction keeps it.
+        Assert.Equal("Plinth check", lobjMaster.GetLstOfConditions(MSTConditions.CategoryTypeEnum.IODCondition, psSortOnColumn:="CONDITIONS_SR_No DESC").Rows(0)("Description"))
         Assert.Equal(4, lobjMaster.GetLstOfHeadConditions("1, 4", pBOnlyParent:=True).Rows.Count)
         Assert.Equal(2, lobjMaster.GetMainCondition(MSTConditions.CategorySubTypeEnum.Commencement).Rows.Count)
         Dim lobjById As DataTable = lobjMaster.GetLstOfConditionsByConditionId(llFirst & "," & llSecond).Tables(0)
@@ -90,10 +92,14 @@ Public Class ConditionTests
         Assert.Equal(1, lobjFence.GetListOfAppPropConditions(901, plIsComplied:=ProposalConditions.IsCompliedEnum.Yes, psCATEGORYNAME:="Before commencement").Rows.Count)
         Assert.Equal(2, lobjFence.GetSubCategory(1).Rows.Count)
 
-        Call New BP_DiscretionCondition With {.ProposalID = 901, .DiscretionID = 5, .ConditionId = llFence, .Remarks = "Side margin relaxed"}.CreateProposalConditions()
+        Dim lobjDiscretion As New BP_DiscretionCondition With {.ProposalID = 901, .DiscretionID = 5, .ConditionId = llFence, .Remarks = "Side margin relaxed"}
+        lobjDiscretion.CreateProposalConditions()
+        lobjDiscretion.CompliedRemarks = "margin kept"
+        lobjDiscretion.Update()
         Dim lobjWithDiscretion As DataTable = lobjFence.GetListOfAppPropDiscretionConditions(901, 21)
         Assert.Equal(3, lobjWithDiscretion.Rows.Count)
         Assert.Equal(1, lobjWithDiscretion.Select("DESCRIPTION = 'Side margin relaxed'").Length)
+        Assert.Equal("margin kept", lobjWithDiscretion.Select("DESCRIPTION = 'Side margin relaxed'")(0)("CompliedRemarks"))
 
         lobjTrees.Delete()
         Assert.Equal(1, lobjFence.GetListOfProposalConditions(901).Rows.Count)

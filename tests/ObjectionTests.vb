@@ -88,9 +88,10 @@ Public Class ObjectionTests
     <Fact>
     Public Sub ObjectionMasterIsCreatedListedAndUpdated()
         Dim lobjMaster As New NT_ObjectionMaster With {.ObjectionDescription = "Fire NOC is older than six months"}
-        lobjMaster.CreateObjection()
+        Dim llObjectionID As Long = CLng(lobjMaster.CreateObjection())
         Dim lobjList As DataTable = lobjMaster.GetObjection()
         Assert.Equal(1, lobjList.Rows.Count)
+        Assert.Equal(llObjectionID, CLng(lobjList.Rows(0)("ObjectionID")))
         Assert.Equal("Fire NOC is older than six months", lobjList.Rows(0)("ObjectionDesciption"))
 
         lobjMaster.ObjectionID = lobjList.Rows(0)("ObjectionID")
@@ -131,6 +132,14 @@ Public Class ObjectionTests
         lobjHead.getNTObjectionHead(lobjRead.ObjHeadID)
         Assert.Equal("second scrutiny", lobjHead.Remarks2)
 
+        ' An update whose lines cannot be written leaves the head and its lines as they were.
+        lobjRead.Remarks2 = "third scrutiny"
+        lobjRead.NTObjectionDetails = Nothing
+        Assert.ThrowsAny(Of Exception)(Sub() lobjRead.Update())
+        Assert.Equal("extract still old", lobjRead.getHeadDetails(lobjRead.ObjHeadID).Tables(0).Rows.Cast(Of DataRow)().Single()("Remarks"))
+        lobjHead.getNTObjectionHead(lobjRead.ObjHeadID)
+        Assert.Equal("second scrutiny", lobjHead.Remarks2)
+
         Call New NTObjectionDetails With {.ObjHeadID = lobjRead.ObjHeadID}.Delete()
         Assert.Equal(0, lobjRead.getHeadDetails(lobjRead.ObjHeadID).Tables(0).Rows.Count)
     End Sub
@@ -139,7 +148,7 @@ Public Class ObjectionTests
     Public Sub ProposalIsCheckedAndItsObjectionsRecordedAndListed()
         AddObjectionMasters()
         AddLandRecords(401, #1/20/2024#, #1/20/2024#, "Ravi Patil", "Ravi Patil")
-        Dim lobjNOC As New NTFireNOC With {.ProposalID = 401, .FireNOCDate = #8/1/2024#}
+        Dim lobjNOC As New NTFireNOC With {.ProposalID = 401, .FireNOCDate = #6/1/2023#}
         lobjNOC.Save()
 
         Dim lobjEngine As New NT_Objections
@@ -153,11 +162,11 @@ Public Class ObjectionTests
         lobjHead.getNTObjectionHead(plProposalID:=401)
         Assert.Equal(43, CInt(lobjHead.NTObjectionDetails.Cast(Of NTObjectionDetails)().Single().ObjectionID))
 
-        ' Once the NOC is renewed a new run records nothing: the latest header comes back alone,
-        ' while the run's own list still holds every header this user raised.
-        lobjNOC.FireNOCDate = #7/1/2024#
+        ' Once the NOC is renewed a new run records nothing and returns nothing of the earlier
+        ' run: the latest header comes back alone, while the list still holds every header this user raised.
+        lobjNOC.FireNOCDate = #7/1/2023#
         lobjNOC.Save()
-        Assert.Equal(1, lobjEngine.CheckProposalforObjections(401, 9).Tables(0).Rows.Count)
+        Assert.Equal(0, lobjEngine.CheckProposalforObjections(401, 9).Tables(0).Rows.Count)
         lobjList = lobjEngine.GetObjectionList(401).Tables(0)
         Assert.Equal(-1, lobjList.Rows.Cast(Of DataRow)().Single()("ObjHeadIDChk"))
         Assert.Equal(0, lobjEngine.GetObjectionList(401, 24).Tables(0).Rows.Count)
@@ -166,12 +175,12 @@ Public Class ObjectionTests
     <Fact>
     Public Sub DocumentDatesAreCheckedAgainstTheInwardDate()
         AddObjectionMasters()
-        ' Six month boundaries from September to a March NOC pass; seven, to April, do not.
+        ' Six month boundaries from a March NOC to September pass; seven, from February, do not.
         ' An extract dated before InwardDate less six months is stale; one dated on that day is not.
         AddLandRecords(402, #9/15/2024#, #3/14/2024#, "Ravi Patil", "Ravi Patil")
-        Call New NTFireNOC With {.ProposalID = 402, .FireNOCDate = #3/31/2025#}.Save()
+        Call New NTFireNOC With {.ProposalID = 402, .FireNOCDate = #3/1/2024#}.Save()
         AddLandRecords(403, #9/15/2024#, #3/15/2024#, "Ravi Patil", "Ravi Patil")
-        Call New NTFireNOC With {.ProposalID = 403, .FireNOCDate = #4/1/2025#}.Save()
+        Call New NTFireNOC With {.ProposalID = 403, .FireNOCDate = #2/29/2024#}.Save()
 
         Assert.Equal({1}, Raise(402))
         Assert.Equal({43}, Raise(403))
@@ -198,8 +207,8 @@ Public Class ObjectionTests
         AddProposal(407, #1/20/2024#)
         Attach(407, 24)
         Attach(407, 55)
-        Call New NTFireNOC With {.ProposalID = 407, .FireNOCDate = #10/1/2024#}.Save()
-        Call New NTWaterPortabilityReport With {.ProposalID = 407, .ReportDate = #10/1/2024#}.Save()
+        Call New NTFireNOC With {.ProposalID = 407, .FireNOCDate = #6/1/2023#}.Save()
+        Call New NTWaterPortabilityReport With {.ProposalID = 407, .ReportDate = #6/1/2023#}.Save()
 
         Assert.Equal({43, 54}, Raise(407))
     End Sub
@@ -249,6 +258,11 @@ Public Class ObjectionTests
         ' DP asks for the title search at any area and no D. P. Opinion; the other-type check adds its letter.
         Assert.Equal({"Development Zoning Map.", "Title Search Report.", "Allotment Letter of Society.", "Letter of intent."},
                      Messages(lobjCheck.CheckVerifyDocument(502)))
+        ' A BP renewal on a TP-scheme plot without the D. P. Opinion lists it once.
+        AddProposal(503, #6/1/2024#, "BP", 300)
+        Run("UPDATE ELLANO_TemplateProposals SET CaseType = '5' WHERE ProposalID = 503")
+        lobjPlot.SavePlotCheckList(503, ProposalAppendixA.PlotDetailsCheckList.IsPlotUnderTPScheme, 1)
+        Assert.Equal(1, Messages(lobjCheck.CheckVerifyDocument(503)).Count(Function(s) s = "D. P. Opinion."))
     End Sub
 
     <Fact>

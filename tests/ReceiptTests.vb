@@ -142,6 +142,21 @@ Public Class ReceiptTests
         Assert.Equal("DD-2", Column(lobjDD, "InstrumentNo"))
         Assert.Equal(1100.0, CDbl(lobjDD.Rows(0)("Amount")))
         Assert.Equal("1", Column(lobjLoaded.GetDetailByChallanId(llChallan, piReceiptID:=32), "PaymentMode"))
+
+        ' Fractional amounts saved and updated under a comma-decimal culture keep their values.
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Call New Receipts_PaySummary With {.ReceiptID = 33, .ChallanID = CInt(llChallan), .PaymentMode = clsEnums.enPaymentMode.Cash,
+                .Amount = 250.75, .ReceiptDate = #3/17/2024#}.Save()
+            lobjLoaded.Amount = 1100.5
+            lobjLoaded.Update()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
+        Assert.Equal(250.75, CDbl(lobjLoaded.GetDetailByChallanId(llChallan, piReceiptID:=33).Rows(0)("Amount")))
+        lobjLoaded.GetDetailById(lobjLoaded.ID)
+        Assert.Equal(1100.5, lobjLoaded.Amount)
     End Sub
 
     <Fact>
@@ -300,9 +315,16 @@ Public Class ReceiptTests
         ' One row gives one object, two rows an array of them.
         Dim lobjOne As LORRETORReconChallan = lobjLoaded.GetReconciliationChallanRecord(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalID, 8)
         Assert.Equal(750.0, lobjOne.ChallanAmount)
+        ' Inside the caller's transaction the update leaves the commit to the caller, so the caller's rollback undoes it.
+        Dim lbOuter As Boolean = RALNETEC.DataAccess.clsDataAccessFunctions.BeginTrans("DataSource")
+        lobjOne.ChallanAmount = 900
+        lobjOne.UpdateReconciliationChallan(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalIDwithChallanID, 8, 81)
+        RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(lbOuter, "DataSource")
+        Assert.Equal(750.0, CDbl(Run("SELECT ChallanAmount FROM ELLANO_RECONCILCHALLAN WHERE ChallanId = 81")))
         Dim lobjSecond As New LORRETORReconChallan With {.ChallanId = 82, .ProposalID = 8, .ChallanNo = "L/82", .PaymentDate = #3/6/2024#}
         lobjSecond.CreateReconciliationChallan()
         Dim lobjMany As LORRETORReconChallan() = lobjLoaded.GetReconciliationChallanRecord(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalID, 8)
+        Assert.Equal(2, lobjMany.Length)
         Assert.Equal("L/81,L/82", String.Join(",", lobjMany.Where(Function(o) o IsNot Nothing).OrderBy(Function(o) o.ChallanId).Select(Function(o) o.ChallanNo)))
     End Sub
 

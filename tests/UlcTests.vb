@@ -76,7 +76,7 @@ Public Class UlcTests
         lobjUS19.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 3, .Area = 420.25})
         lobjUS19.ULCUS84.Add(New ULCUS84Details With {.SurplusArea = 99})
         lobjUS19.ULDData.Add(New NTULDDATA With {.CaseNo = "ULD/7", .ULDYear = 1998, .Name = "R. Joshi", .Village = "Baner", .SGatNo = "22", .Area = "1.2 H", .ULCDocID = 31})
-        lobjUS19.create()
+        Assert.Equal(lobjUlc.ULCID, CLng(lobjUS19.create()))
         Assert.True(lobjUS19.ULCOrderID > 0)
         Assert.Equal(0, Count("NT_US84Details"))
         Dim lobjDoc As NTULDDATA = New NTULDDATA().GetULDDataByID(31)
@@ -112,10 +112,12 @@ Public Class UlcTests
         Dim lobj19 As ULCUS19Detail = lobjRead19.ULCUS19(0)
         Assert.Equal(420.25, lobj19.Area)
         lobj19.Exemptions = 4
+        lobj19.Area = 430.5
         lobjRead19.Update()
         Dim lobjCheck As New ULCUS19Detail
         lobjCheck.GetULCUS19ByID(lobjRead19.ULCOrderID)
         Assert.Equal(4, lobjCheck.Exemptions)
+        Assert.Equal(430.5, lobjCheck.Area)
         lobjRead19.Delete()
         lobjRead.Delete()
         Assert.Equal(0, Count("NT_ULCOrder"))
@@ -126,7 +128,7 @@ Public Class UlcTests
     <Fact>
     Public Sub Section22OrderLoadsItsSection19Detail()
         Dim lobjOrder As New NTULCORDERTMC With {.ULCID = 41, .UnderSection = NTULCORDERTMC.ULCUnderSection.US22, .OrderNo = "ULC/22/1", .Remarks = ""}
-        lobjOrder.create()
+        Assert.Equal(41L, CLng(lobjOrder.create()))
         Dim lobjDetail As New ULCUS19DetailCALRERA With {.ULCOrderID = lobjOrder.ULCOrderID, .Exemptions = 2, .Area = 88}
         lobjDetail.Create()
 
