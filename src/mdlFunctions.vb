@@ -67,6 +67,7 @@ Module mdlFunctions
         Catch lerrException As Exception
 
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORProposal", "GetNextId", lerrException.Message)
+            Throw
 
         Finally
 
