@@ -243,23 +243,11 @@ Module modEvaluationExpression
         e_nxt()
     End Sub
     ''' <summary>
-    ''' Cuts the text at "." and adds 1: 2.3 gives 3 and 4 stays 4, but -2.3 gives -1 and 1.5E+20
-    ''' gives 2. CStr and CDbl follow the current culture, so where the decimal separator is not "."
-    ''' the value comes back unchanged.
+    ''' Returns the smallest whole number not less than the value: 2.3 gives 3, 4 stays 4, -2.3
+    ''' gives -2 and 1.5E+20 stays 1.5E+20. The result does not depend on the current culture.
     ''' </summary>
     Public Function roundUp(ByVal dblValue As Double) As Double
-        On Error GoTo roundUp_error
-        Dim rPos As Long
-        rPos = InStr(1, CStr(dblValue), ".", CompareMethod.Text)
-        If rPos > 0 Then
-            roundUp = CDbl(Left(CStr(dblValue), rPos)) + 1
-        Else
-            roundUp = dblValue
-        End If
-        Exit Function
-roundUp_error:
-        ' On a conversion failure a message box is shown and the function returns 0.
-        MsgBox(Err.Description, vbInformation, "Round Up")
+        roundUp = Math.Ceiling(dblValue)
     End Function
 
 End Module
