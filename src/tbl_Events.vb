@@ -97,6 +97,7 @@ Public Class tbl_Events
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "tbl_Events", "Save", ex.Message)
+            Throw
         Finally
 
         End Try
@@ -117,6 +118,7 @@ Public Class tbl_Events
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS", "tbl_Events", "Update", ex.Message)
+            Throw
         Finally
             sSource = Nothing
         End Try
@@ -135,6 +137,7 @@ Public Class tbl_Events
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS", "tbl_Events", "GetEventList", ex.Message)
+            Throw
         Finally
             oDs = Nothing
         End Try
