@@ -29,8 +29,7 @@ Partial Public Class clsXML_Old
         On Error GoTo LoadXML_Err
 
         ' addNode, RemoveNode and SaveXML do nothing until this flag is set.
-        mbFileExists = True
-        objXML.load(msXMLPath)
+        mbFileExists = objXML.load(msXMLPath)
         Exit Function
 
 LoadXML_Err:
@@ -150,10 +149,12 @@ LoadXML_Err:
                             If pbIsChild = True Then
                                 If (newParentNode.childNodes.item(iLoop).attributes.item(0).text = psID) Then
                                     iCnt = 1
+                                    newNode = newParentNode.childNodes.item(iLoop)
                                 End If
                             Else
                                 If (newParentNode.attributes.item(0).text = psID) Then
                                     iCnt = 1
+                                    newNode = newParentNode.childNodes.item(iLoop)
                                 End If
                             End If
                         Else
@@ -203,7 +204,7 @@ LoadXML_Err:
                         newParentNode = objRoot.getElementsByTagName(psParentNode).item(0)
 
                         If psParentNodeOfParent <> "NA" Then
-                            MsgBox(parentOfParentNode.nodeName)
+                            Debug.Print(parentOfParentNode.nodeName)
                         End If
 
                         ' Picks the psParentNode whose first attribute equals psID. If none
@@ -243,10 +244,9 @@ LoadXML_Err:
                 End If
             End If
         Else
-            ' An existing node is updated by name alone: the first element with this name
-            ' anywhere in the scope gets the text. That may not be the one found under the
-            ' matched parent.
-            newNode = objRoot.getElementsByTagName(psNodeName).item(0)
+            ' An existing node matched by ID is updated where it was found. Otherwise the
+            ' first element with this name anywhere in the scope gets the text.
+            If newNode Is Nothing Then newNode = objRoot.getElementsByTagName(psNodeName).item(0)
             newNode.text = psNodeText
         End If
         Exit Function
@@ -321,10 +321,13 @@ RemoveNode_Err:
             GoTo SaveXML_Exit
         End If
 
-        ' Overwrites the same path that was loaded. Save errors are swallowed.
+        ' Overwrites the same path that was loaded. Returns True once saved and False when
+        ' the save raises.
         objXML.save(msXMLPath)
+        SaveXML = True
         Exit Function
 SaveXML_Err:
+        SaveXML = False
 SaveXML_Exit:
     End Function
 
