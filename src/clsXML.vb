@@ -30,10 +30,9 @@ Partial Public Class clsXML
 
     Public Function LoadXML()
         Try
-            ' The flag is set before the load and stays True even if the load raises. addNode,
-            ' RemoveNode and SaveXML rely only on this flag.
-            mbFileExists = True
-            objXML.load(msXMLPath)
+            ' addNode, RemoveNode and SaveXML rely only on this flag, which is False when the
+            ' file can't be read or parsed.
+            mbFileExists = objXML.load(msXMLPath)
         Catch ex As Exception
         Finally
         End Try
@@ -151,10 +150,12 @@ Partial Public Class clsXML
                                     ' here, and the whole call does nothing.
                                     If lIXMLTmpNode.childNodes.item(liSubCounter).attributes.item(0).text = psID Then
                                         lbFound = 1
+                                        lIXMLNode = lIXMLTmpNode.childNodes.item(liSubCounter)
                                     End If
                                 Else
                                     If lIXMLTmpNode.attributes.item(0).text = psID Then
                                         lbFound = 1
+                                        lIXMLNode = lIXMLTmpNode.childNodes.item(liSubCounter)
                                     End If
                                 End If
                             Else
@@ -209,7 +210,7 @@ Partial Public Class clsXML
                     If psID <> "NA" And pbIsChild = False Then
                         lIXMLParentNode = objRoot.getElementsByTagName(psParentNode).item(0)
                         If psParentNodeOfParent <> "NA" Then
-                            MsgBox(liXMLTmpParentNodeOfParent.nodeName)
+                            Debug.Print(liXMLTmpParentNodeOfParent.nodeName)
                         End If
                         ' The parent is the element whose first attribute equals psID. If none
                         ' matches, the first psParentNode element from above is kept.
@@ -251,7 +252,8 @@ FoundNode:
             Else
                 'modified ON 27/AUG/2004 for AMC
                 'It will search even if the node is exist and update data
-                lIXMLNode = objRoot.getElementsByTagName(psNodeName).item(0)
+                ' A node matched by ID is updated where it was found.
+                If lIXMLNode Is Nothing Then lIXMLNode = objRoot.getElementsByTagName(psNodeName).item(0)
                 lIXMLNode.text = psNodeText
 
             End If
@@ -335,11 +337,12 @@ FoundNode:
     Public Function SaveXML()
         Try
             If Not mbFileExists Then Exit Function
-            ' Writes back to the same path it was loaded from. Failures are swallowed, and the
-            ' caller gets no result.
+            ' Writes back to the same path it was loaded from. Returns True once saved and
+            ' False when the save raises.
             objXML.save(msXMLPath)
-
+            SaveXML = True
         Catch ex As Exception
+            SaveXML = False
         Finally
         End Try
 
