@@ -79,13 +79,18 @@ Public Class AutoDCRXmlTests
 
         lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
         lobjXml.RemoveNode("RECHARGING_PIT")
-        lobjXml.SaveXML()
+        lobjXml.addNode("REMARK", "checked", "DISCRETION", "Scooter", True)
+        lobjXml.addNode("NOTE", "n1", "DISCRETION", "D2", False, "DISCRETIONS")
+        Assert.True(lobjXml.SaveXML())
 
         Dim lobjReloaded As New clsXML_Old
         lobjReloaded.XMLFilePath = lsPath
         lobjReloaded.LoadXML()
         Dim lobjPlot As DataRow = lobjReloaded.readReviseDetailsAutoDCR("AUTODCR", lvCount).Tables("PLOTDETAILS").Rows(0)
         Assert.Equal(New Object() {"R2", "0"}, {lobjPlot("ZONE"), lobjPlot("RECHARGING_PIT")})
+        Dim lobjDoc As New XmlDocument
+        lobjDoc.Load(lsPath)
+        Assert.Equal(New String() {"", "checked", "n1"}, lobjDoc.SelectNodes("//REMARK | //DISCRETION[@ID='D2']/NOTE").Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray())
         File.Delete(lsPath)
     End Sub
 
@@ -220,9 +225,10 @@ Public Class AutoDCRXmlTests
         Assert.Equal(4, CInt(New clsXML_Old().GetEnumValues(2, "residential")))
     End Sub
 
-    ''' <summary>A node with an ID goes under the parent whose first attribute is that ID; with
-    ''' rootName and InsertBefore a root-level node goes before the named child; pbIsChild adds an
-    ''' element carrying the ID as its attribute under the first parent.</summary>
+    ''' <summary>A node with an ID goes under the parent whose first attribute is that ID, and an
+    ''' existing one is updated there; with rootName and InsertBefore a root-level node goes before
+    ''' the named child; pbIsChild adds an element carrying the ID as its attribute under the first
+    ''' parent.</summary>
     <Fact>
     Public Sub AddNodePlacesNewNodes()
         Dim lsPath As String = DataFile("AutoDCR.xml", True)
@@ -230,17 +236,19 @@ Public Class AutoDCRXmlTests
         lobjXml.XMLFilePath = lsPath
         lobjXml.LoadXML()
         lobjXml.addNode("NOTE", "n1", "DISCRETION", "D2")
+        lobjXml.addNode("NOTE", "n0", "DISCRETION", "D1")
+        lobjXml.addNode("NOTE", "n2", "DISCRETION", "D2")
         lobjXml.addNode("REMARK", "", "DISCRETION", "Lift", True)
         lobjXml.rootName = "DISCRETIONS"
         lobjXml.InsertBefore = "DISCRETION"
         lobjXml.addNode("SUMMARY", "s1")
-        lobjXml.SaveXML()
+        Assert.True(lobjXml.SaveXML())
 
         Dim lobjDoc As New XmlDocument
         lobjDoc.Load(lsPath)
         Dim lobjDiscretions As XmlNode = lobjDoc.DocumentElement("DISCRETIONS")
         Assert.Equal(New String() {"DISCRETION", "SUMMARY", "DISCRETION"}, lobjDiscretions.ChildNodes.Cast(Of XmlNode).Select(Function(n) n.Name).ToArray())
-        Assert.Equal("n1", lobjDiscretions.LastChild("NOTE").InnerText)
+        Assert.Equal(New String() {"n0", "n2"}, {lobjDiscretions.FirstChild("NOTE").InnerText, lobjDiscretions.LastChild("NOTE").InnerText})
         Assert.Equal("Lift", lobjDiscretions.FirstChild.LastChild.Attributes("Name").Value)
         File.Delete(lsPath)
     End Sub

@@ -79,7 +79,7 @@ Public Class ChargesTests
         Dim ldValue As Double
         Dim lobjCases As New Dictionary(Of String, Double) From {
             {"2+3*4", 14}, {"10-3-2", 5}, {"-2^2", -4}, {"(1+2)*3", 9}, {"7\2", 3}, {"7 mod 4", 3}, {"2^3^2", 64},
-            {"1<2 and 3<4", -1}, {"2>3 or 0", 0}, {"not 0", -1}, {"250 >= 250", -1}, {"ceiling(2.3)", 3}, {"int(2.7) + abs(-4)", 6}}
+            {"1<2 and 3<4", -1}, {"2>3 or 0", 0}, {"not 0", -1}, {"250 >= 250", -1}, {"ceiling(2.3)", 3}, {"ceiling(-2.3)", -2}, {"int(2.7) + abs(-4)", 6}}
         For Each lobjCase In lobjCases
             Assert.Equal(-1, e_eval(lobjCase.Key, ldValue))
             Assert.Equal(lobjCase.Value, ldValue)
