@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J07: allocation policies and their member groups (round-robin rounds, random pick), post-wise
+''' Allocation policies and their member groups (round-robin rounds, random pick), post-wise
 ''' allotment counters and the stays of a file at a post, run against the database stand-in.
 ''' </summary>
 Public Class AllocationTests

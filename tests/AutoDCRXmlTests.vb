@@ -4,7 +4,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J33: AutoDCR drawing-scrutiny XML read into DataTables and edited (clsXML, clsXML_Old), over the
+''' AutoDCR drawing-scrutiny XML read into DataTables and edited (clsXML, clsXML_Old), over the
 ''' MSXML2 stand-in, with the small drawings in tests/Data.
 ''' </summary>
 Public Class AutoDCRXmlTests

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J15: the budget-head masters (B_MstBudgetHeads and the older BPTMC_BudgetMaster), the GL/fund codes of a head
+''' The budget-head masters (B_MstBudgetHeads and the older BPTMC_BudgetMaster), the GL/fund codes of a head
 ''' per office (B_MstBudHeadOfficeCodes) and the bank master (BPMST_BankMaster).
 ''' </summary>
 Public Class BudgetMasterTests

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J19: proposed buildings, their floors and units, and the services each building needs, run through the
+''' Proposed buildings, their floors and units, and the services each building needs, run through the
 ''' library's classes against the database stand-in.
 ''' </summary>
 Public Class BuildingTests

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J17: sanction, commencement and plinth certificates of a proposal and the figures of its previous sanction
+''' Sanction, commencement and plinth certificates of a proposal and the figures of its previous sanction
 ''' (buildings and floors), run through the library's classes against the database stand-in. Every date is fixed,
 ''' so no test depends on the run date.
 ''' </summary>

@@ -2,8 +2,8 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' Group J11: challans (B_ProposalChallans), their budget heads (B_ProposalChallanHeads) and the head-wise
-''' split of a receipt (B_ChallanReceiptHeads); group J12: instalment schedules (B_ProposalChPaySch, B_ProposalChPaySchItems).
+''' Challans (B_ProposalChallans), their budget heads (B_ProposalChallanHeads) and the head-wise
+''' split of a receipt (B_ChallanReceiptHeads); instalment schedules (B_ProposalChPaySch, B_ProposalChPaySchItems).
 ''' </summary>
 Public Class ChallanTests
 

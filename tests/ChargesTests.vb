@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Group J10: the rule-driven charge calculators (CALRERA, LORRETOR), the expression evaluator
+''' The rule-driven charge calculators (CALRERA, LORRETOR), the expression evaluator
 ''' they use, and the fee-input and challan-area records.
 ''' </summary>
 Public Class ChargesTests

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J38: citizen interaction (complaints, proposal feedback, public notices, meetings, events), run through
+''' Citizen interaction (complaints, proposal feedback, public notices, meetings, events), run through
 ''' the library's classes against the database stand-in.
 ''' </summary>
 Public Class CitizenTests

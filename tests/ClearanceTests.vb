@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J28: the clearance sub-application heads of a proposal (fire, water and its connections, trees,
+''' The clearance sub-application heads of a proposal (fire, water and its connections, trees,
 ''' property tax, land acquisition, the NOC form and its utility connections), run through the
 ''' library's classes against the database stand-in.
 ''' </summary>

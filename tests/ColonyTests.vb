@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J21: the colony / layout register, the plots inside colonies with their history, and colony rates,
+''' The colony / layout register, the plots inside colonies with their history, and colony rates,
 ''' run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class ColonyTests

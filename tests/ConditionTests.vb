@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J09: the master list of approval conditions, the conditions attached to a proposal, and the
+''' The master list of approval conditions, the conditions attached to a proposal, and the
 ''' discretions (groups, conditions, concessions, rule status) run through the library's classes
 ''' against the database stand-in.
 ''' </summary>

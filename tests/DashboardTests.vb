@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J04: the proposal inbox and worklists (message reads, proposal lists with filters, pending work),
+''' The proposal inbox and worklists (message reads, proposal lists with filters, pending work),
 ''' the office-hours inward date, the dashboard counts over the VW_* views and the cumulative state report,
 ''' run against the database stand-in.
 ''' </summary>

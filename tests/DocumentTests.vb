@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J29: the required-document checklist, its attachments, verification list, misc documents, general
+''' The required-document checklist, its attachments, verification list, misc documents, general
 ''' forms and affidavits, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class DocumentTests

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J32: site-inspection policies, their stages, and the inspections scheduled for a proposal, run through
+''' Site-inspection policies, their stages, and the inspections scheduled for a proposal, run through
 ''' the library's classes against the database stand-in.
 ''' </summary>
 Public Class InspectionPolicyTests

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J25: land records of a proposal (7/12 extract, property card, mutation, tax clearance and plot extracts),
+''' Land records of a proposal (7/12 extract, property card, mutation, tax clearance and plot extracts),
 ''' head and child levels, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class LandRecordTests

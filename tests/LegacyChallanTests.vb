@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J14: legacy challans, the CALRERA kind (BPTMC_* tables) and the LORRETOR kind (ELLANO_* tables), with their
+''' Legacy challans, the CALRERA kind (BPTMC_* tables) and the LORRETOR kind (ELLANO_* tables), with their
 ''' budget-head amounts, run through the library's classes against the database stand-in. Every date is fixed,
 ''' so no test depends on the run date.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' Group J02: the legacy proposal (ELLANO_TemplateProposals) with its annexures A1/A2/B/C and the
+''' The legacy proposal (ELLANO_TemplateProposals) with its annexures A1/A2/B/C and the
 ''' non-technical summary. Every wide record is filled with a distinct value per property, stored,
 ''' loaded into a fresh object and compared property by property, then changed and compared again.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J37: lookup masters (BP_Misc, proposal masters, circulars, survey numbers), organisation enum
+''' Lookup masters (BP_Misc, proposal masters, circulars, survey numbers), organisation enum
 ''' configuration and location mappings, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class LookupTests

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J30: the objection engine, objection masters, heads and lines, the document and site-visit verification
+''' The objection engine, objection masters, heads and lines, the document and site-visit verification
 ''' messages, the PELNETIX objection checklist and public objections on a permit, run through the library's
 ''' classes against the database stand-in.
 ''' </summary>

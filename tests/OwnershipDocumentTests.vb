@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J27: the ownership documents, planning opinions, orders and letters of a proposal, each saved, loaded
+''' The ownership documents, planning opinions, orders and letters of a proposal, each saved, loaded
 ''' back, changed and saved again through the library's classes against the database stand-in; the
 ''' demarcation and development-zone forms with their detail lines.
 ''' </summary>

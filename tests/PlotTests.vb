@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J20: plots of a proposal, their extension and site-verification records, plot areas by source document, roads and
+''' Plots of a proposal, their extension and site-verification records, plot areas by source document, roads and
 ''' geo-coordinates, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class PlotTests

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J05: proposal status, stages, actions, inward/outward register, printing and backup tracking, run
+''' Proposal status, stages, actions, inward/outward register, printing and backup tracking, run
 ''' through the library's classes against the database stand-in.
 ''' </summary>
 Public Class ProposalStatusTests

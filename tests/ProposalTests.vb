@@ -3,7 +3,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' Group J01: the proposal master record (B_ProjectDetails) and its proposal-level child records.
+''' The proposal master record (B_ProjectDetails) and its proposal-level child records.
 ''' </summary>
 Public Class ProposalTests
 

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J13: receipts against challans (B_ProposalChallanReceipt), how a receipt was paid (Receipts_PaySummary), online
+''' Receipts against challans (B_ProposalChallanReceipt), how a receipt was paid (Receipts_PaySummary), online
 ''' payment attempts and their reports (B_OnlinePaymentDetails), and the bank reconciliation of the older CALRERA
 ''' (BPTMC_ReconcilChallan) and LORRETOR (ELLANO_RECONCILCHALLAN) challans.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J35: registration of firms, developers and draftsmen, architect history and a person's registration
+''' Registration of firms, developers and draftsmen, architect history and a person's registration
 ''' history, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class RegistrationTests

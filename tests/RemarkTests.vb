@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J08: scrutiny note-sheets, department, document and utility remarks, remark history and
+''' Scrutiny note-sheets, department, document and utility remarks, remark history and
 ''' rejections, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class RemarkTests

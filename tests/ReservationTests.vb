@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J22: development-plan reservation types (with their duplicate checks) and the reserved plots of
+''' Development-plan reservation types (with their duplicate checks) and the reserved plots of
 ''' each type, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class ReservationTests

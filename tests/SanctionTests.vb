@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J16: sanctioned plot, building, use, floor, unit and room data and the GIFT/global sanction figures, run through
+''' Sanctioned plot, building, use, floor, unit and room data and the GIFT/global sanction figures, run through
 ''' the library's classes against the database stand-in.
 ''' </summary>
 Public Class SanctionTests

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' Group J03: document serial numbers from Proposal_Config (ProposalAppendixA.getDocumentSerialNo* variants)
+''' Document serial numbers from Proposal_Config (ProposalAppendixA.getDocumentSerialNo* variants)
 ''' and the ClassIdentity / daily token counters. The clock is Now: fixed-period rows give fixed years,
 ''' new periods are checked against the current year.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J18: the master layout of signature / image / text boxes per certificate type, and its copy onto a
+''' The master layout of signature / image / text boxes per certificate type, and its copy onto a
 ''' proposal's certificate, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class SignerTests

@@ -2,7 +2,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J31: site visits, their checklists, site progress, surveys and inspection records, run through the
+''' Site visits, their checklists, site progress, surveys and inspection records, run through the
 ''' library's classes against the database stand-in.
 ''' </summary>
 Public Class SiteVisitTests

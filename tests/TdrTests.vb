@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J23: the TDR ledger (credits and debits of area per DRC and holder), sale offers, TDR owner groups
+''' The TDR ledger (credits and debits of area per DRC and holder), sale offers, TDR owner groups
 ''' and land survey reports, run through the library's classes against the database stand-in.
 ''' Dates are taken relative to the clock, so the tests hold on any run date.
 ''' </summary>

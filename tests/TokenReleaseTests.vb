@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J34: the automatic-scrutiny token queue (numbering per day, supersede, busy-token string, queued
+''' The automatic-scrutiny token queue (numbering per day, supersede, busy-token string, queued
 ''' files) and the AutoDCR software releases with their person mappings, run through the library's
 ''' classes against the database stand-in. All dates are fixed.
 ''' </summary>

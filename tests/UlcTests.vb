@@ -3,7 +3,7 @@ Imports RALNETEC.DataAccess
 Imports Xunit
 
 ''' <summary>
-''' J24: urban land ceiling records of a proposal (NT_ULC), their orders by section (19/22, 84, 20(a)(1)),
+''' Urban land ceiling records of a proposal (NT_ULC), their orders by section (19/22, 84, 20(a)(1)),
 ''' NOCs, indemnities and ULD case documents, run through the library's classes against the database stand-in.
 ''' </summary>
 Public Class UlcTests

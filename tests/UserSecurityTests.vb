@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J36: one-time passwords, registered devices and rate cards of users, run through the library's classes
+''' One-time passwords, registered devices and rate cards of users, run through the library's classes
 ''' against the database stand-in. OTP validity is set relative to the clock, so no test depends on the run date.
 ''' </summary>
 Public Class UserSecurityTests

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J26: the utility and safety NOCs and technical reports of a proposal (fire, water, drainage, stability,
+''' The utility and safety NOCs and technical reports of a proposal (fire, water, drainage, stability,
 ''' engineer letters), each saved, loaded back, changed and saved again through the library's classes
 ''' against the database stand-in.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' J06: workflow templates and their steps (template matching, next level by flow type), moving open files
+''' Workflow templates and their steps (template matching, next level by flow type), moving open files
 ''' from one post to another, scrutiny-flow templates with their office mappings, and post/condition rules,
 ''' run against the database stand-in.
 ''' </summary>
