@@ -43,7 +43,7 @@ Public Class BP_ColonyRateMaster
             Return miColonyRateId
         End Get
         Set(ByVal Value As Integer)
-            miColonyRateId = CInt(Value)
+            miColonyRateId = Value
         End Set
     End Property
 
@@ -52,7 +52,7 @@ Public Class BP_ColonyRateMaster
             Return miColonyId
         End Get
         Set(ByVal Value As Integer)
-            miColonyId = CInt(Value)
+            miColonyId = Value
         End Set
     End Property
 

@@ -148,7 +148,7 @@ Public Class BP_ProposalAction
     ''' </summary>
     Public Property GenerateFlag() As Int32
         Get
-            GenerateFlag = CInt(miGenerateFlag)
+            GenerateFlag = miGenerateFlag
         End Get
         Set(ByVal Value As Int32)
             miGenerateFlag = CStr(Value)

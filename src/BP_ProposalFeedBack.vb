@@ -274,7 +274,7 @@ Public Class BP_ProposalFeedBack
             lsSql = lsSql & ")" & vbNewLine & "VALUES("
             ' Status and Type are stored as their numeric values, so the enum numbers must stay
             ' the same once rows exist.
-            lsSql = lsSql & miProposalID & "," & CShort(miType) & "," & miSourceID & "," & clsFunctions.GetQuote(Me.msName, False) & "," & clsFunctions.GetQuote(Me.msAddress, False) & ","
+            lsSql = lsSql & miProposalID & "," & miType & "," & miSourceID & "," & clsFunctions.GetQuote(Me.msName, False) & "," & clsFunctions.GetQuote(Me.msAddress, False) & ","
             lsSql = lsSql & clsFunctions.GetQuote(Me.msPhoneNo, False) & "," & miLocationID & "," & clsFunctions.GetQuote(Me.msFileNo, False) & "," & clsFunctions.GetQuote(Me.msSubject, False) & "," & clsFunctions.GetQuote(Me.msRemarks, False) & "," & Me.miTargetPostID & "," & CShort(Me.miStatus) & "," & clsFunctions.GetQuote(Me.msResolvedRemarks, False) & "," & clsFunctions.GetQuote(Me.mdCreatedOn, False) & "," & clsFunctions.GetQuote(Me.mdMeetingOn, False)
             lsSql = lsSql & ")"
             miId = clsDataAccessFunctions.AddData(lsSql, "BP_ProposalFeedback", "TCDataSource", Nothing)
@@ -300,7 +300,7 @@ Public Class BP_ProposalFeedBack
             lblnTrans = clsDataAccessFunctions.BeginTrans("DataSource")
 
             lsSql = "UPDATE BP_ProposalFeedback SET "
-            lsSql = lsSql & " Type = " & CShort(Me.miType) & "," & vbNewLine &
+            lsSql = lsSql & " Type = " & Me.miType & "," & vbNewLine &
                     " SourceID = " & miSourceID & "," & vbNewLine &
                     " Name = " & clsFunctions.GetQuote(Me.Name, False) & "," & vbNewLine &
                     " Address = " & clsFunctions.GetQuote(Me.Address, False) & "," & vbNewLine &

@@ -173,18 +173,18 @@ Partial Public Class B_ProjectDetails
             End If
 
             If pdtStartFromDate <> #1/1/1900# Then
-                lsQuery.Append(" AND Msg.StartDate >= ").Append(clsFunctions.GetQuote(CDate(pdtStartFromDate).ToString("MM-dd-yyyy 00:00:00.000"), False))
+                lsQuery.Append(" AND Msg.StartDate >= ").Append(clsFunctions.GetQuote(pdtStartFromDate.ToString("MM-dd-yyyy 00:00:00.000"), False))
             End If
 
             If pdtStartToDate <> #1/1/1900# Then
-                lsQuery.Append(" AND Msg.StartDate <= ").Append(clsFunctions.GetQuote(CDate(pdtStartToDate).ToString("MM-dd-yyyy 23:59:59.000"), False))
+                lsQuery.Append(" AND Msg.StartDate <= ").Append(clsFunctions.GetQuote(pdtStartToDate.ToString("MM-dd-yyyy 23:59:59.000"), False))
             End If
 
             If pdtProposalFromDate <> #1/1/1900# Then
-                lsQuery.Append(" AND BP.ProposalDate >= ").Append(clsFunctions.GetQuote(CDate(pdtProposalFromDate).ToString("MM-dd-yyyy 00:00:00.000"), False))
+                lsQuery.Append(" AND BP.ProposalDate >= ").Append(clsFunctions.GetQuote(pdtProposalFromDate.ToString("MM-dd-yyyy 00:00:00.000"), False))
             End If
             If pdtProposalToDate <> #1/1/1900# Then
-                lsQuery.Append(" AND BP.ProposalDate <= ").Append(clsFunctions.GetQuote(CDate(pdtProposalToDate).ToString("MM-dd-yyyy 23:59:59.000"), False))
+                lsQuery.Append(" AND BP.ProposalDate <= ").Append(clsFunctions.GetQuote(pdtProposalToDate.ToString("MM-dd-yyyy 23:59:59.000"), False))
 
             End If
             If Trim(psCaseTrack) <> "" Then
