@@ -746,8 +746,7 @@ Public Class B_SiteProgress
        & " Inner Join Designation Deg on Deg.DesignationID= P.DesignID " _
        & " where ProposalID =" & piProposalID
             lsSQL = lsSQL & " ORDER BY IOW.InwardOutwardDate DESC"
-            Dim dt As DataTable = GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
-            Return dt
+            Return GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
         Catch lobjException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SiteProgress", "GetSILList", lobjException.Message)
         Finally
@@ -761,8 +760,7 @@ Public Class B_SiteProgress
             ' queries apply. On an error the function logs it and returns Nothing.
             lsSQL = " SELECT Name,Mobile,DeptID FROM Person "
             lsSQL = lsSQL & "WHERE DeptID = " & deptId
-            Dim dt As DataTable = GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
-            Return dt
+            Return GetData(lsSQL, "", Nothing, "TCDataSource", Nothing).Tables(0)
         Catch lobjException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SiteProgress", "GetPersonNameList", lobjException.Message)
         Finally

@@ -205,9 +205,7 @@ Public Class B_AutoDCRRelease
                     " ,B.DesignationID, ReleaseFlag " & _
                     "   From B_AutoDCRRelease A Inner Join B_AutoDCRMapping B " & _
                     "   On A.VersionID = B.VersionID "
-            Dim loDs As DataSet
-            loDs = GetData(lsSql, "", Nothing, "DataSource", Nothing)
-            Return loDs
+            Return GetData(lsSql, "", Nothing, "DataSource", Nothing)
         Catch loEx As Exception
             ErrorLog(Today, "RALNETEC.BPAMS", "B_AutoDCRRelease", "GetAllVersion", loEx.Message)
         End Try
@@ -232,9 +230,7 @@ Public Class B_AutoDCRRelease
                 lsSql &= " And ReleaseFlag=" & piReleaseFlag
             End If
 
-            Dim loDs As DataSet
-            loDs = GetData(lsSql, "", Nothing, "DataSource", Nothing)
-            Return loDs
+            Return GetData(lsSql, "", Nothing, "DataSource", Nothing)
         Catch loEx As Exception
             ErrorLog(Today, "RALNETEC.BPAMS", "B_AutoDCRRelease", "GetAllVersion", loEx.Message)
         End Try

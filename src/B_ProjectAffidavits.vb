@@ -143,8 +143,7 @@ Public Class B_ProjectAffidavits
                 .Append(" From B_ProjectAffidavits ") _
                 .Append(" Where  ProposalId =").Append(piProposalid)
             ldtbData = clsDataAccessFunctions.GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
-            Dim liCount As Integer = ldtbData.Rows.Count
-            Return liCount
+            Return ldtbData.Rows.Count
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectAffidavits", "GetTotalNoOfYearCount", ex.Message)
         Finally

@@ -339,12 +339,11 @@ Public Class B_ProjectBuildingFloors
 
     Public Function GetBuildingFloorsByBuildingId(ByVal BuildingId As Integer) As DataSet
         Dim lsbSql As New StringBuilder
-        Dim lDataSet, lReturnDataSet As DataSet
+        Dim lDataSet As DataSet
         Try
             lsbSql.Append("Select FloorId, BuildingId, FloorName, FloorUse, FloorSubUse, FloorHeight, Residential_Area, ").Append(" Commercial_Area, Industrial_Area, Special_Area, TotalSlabArea, ParkingArea, ServiceArea, ").Append(" ResiGrdNo, CommGrdNo, OthGrdNo, ResiUppNo, ").Append(" CommUppNo, OthUppdNo, ResiParkNo, CommParkNo, ").Append(" OthParkNo, ResiUppArea, CommUppArea, OthUppdArea, ").Append(" ResiParkArea, CommParkArea, OthParkArea ").Append(" From B_ProjectBuildingFloors ").Append(" Where BuildingId = ").Append(BuildingId)
             lDataSet = GetData(lsbSql.ToString, "", Nothing, "TCDataSource", Nothing)
-            lReturnDataSet = lDataSet
-            Return lReturnDataSet
+            Return lDataSet
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_ProjectBuildingFloors", "GetBuildingFloorsByBuildingId", ex.Message)
         Finally
