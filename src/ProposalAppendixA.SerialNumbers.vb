@@ -43,11 +43,11 @@ Partial Public Class ProposalAppendixA
 
         End If
         lsSQL = " SELECT CurrentIncount,Prefix,FromDate,Todate FROM Proposal_Config WHERE Type =  " & piCategoryID
-        Dim ityp As String
-        ityp = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
+        Dim lsDataSourceType As String
+        lsDataSourceType = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
         ' Only the counter row whose period covers today is used. On Oracle that is sysdate; on
         ' any other source today's date is sent as MM/dd/yyyy text to convert().
-        If ityp = "ORACLE" Then
+        If lsDataSourceType = "ORACLE" Then
             lsSQL &= " AND (sysdate) between FromDate and ToDate "
         Else
             lsSQL &= " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -89,9 +89,9 @@ Partial Public Class ProposalAppendixA
                 ldtTo = ldt.Rows(0)(3)
                 lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewID & " WHERE LocId = " & pyLocId & " AND Type = " & piCategoryID
                 If plDepartmentID <> -1 Then lsSQL &= " AND DeptID = " & plDepartmentID & ""
-                Dim ityp2 As String
-                ityp2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
-                If ityp2 = "ORACLE" Then
+                Dim lsDataSourceType2 As String
+                lsDataSourceType2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
+                If lsDataSourceType2 = "ORACLE" Then
                     lsSQL &= " AND (sysdate) between FromDate and ToDate "
                 Else
                     lsSQL &= " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -181,9 +181,9 @@ Partial Public Class ProposalAppendixA
 
         End If
         lsSQL = " SELECT CurrentIncount,Prefix,FromDate,Todate FROM Proposal_Config WHERE Type =  " & piCategoryID
-        Dim ityp As String
-        ityp = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
-        If ityp = "ORACLE" Then
+        Dim lsDataSourceType As String
+        lsDataSourceType = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
+        If lsDataSourceType = "ORACLE" Then
             lsSQL &= " AND (sysdate) between FromDate and ToDate "
         Else
             lsSQL &= " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -216,9 +216,9 @@ Partial Public Class ProposalAppendixA
                 ldtTo = ldt.Rows(0)(3)
                 lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewID & " WHERE LocId = " & pyLocId & " AND Type = " & piCategoryID
                 If plDepartmentID <> -1 Then lsSQL &= " AND DeptID = " & plDepartmentID & ""
-                Dim ityp2 As String
-                ityp2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
-                If ityp2 = "ORACLE" Then
+                Dim lsDataSourceType2 As String
+                lsDataSourceType2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
+                If lsDataSourceType2 = "ORACLE" Then
                     lsSQL &= " AND (sysdate) between FromDate and ToDate "
                 Else
                     lsSQL &= " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -286,9 +286,9 @@ Partial Public Class ProposalAppendixA
         Dim lsCurrIncount As String
 
         lsSQL = " SELECT CurrentIncount,Prefix,FromDate,Todate FROM Proposal_Config WHERE Type =  " & piCategoryID
-        Dim ityp As String
-        ityp = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
-        If ityp = "ORACLE" Then
+        Dim lsDataSourceType As String
+        lsDataSourceType = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
+        If lsDataSourceType = "ORACLE" Then
             lsSQL &= " AND (sysdate) between FromDate and ToDate "
         Else
             lsSQL &= " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -316,9 +316,9 @@ Partial Public Class ProposalAppendixA
                 ldtTo = ldt.Rows(0)(3)
                 lsSQL = "UPDATE Proposal_Config SET CurrentIncount = " & llNewID & " WHERE Type = " & piCategoryID
                 If plDepartmentID <> -1 Then lsSQL &= " AND DeptID = " & plDepartmentID & ""
-                Dim ityp2 As String
-                ityp2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
-                If ityp2 = "ORACLE" Then
+                Dim lsDataSourceType2 As String
+                lsDataSourceType2 = UCase(DataAccess.clsDataAccessFunctions.GetDataSourceType)
+                If lsDataSourceType2 = "ORACLE" Then
                     lsSQL &= " AND (sysdate) between FromDate and ToDate "
                 Else
                     lsSQL &= " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "

@@ -31,11 +31,11 @@ Partial Public Class ProposalAppendixA
 
                lsSQL = " SELECT CurrentIncount,Prefix,FromDate,Todate FROM Proposal_Config WHERE Type =  " & piCategoryID
 
-               Dim loGetDBName As String
-               loGetDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
+               Dim lsDataSourceType As String
+               lsDataSourceType = UCase(clsDataAccessFunctions.GetDataSourceType())
                ' Oracle compares against sysdate; other sources compare today's date, sent as an
                ' MM/dd/yyyy literal, so only rows whose period covers today are counted.
-               If loGetDBName = "ORACLE" Then
+               If lsDataSourceType = "ORACLE" Then
                    lsSQL += " AND (sysdate) between FromDate and ToDate "
                Else
                    lsSQL += " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -95,9 +95,9 @@ Partial Public Class ProposalAppendixA
 
                    If plDepartmentID <> -1 Then lsSQL += " AND DeptID = " & plDepartmentID
 
-                   Dim lsDBName As String
-                   lsDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
-                   If lsDBName = "ORACLE" Then
+                   Dim lsDataSourceType2 As String
+                   lsDataSourceType2 = UCase(clsDataAccessFunctions.GetDataSourceType())
+                   If lsDataSourceType2 = "ORACLE" Then
                        lsSQL += " AND (sysdate) between FromDate and ToDate "
                    Else
                        lsSQL += " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -182,9 +182,9 @@ Partial Public Class ProposalAppendixA
 
                lsSQL = " SELECT CurrentIncount,Prefix,FromDate,Todate FROM Proposal_Config WHERE Type =  " & piCategoryID
 
-               Dim loGetDBName As String
-               loGetDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
-               If loGetDBName = "ORACLE" Then
+               Dim lsDataSourceType As String
+               lsDataSourceType = UCase(clsDataAccessFunctions.GetDataSourceType())
+               If lsDataSourceType = "ORACLE" Then
                    lsSQL += " AND (sysdate) between FromDate and ToDate "
                Else
                    lsSQL += " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -231,9 +231,9 @@ Partial Public Class ProposalAppendixA
                    If piZoneId <> 0 Then lsSQL += " AND LocId = " & piZoneId
 
                    If plDepartmentID <> -1 Then lsSQL += " AND DeptID = " & plDepartmentID
-                   Dim lsDBName As String
-                   lsDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
-                   If lsDBName = "ORACLE" Then
+                   Dim lsDataSourceType2 As String
+                   lsDataSourceType2 = UCase(clsDataAccessFunctions.GetDataSourceType())
+                   If lsDataSourceType2 = "ORACLE" Then
                        lsSQL += " AND (sysdate) between FromDate and ToDate "
                    Else
                        lsSQL += " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -329,9 +329,9 @@ Partial Public Class ProposalAppendixA
 
                lsSQL = " SELECT CurrentIncount,Prefix,FromDate,Todate FROM Proposal_Config WHERE Type =  " & piCategoryID
 
-               Dim loGetDBName As String
-               loGetDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
-               If loGetDBName = "ORACLE" Then
+               Dim lsDataSourceType As String
+               lsDataSourceType = UCase(clsDataAccessFunctions.GetDataSourceType())
+               If lsDataSourceType = "ORACLE" Then
                    lsSQL += " AND (sysdate) between FromDate and ToDate "
                Else
                    lsSQL += " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -373,9 +373,9 @@ Partial Public Class ProposalAppendixA
 
                    If plDepartmentID <> -1 Then lsSQL += " AND DeptID = " & plDepartmentID
 
-                   Dim lsDBName As String
-                   lsDBName = UCase(clsDataAccessFunctions.GetDataSourceType())
-                   If lsDBName = "ORACLE" Then
+                   Dim lsDataSourceType2 As String
+                   lsDataSourceType2 = UCase(clsDataAccessFunctions.GetDataSourceType())
+                   If lsDataSourceType2 = "ORACLE" Then
                        lsSQL += " AND (sysdate) between FromDate and ToDate "
                    Else
                        lsSQL += " AND convert(datetime,'" & Format(Now, "MM/dd/yyyy") & "' ) between FromDate and ToDate "

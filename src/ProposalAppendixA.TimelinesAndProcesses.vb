@@ -232,7 +232,7 @@ Partial Public Class ProposalAppendixA
         Dim sWardShortNo As String
         Dim sZoneShortNo As String
         Dim sCurrentFinYear, sCurrentFinYearTo As Date
-        Dim sDBID As String
+        Dim sDataSourceType As String
 
         Try
 
@@ -242,8 +242,8 @@ Partial Public Class ProposalAppendixA
 
             ' Oracle compares against sysdate. The other branch sends today's date with no time,
             ' in MM/dd/yyyy, so a ToDate stored at midnight still matches on its own day.
-            sDBID = UCase(GetDataSourceType)
-            If sDBID = "ORACLE" Then
+            sDataSourceType = UCase(GetDataSourceType)
+            If sDataSourceType = "ORACLE" Then
                 sSqlString += " AND (sysdate) between FromDate and ToDate "
             Else
                 sSqlString += " AND convert(datetime,'" & Format(Now(), "MM/dd/yyyy") & "' ) between FromDate and ToDate "
@@ -468,10 +468,10 @@ Partial Public Class ProposalAppendixA
 
         Try
 
-            Dim sDBID As String
+            Dim sDataSourceType As String
 
-            sDBID = UCase(GetDataSourceType)
-            If sDBID = "ORACLE" Then
+            sDataSourceType = UCase(GetDataSourceType)
+            If sDataSourceType = "ORACLE" Then
 
                 lConnection = New OracleConnection
                 lCommand = New OracleCommand
