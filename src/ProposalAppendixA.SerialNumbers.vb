@@ -117,7 +117,7 @@ Partial Public Class ProposalAppendixA
             ' digits, so 7 gives "0007". From 10000 upward the number is used unpadded, so 12345
             ' stays "12345".
             If Trim(Len(CStr(llNewID))) <= 4 Then
-                llNewID = CLng(10000 + llNewID)
+                llNewID = 10000 + llNewID
                 lsCurrIncount = Right(llNewID, 4)
             Else
                 lsCurrIncount = llNewID
@@ -240,7 +240,7 @@ Partial Public Class ProposalAppendixA
             End If
 
             If Trim(Len(CStr(llNewID))) <= 4 Then
-                llNewID = CLng(10000 + llNewID)
+                llNewID = 10000 + llNewID
                 lsCurrIncount = Right(llNewID, 4)
             Else
                 lsCurrIncount = llNewID
@@ -328,7 +328,7 @@ Partial Public Class ProposalAppendixA
 
             End If
             If Trim(Len(CStr(llNewID))) <= 4 Then
-                llNewID = CLng(10000 + llNewID)
+                llNewID = 10000 + llNewID
                 lsCurrIncount = Right(llNewID, 4)
             Else
                 lsCurrIncount = llNewID

@@ -577,7 +577,7 @@ Partial Public Class ProposalAppendixA
     ''' </summary>
     Private Function GetNumericIdListSql(ByVal psList As String) As String
         Dim sbList As New StringBuilder
-        For Each sPart As String In CStr(psList).Split(","c)
+        For Each sPart As String In psList.Split(","c)
             Dim lId As Long
             If Not Long.TryParse(sPart.Trim(), lId) Then
                 Throw New ArgumentException("Invalid identifier list.")

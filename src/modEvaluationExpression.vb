@@ -128,7 +128,7 @@ Module modEvaluationExpression
                 q = q = e_prs(3)
             ElseIf p <= 1 And e_tok = "imp" Then
                 e_nxt()
-                q = CLng(Not CLng(q)) Or CLng(e_prs(2))
+                q = Not CLng(q) Or CLng(e_prs(2))
             Else
                 Exit Do
             End If
