@@ -590,7 +590,7 @@ Public Class clsWorkFlowTemplate
             lsSQL += " From BP_WorkFlow_Template WT Inner Join BP_Flow_TemplateDetails FD On FD.ParentID=WT.ID "
             ' Flow type picks the route to people. General maps designation to persons in the
             ' step's org and then to their post. Designation stops at persons with that
-            ' designation. Value 2 starts from the step's post and finds its holders. One row
+            ' designation. Post starts from the step's post and finds its holders. One row
             ' is returned per matching person.
             Select Case piFlowType
                 Case enFlowType.[General]
@@ -600,7 +600,7 @@ Public Class clsWorkFlowTemplate
                 Case enFlowType.Designation
                     lsSQL += " Inner Join Designation Dsg On Dsg.DesignationID=FD.DesignationID " & _
                             " Inner Join Person P On P.DesignID=Dsg.DesignationID AND P.OrgID=FD.OrgID "
-                Case 2
+                Case enFlowType.Post
                     lsSQL += " Inner join Mst_Post MT on MT.ID = FD.PostID " & _
                             " Inner Join Person P On P.PostID= FD.PostID AND P.OrgID=FD.OrgID " & _
                             " Inner Join Designation Dsg On Dsg.DesignationID=P.DesignID "
@@ -653,7 +653,7 @@ Public Class clsWorkFlowTemplate
                 Case enFlowType.Designation
                     lsSQL += " Inner Join Designation Dsg On Dsg.DesignationID=FD.DesignationID " & _
                             " Inner Join Person P On P.DesignID=Dsg.DesignationID AND P.OrgID=FD.OrgID "
-                Case 2
+                Case enFlowType.Post
                     lsSQL += " Inner join Mst_Post MT on MT.ID = FD.PostID " & _
                             " Inner Join Person P On P.PostID= FD.PostID AND P.OrgID=FD.OrgID " & _
                             " Inner Join Designation Dsg On Dsg.DesignationID=P.DesignID "
