@@ -52,7 +52,7 @@ Partial Public Class clsXML
         Dim str_No_Of_Tenemnets As String
         Dim strNo_Of_Staircases As String
         Dim strNo_Of_Lifts As String
-        Dim strRefuge_Area As String
+        Dim strFLOOR_NO As String
         Dim strRESIFSI As String
         Dim bln_Has_Attr_Value As Boolean
         Dim strPWORKNAME_1 As String
@@ -66,8 +66,7 @@ Partial Public Class clsXML
         Dim strPWORKNAME_9 As String
         Dim strPWORKNAME_10 As String
         Dim strMargins_ID As String
-        Dim strMarginsID As String
-        Dim swithIndex As Short
+        Dim shtNO_OF_PWORK As Short
         Dim strCurNode As String
         'Purpose:       Reads Revise Details AutoDCR & stores into record set
         Dim strPLOT_USE As String
@@ -122,7 +121,7 @@ Partial Public Class clsXML
         Dim strSPECIAL_FSI As String
         Dim blnPROP_FSI As Boolean
         Dim strBALCONY As String
-        Dim strSlab_Area As String
+        Dim strRECHARGING_PIT As String
         Dim blnMARGINS As Boolean
         Dim blnBALCONY As Boolean
         Dim strBUILDING_USE As String
@@ -184,10 +183,7 @@ Partial Public Class clsXML
                     Case "GROSS_PLOT_AREA"
                         strGROSS_PLOT_AREA = oSubNode.text
                     Case "NET_PLOT_AREA"
-                        ' NET_PLOT_AREA text is held in strMarginsID and written to the
-                        ' NET_PLOT_AREA column below. This variable is separate from
-                        ' strMargins_ID, which carries margin IDs.
-                        strMarginsID = oSubNode.text
+                        strNET_PLOT_AREA = oSubNode.text
                     Case "ZONE"
                         strZONE = oSubNode.text
                     Case "DEDUCTION"
@@ -280,10 +276,7 @@ Partial Public Class clsXML
                     Case "TOTAL_PARKING"
                         strTOTAL_PARKING = oSubNode.text
                     Case "RECHARGING_PIT"
-                        ' RECHARGING_PIT text is held in strSlab_Area and written to the
-                        ' RECHARGING_PIT column. Building-level SLAB_AREA values use their own
-                        ' variables and never touch this one.
-                        strSlab_Area = oSubNode.text
+                        strRECHARGING_PIT = oSubNode.text
                     Case "MEASURE_MAP"
                         strMeasureMap = oSubNode.text
                     Case "EXIST_BUA_AREA"
@@ -327,9 +320,8 @@ Partial Public Class clsXML
                 ' an explicit zero.
                 oNewRow.Item("GROSS_PLOT_AREA") = "0"
             End If
-            If strMarginsID IsNot Nothing Then
-                ' strMarginsID holds the NET_PLOT_AREA text read above.
-                oNewRow.Item("NET_PLOT_AREA") = strMarginsID
+            If strNET_PLOT_AREA IsNot Nothing Then
+                oNewRow.Item("NET_PLOT_AREA") = strNET_PLOT_AREA
             Else
                 oNewRow.Item("NET_PLOT_AREA") = "0"
             End If
@@ -518,9 +510,8 @@ Partial Public Class clsXML
             Else
                 oNewRow.Item("TOTAL_PARKING") = "0"
             End If
-            If strSlab_Area IsNot Nothing Then
-                ' strSlab_Area holds the RECHARGING_PIT text read above.
-                oNewRow.Item("RECHARGING_PIT") = strSlab_Area
+            If strRECHARGING_PIT IsNot Nothing Then
+                oNewRow.Item("RECHARGING_PIT") = strRECHARGING_PIT
             Else
                 oNewRow.Item("RECHARGING_PIT") = "0"
             End If
@@ -589,7 +580,7 @@ Partial Public Class clsXML
                     Case "BLDG_DETAIL"
                         oNewRow = .NewRow
                         oNewRow.BeginEdit()
-                        vBuildingId = Nothing : swithIndex = 0 : strPWORKNAME_10 = Nothing : strRefuge_Area = Nothing
+                        vBuildingId = Nothing : shtNO_OF_PWORK = 0 : strPWORKNAME_10 = Nothing : strFLOOR_NO = Nothing
                         strBUILDING_USE = Nothing : strBUILDING_SUBUSE = Nothing : strBALCONY_Coverage = Nothing : strBALCONY_HEIGHT = Nothing
                         strBALCONY_TERRACE = Nothing : strBALCONY_STAIRCASE = Nothing : strBALCONY_LIFT = Nothing : strBALCONY_PASSAGE = Nothing
                         strBALCONY_No_Of_Tenemnets = Nothing : strBALCONY_No_Of_Staircases = Nothing : strBALCONY_No_Of_Lifts = Nothing : strBALCONY_Refuge_Area = Nothing
@@ -603,7 +594,7 @@ Partial Public Class clsXML
                         ' matters. Margin rows are filled at the moment MARGIN or MARGINS is
                         ' reached, so only values that appear earlier in the element reach those
                         ' rows. For example, if the first building places NO_OF_PWORK after
-                        ' MARGIN, swithIndex is still 0 at MARGIN and that building adds no rows.
+                        ' MARGIN, shtNO_OF_PWORK is still 0 at MARGIN and that building adds no rows.
                         For Each oSubNode In oNode.childNodes
                             blnMARGINS = False
                             Select Case UCase(oSubNode.nodeName)
@@ -615,14 +606,11 @@ Partial Public Class clsXML
                                     ' converted to Short on assignment. Fractions round to the
                                     ' nearest even integer, so 2.5 gives 2 and 3.5 gives 4. Values
                                     ' above 32767 raise OverflowException.
-                                    swithIndex = Val(oSubNode.text)
+                                    shtNO_OF_PWORK = Val(oSubNode.text)
                                 Case "NAME_OF_PWORK"
                                     strPWORKNAME_10 = oSubNode.text
                                 Case "FLOOR_NO"
-                                    ' FLOOR_NO text is held in strRefuge_Area and written to
-                                    ' FLOOR_NO. REFUGE_AREA has its own variable,
-                                    ' strBALCONY_Refuge_Area.
-                                    strRefuge_Area = oSubNode.text
+                                    strFLOOR_NO = oSubNode.text
                                 Case "BLDG_USE"
                                     strBUILDING_USE = oSubNode.text
                                 Case "BLDG_SUBUSE"
@@ -691,8 +679,7 @@ Partial Public Class clsXML
                                         End Select
                                     Next
                                 Case "SLAB_AREA"
-                                    ' Same rules as PROP_FSI. Plot-level RECHARGING_PIT is held in
-                                    ' strSlab_Area and is not written to building rows.
+                                    ' Same rules as PROP_FSI.
                                     For Each oSubNode2 In oSubNode.childNodes
                                         Select Case UCase(oSubNode2.nodeName)
                                             Case "RESI_SLAB"
@@ -710,7 +697,7 @@ Partial Public Class clsXML
                                     ' BLDG_DETAIL. Otherwise
                                     ' the whole MARGIN element is skipped and its entries are
                                     ' lost.
-                                    If swithIndex > 0 Then
+                                    If shtNO_OF_PWORK > 0 Then
                                         strCurNode = UCase(oSubNode.nodeName)
                                         If strCurNode = "MARGIN" Then
                                             For Each oSubNode2 In oSubNode.childNodes
@@ -741,12 +728,10 @@ Partial Public Class clsXML
 
                                                 ' The parsed Short is stored, not the original text,
                                                 ' so "3 works" is stored as 3.
-                                                oNewRow.Item("NO_OF_PWORK") = swithIndex
+                                                oNewRow.Item("NO_OF_PWORK") = shtNO_OF_PWORK
 
-                                                If strRefuge_Area IsNot Nothing Then
-                                                    ' strRefuge_Area holds the FLOOR_NO text, not
-                                                    ' REFUGE_AREA.
-                                                    oNewRow.Item("FLOOR_NO") = strRefuge_Area
+                                                If strFLOOR_NO IsNot Nothing Then
+                                                    oNewRow.Item("FLOOR_NO") = strFLOOR_NO
                                                 Else
                                                     oNewRow.Item("FLOOR_NO") = ""
                                                 End If
@@ -919,7 +904,7 @@ Partial Public Class clsXML
                                 ' both adds rows for each, in document order, and both feed the
                                 ' same count.
                                 Case "MARGINS"
-                                    If swithIndex > 0 Then
+                                    If shtNO_OF_PWORK > 0 Then
                                         strCurNode = UCase(oSubNode.nodeName)
                                         If strCurNode = "MARGINS" Then
                                             For Each oSubNode2 In oSubNode.childNodes
@@ -934,10 +919,10 @@ Partial Public Class clsXML
                                                 Else
                                                     oNewRow.Item("NAME") = ""
                                                 End If
-                                                oNewRow.Item("NO_OF_PWORK") = swithIndex
+                                                oNewRow.Item("NO_OF_PWORK") = shtNO_OF_PWORK
 
-                                                If strRefuge_Area IsNot Nothing Then
-                                                    oNewRow.Item("FLOOR_NO") = strRefuge_Area
+                                                If strFLOOR_NO IsNot Nothing Then
+                                                    oNewRow.Item("FLOOR_NO") = strFLOOR_NO
                                                 Else
                                                     oNewRow.Item("FLOOR_NO") = ""
                                                 End If
