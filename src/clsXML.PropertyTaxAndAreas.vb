@@ -30,7 +30,7 @@ Partial Public Class clsXML
         Dim rs_row_shops As DataRow
         Dim rs_row_offices As DataRow
         Dim rs_row_professionalOffices As DataRow
-        Dim tb As String
+        Dim lsNodeName As String
 
 
         dom_NodeList = objXML.getElementsByTagName(psNodeName)
@@ -48,17 +48,17 @@ Partial Public Class clsXML
 
             For Each nodeXMLVal In cNodesParentBuilding.childNodes
 
-                tb = UCase(nodeXMLVal.nodeName)
+                lsNodeName = UCase(nodeXMLVal.nodeName)
                 Dim bln_recordExists As Boolean = False
-                If tb = "NO_OF_BUILDINGS" Then bln_recordExists = True
-                If tb = "RESI_AREA" Then bln_recordExists = True
-                If tb = "NON_RESI_AREA" Then bln_recordExists = True
-                If tb = "NO_OF_RESI_TENEMENTS" Then bln_recordExists = True
-                If tb = "NO_OF_SHOP" Then bln_recordExists = True
-                If tb = "NO_OF_PROF_OFFICE" Then bln_recordExists = True
-                If tb = "NO_OF_OFFICE" Then bln_recordExists = True
-                If tb = "NO_OF_NON_RESI_TENEMENTS" Then bln_recordExists = True
-                If tb = "NO_OF_TENEMENTS" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_BUILDINGS" Then bln_recordExists = True
+                If lsNodeName = "RESI_AREA" Then bln_recordExists = True
+                If lsNodeName = "NON_RESI_AREA" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_RESI_TENEMENTS" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_SHOP" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_PROF_OFFICE" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_OFFICE" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_NON_RESI_TENEMENTS" Then bln_recordExists = True
+                If lsNodeName = "NO_OF_TENEMENTS" Then bln_recordExists = True
 
                 If bln_recordExists = True Then
 
@@ -80,33 +80,33 @@ Partial Public Class clsXML
         Next
 
         For Each nodeXMLVal In cNodesParentBuilding.childNodes
-            tb = UCase(nodeXMLVal.nodeName)
-            If tb = "BUILDING" Then
+            lsNodeName = UCase(nodeXMLVal.nodeName)
+            If lsNodeName = "BUILDING" Then
 
                 With rsBuildingHead
                     rsRow = .NewRow
                     rsRow.BeginEdit()
                     rsRow("NAME") = nodeXMLVal.attributes.item(1).text
                     For Each cNodesBuildings In nodeXMLVal.childNodes
-                        tb = UCase(cNodesBuildings.nodeName)
-                        If tb = "RESI_TENE" Then
+                        lsNodeName = UCase(cNodesBuildings.nodeName)
+                        If lsNodeName = "RESI_TENE" Then
                             rsRow(UCase(cNodesBuildings.nodeName)) = cNodesBuildings.text
-                        ElseIf tb = "SHOP" Then
+                        ElseIf lsNodeName = "SHOP" Then
                             rsRow(UCase(cNodesBuildings.nodeName)) = cNodesBuildings.text
-                        ElseIf tb = "PROF_OFFICE" Then
+                        ElseIf lsNodeName = "PROF_OFFICE" Then
                             rsRow(UCase(cNodesBuildings.nodeName)) = cNodesBuildings.text
-                        ElseIf tb = "OFFICE" Then
+                        ElseIf lsNodeName = "OFFICE" Then
                             rsRow(UCase(cNodesBuildings.nodeName)) = cNodesBuildings.text
-                        ElseIf tb = "NON_RESI_TENE" Then
+                        ElseIf lsNodeName = "NON_RESI_TENE" Then
                             rsRow(UCase(cNodesBuildings.nodeName)) = cNodesBuildings.text
 
-                        ElseIf tb = "RESI_FLAT" Then
+                        ElseIf lsNodeName = "RESI_FLAT" Then
                             For Each cNodesResi_Floor_child In cNodesBuildings.childNodes
                                 With rsResiFlatDetails
                                     rs_row_ResiFlat = .NewRow
                                     rs_row_ResiFlat.BeginEdit()
-                                    tb = UCase(cNodesResi_Floor_child.nodeName)
-                                    If tb = "FLAT" Then
+                                    lsNodeName = UCase(cNodesResi_Floor_child.nodeName)
+                                    If lsNodeName = "FLAT" Then
                                         rs_row_ResiFlat("BLDG_NAME") = nodeXMLVal.attributes.item(1).text
                                         rs_row_ResiFlat("NO") = cNodesResi_Floor_child.attributes.item(0).text
                                         rs_row_ResiFlat("CARPET_AREA") = cNodesResi_Floor_child.attributes.item(1).text
@@ -117,16 +117,16 @@ Partial Public Class clsXML
                                 End With
                             Next
 
-                        ElseIf tb = "NON_RESI_FLAT" Then
+                        ElseIf lsNodeName = "NON_RESI_FLAT" Then
                             For Each cNodesResi_Floor_child In cNodesBuildings.childNodes
-                                tb = UCase(cNodesResi_Floor_child.nodeName)
-                                If tb = "SHOP" Then
+                                lsNodeName = UCase(cNodesResi_Floor_child.nodeName)
+                                If lsNodeName = "SHOP" Then
                                     For Each cNodesNonResiFloor_Child In cNodesResi_Floor_child.childNodes
                                         With rsShopsDetails
                                             rs_row_shops = .NewRow
                                             rs_row_shops.BeginEdit()
-                                            tb = UCase(cNodesNonResiFloor_Child.nodeName)
-                                            If tb = "FLAT" Then
+                                            lsNodeName = UCase(cNodesNonResiFloor_Child.nodeName)
+                                            If lsNodeName = "FLAT" Then
                                                 rs_row_shops("BLDG_NAME") = nodeXMLVal.attributes.item(1).text
                                                 rs_row_shops("NO") = cNodesNonResiFloor_Child.attributes.item(0).text
                                                 rs_row_shops("CARPET_AREA") = cNodesNonResiFloor_Child.attributes.item(1).text
@@ -136,13 +136,13 @@ Partial Public Class clsXML
                                             rs_row_shops.AcceptChanges()
                                         End With
                                     Next
-                                ElseIf tb = "PROF_OFFICE" Then
+                                ElseIf lsNodeName = "PROF_OFFICE" Then
                                     For Each cNodesNonResiFloor_Child In cNodesResi_Floor_child.childNodes
                                         With rsProfessionalOfficesDetails
                                             rs_row_professionalOffices = .NewRow
                                             rs_row_professionalOffices.BeginEdit()
-                                            tb = UCase(cNodesNonResiFloor_Child.nodeName)
-                                            If tb = "FLAT" Then
+                                            lsNodeName = UCase(cNodesNonResiFloor_Child.nodeName)
+                                            If lsNodeName = "FLAT" Then
                                                 rs_row_professionalOffices("BLDG_NAME") = nodeXMLVal.attributes.item(1).text
                                                 rs_row_professionalOffices("NO") = cNodesNonResiFloor_Child.attributes.item(0).text
                                                 rs_row_professionalOffices("CARPET_AREA") = cNodesNonResiFloor_Child.attributes.item(1).text
@@ -152,13 +152,13 @@ Partial Public Class clsXML
                                             rs_row_professionalOffices.AcceptChanges()
                                         End With
                                     Next
-                                ElseIf tb = "OFFICE" Then
+                                ElseIf lsNodeName = "OFFICE" Then
                                     For Each cNodesNonResiFloor_Child In cNodesResi_Floor_child.childNodes
                                         With rsOfficesDetails
                                             rs_row_offices = .NewRow
                                             rs_row_offices.BeginEdit()
-                                            tb = UCase(cNodesNonResiFloor_Child.nodeName)
-                                            If tb = "FLAT" Then
+                                            lsNodeName = UCase(cNodesNonResiFloor_Child.nodeName)
+                                            If lsNodeName = "FLAT" Then
                                                 rs_row_offices("BLDG_NAME") = nodeXMLVal.attributes.item(1).text
                                                 rs_row_offices("NO") = cNodesNonResiFloor_Child.attributes.item(0).text
                                                 rs_row_offices("CARPET_AREA") = cNodesNonResiFloor_Child.attributes.item(1).text
@@ -305,13 +305,13 @@ Partial Public Class clsXML
         Dim rs As DataTable
 
         Dim rsrow As DataRow
-        Dim tb As String
+        Dim lsNodeName As String
         nodeXMLParent = objXML.getElementsByTagName(psParentNode).item(0)
         CreateRecordSetAreaDetails()
         With rsAreaDetails
             For Each nodeXML In nodeXMLParent.childNodes
-                tb = UCase(nodeXML.nodeName)
-                Select Case tb
+                lsNodeName = UCase(nodeXML.nodeName)
+                Select Case lsNodeName
                     Case "AREA_DETAIL"
                         rsrow = .NewRow
                         rsrow.BeginEdit()
@@ -345,13 +345,13 @@ Partial Public Class clsXML
         Dim rs As DataTable
 
         Dim rsrow As DataRow
-        Dim tb As String
+        Dim lsNodeName As String
         nodeXMLParent = objXML.getElementsByTagName(psParentNode).item(0)
         CreateRecordSetBuildignDetailsAMC()
         With rsBuildingDetailsAMC
             For Each nodeXML In nodeXMLParent.childNodes
-                tb = UCase(nodeXML.nodeName)
-                Select Case tb
+                lsNodeName = UCase(nodeXML.nodeName)
+                Select Case lsNodeName
                     Case "BLDG_DETAIL"
                         rsrow = .NewRow
                         rsrow.BeginEdit()
