@@ -35,7 +35,6 @@ Public Class clsConfiguration
         Dim ehh As Integer
         Dim emm As Integer
 
-        Dim tempadd As TimeSpan
         Dim ustrworkstart() As String
         Dim ustrworkend() As String
 
@@ -93,8 +92,7 @@ Public Class clsConfiguration
         End If
 
         ts = New System.TimeSpan(0, hh, mm, ss)
-        tempadd = ts
-        ldfilingdate = ldfilingdate.Add(tempadd)
+        ldfilingdate = ldfilingdate.Add(ts)
 
         Return ldfilingdate
     End Function

@@ -302,7 +302,6 @@ Partial Public Class clsXML
         Dim nodeXMLParent As MSXML2.IXMLDOMNode
         Dim nodeXML As MSXML2.IXMLDOMNode
         Dim psParentNode As String = "AREADETAILS"
-        Dim rs As DataTable
 
         Dim rsrow As DataRow
         Dim lsNodeName As String
@@ -325,8 +324,7 @@ Partial Public Class clsXML
             Next
         End With
 
-        rs = rsAreaDetails
-        Return rs
+        Return rsAreaDetails
 
     End Function
     Private Function CreateRecordSetAreaDetails()
@@ -342,7 +340,6 @@ Partial Public Class clsXML
         Dim nodeXMLParent As MSXML2.IXMLDOMNode
         Dim nodeXML As MSXML2.IXMLDOMNode
         Dim psParentNode As String = "PLOTDETAILS"
-        Dim rs As DataTable
 
         Dim rsrow As DataRow
         Dim lsNodeName As String
@@ -366,9 +363,8 @@ Partial Public Class clsXML
                 End Select
             Next
         End With
-        rs = rsBuildingDetailsAMC
 
-        Return rs
+        Return rsBuildingDetailsAMC
 
     End Function
     Private Function CreateRecordSetBuildignDetailsAMC()

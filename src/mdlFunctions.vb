@@ -12,13 +12,9 @@ Module mdlFunctions
 
     'Purpose : Get a comma sepated list
     Public Function GetComma(ByVal psInputString As String) As String
-        Dim lsOutputString As String
-
         psInputString = Trim(psInputString)
         psInputString = Replace(psInputString, "'", "''")
-        lsOutputString = "'" & Replace(psInputString, ",", "','") & "'"
-
-        Return lsOutputString
+        Return "'" & Replace(psInputString, ",", "','") & "'"
     End Function
 
     'Purpose	: 	Get the next Max Id from the ClassIdentity table
