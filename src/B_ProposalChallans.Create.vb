@@ -94,17 +94,17 @@ Partial Public Class B_ProposalChallans
                 CreateChallanWithNoTransaction = "Successfully Challan has been created."
             End If
             If miChallanStatus = clsEnums.enChallanStatus.Publish Then
-                Dim sTable As String
+                Dim sDataSourceType As String
                 Dim iCountTab As Integer
-                Dim quFirstRet As Exception
+                Dim loException As Exception
                 Try
-                    sTable = UCase(clsDataAccessFunctions.GetDataSourceType())
-                    If sTable = "ORACLE" Then
+                    sDataSourceType = UCase(clsDataAccessFunctions.GetDataSourceType())
+                    If sDataSourceType = "ORACLE" Then
                         sSelectTable = "SELECT count(*) as TabCount FROM Tab where UPPER(TNAME) =UPPER('BP_Proposal_Status')"
-                    ElseIf sTable = "SQL" Then
+                    ElseIf sDataSourceType = "SQL" Then
                         sSelectTable = "SELECT COUNT(*) as TabCount FROM sysobjects WHERE UPPER(Name)=UPPER(('BP_Proposal_Status')) And Type='U' "
                     End If
-                Catch quFirstRet
+                Catch loException
                     sSelectTable = ""
                 End Try
                 If Trim(sSelectTable) <> "" Then
