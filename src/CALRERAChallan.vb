@@ -1101,12 +1101,12 @@ Public Class CALRERAChallan
 
         Dim StBuilder As New System.Text.StringBuilder
         Dim lbBudgetDeleted As Boolean
-        Dim lschallanstatus As Short = 2
+        Dim liChallanStatus As Short = 2
         Try
 
             StBuilder.Append(" SELECT ChallanStatus FROM BPTMC_TemplateChallan WHERE Proposalid = ").Append(plProposalID).Append(" And ChallanID = ").Append(plChallanID)
-            lschallanstatus = GetValue(StBuilder.ToString, "TCDataSource")
-            If lschallanstatus = 0 Then
+            liChallanStatus = GetValue(StBuilder.ToString, "TCDataSource")
+            If liChallanStatus = 0 Then
                 StBuilder = New System.Text.StringBuilder
                 StBuilder.Append(" DELETE FROM BPTMC_ChallanBudgetDetails WHERE ChallanID = ").Append(plChallanID)
                 lbBudgetDeleted = DeleteData(StBuilder.ToString, "TCDataSource")
