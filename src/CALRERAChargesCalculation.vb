@@ -412,7 +412,7 @@ Public Class CALRERAChargesCalculation
                     End If
                     If Len(Trim(lsEvalCondition)) = 0 Then lsEvalCondition = "0"
 
-                    e_eval(CStr(lsEvalCondition), ERetVal)
+                    e_eval(lsEvalCondition, ERetVal)
                     ' True converts to -1 when compared with a Double, so the condition counts
                     ' as met only when ERetVal comes back as -1. Any other value, including 1,
                     ' is treated as false.
@@ -422,9 +422,9 @@ Public Class CALRERAChargesCalculation
                         strDescription = strDescription & vbCrLf & "CONDITION : " & lsEvalCondition & " = FALSE"
                     End If
 
-                    e_eval(CStr(lsEvalArea), mdArea)
-                    e_eval(CStr(lsCondition3), mdMaxAmt)
-                    e_eval(CStr(lsCondition4), mdMinAmt)
+                    e_eval(lsEvalArea, mdArea)
+                    e_eval(lsCondition3, mdMaxAmt)
+                    e_eval(lsCondition4, mdMinAmt)
 
                     mdRate = 0
                     mdDefaultAmt = 0
