@@ -352,20 +352,20 @@ Public Class CALRERAChargesCalculation
         Dim lsSqlTemp As String
         Dim mdArea As Double
         Dim mdRate As Double
-        Dim lsParamCount As String
+        Dim lsUpperBound As String
         Dim mdMinAmt As Double
         Dim mdMaxAmt As Double
         Dim ERetVal As Double
         Dim lintI As Integer
-        Dim lints1 As Integer
+        Dim lintTokenIndex As Integer
         Dim mdDefaultAmt As Double
         Dim lsCondition1, lsCondition2, lsCondition3, lsCondition4 As String
         Dim lsEvalCondition, lsEvalArea As String
         Try
             ' The arguments come as token/value pairs, so the count must be even and UBound
             ' odd. For example, 2 pairs give 4 items and UBound 3. An odd count returns -1.
-            lsParamCount = UBound(pvFlagValue)
-            If (lsParamCount Mod 2) = 0 Then
+            lsUpperBound = UBound(pvFlagValue)
+            If (lsUpperBound Mod 2) = 0 Then
                 CalculateCharges = -1
                 Exit Function
             End If
@@ -397,11 +397,11 @@ Public Class CALRERAChargesCalculation
                     ' replaced by its value as text. With "PA", 250 the text ":PA: > 100"
                     ' becomes "250 > 100". Rate and DefaultAmt are not substituted and must be
                     ' plain numbers.
-                    For lints1 = 0 To CInt(lsParamCount) Step 2
-                        lsEvalCondition = Replace(lsEvalCondition, ":" & pvFlagValue(lints1) & ":", pvFlagValue(lints1 + 1))
-                        lsEvalArea = Replace(lsEvalArea, ":" & pvFlagValue(lints1) & ":", pvFlagValue(lints1 + 1))
-                        lsCondition4 = Replace(lsCondition4, ":" & pvFlagValue(lints1) & ":", pvFlagValue(lints1 + 1))
-                        lsCondition3 = Replace(lsCondition3, ":" & pvFlagValue(lints1) & ":", pvFlagValue(lints1 + 1))
+                    For lintTokenIndex = 0 To CInt(lsUpperBound) Step 2
+                        lsEvalCondition = Replace(lsEvalCondition, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
+                        lsEvalArea = Replace(lsEvalArea, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
+                        lsCondition4 = Replace(lsCondition4, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
+                        lsCondition3 = Replace(lsCondition3, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
                     Next
 
                     ' An empty area formula becomes "0", so a rule with no area gives just its
