@@ -116,7 +116,7 @@ Public Class CommonSqlFunctions
         Dim OrgDocDeptRltnID As Integer = 0
         Dim DesignationID As String
         Dim lsSQL As String
-        Dim lsοrgVlaue As String = ""
+        Dim lsDesignationID As String = ""
         Dim dsOrgDocDeptID As New DataSet
         lsSQL = "EXEC SP_GetFlowTemplateID " & iProposalID & "," & IsType & "," & iFlowType & "," & iDeptID & ""
         dsOrgDocDeptID = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource")
@@ -127,35 +127,35 @@ Public Class CommonSqlFunctions
             cmd.Append(" EXEC SP_WorkflowDesignationID ").Append(iProposalID).Append(",").Append(enSendProposal).Append(",").Append(OrgDocDeptRltnID)
             dt = clsDataAccessFunctions.GetData(cmd.ToString).Tables(0)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-                lsοrgVlaue = dt.Rows(0).Item("DesignationID")
+                lsDesignationID = dt.Rows(0).Item("DesignationID")
             End If
         Catch exp As Exception
-            lsοrgVlaue = ""
+            lsDesignationID = ""
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CommonSqlFunctions", "GetDesignationIDs", exp.Message)
         Finally
             cmd = Nothing
         End Try
-        DesignationID = lsοrgVlaue
+        DesignationID = lsDesignationID
         Return DesignationID
     End Function
     Public Function GetDesignationIDs(ByVal iOrgID As Long, ByVal iDocID As Integer, ByVal iDeptID As Integer, ByVal enSendProposal As Integer, ByVal ORRGC As Integer) As String
         Dim cmd As New Text.StringBuilder
         Dim dt As New DataTable
         Dim DesignationID As String
-        Dim lsοrgVlaue As String = ""
+        Dim lsDesignationID As String = ""
         Try
             cmd.Append(" EXEC SP_WorkflowDesignationID ").Append(iOrgID).Append(",").Append(iDocID).Append(",").Append(iDeptID).Append(",").Append(enSendProposal).Append(",").Append(ORRGC)
             dt = clsDataAccessFunctions.GetData(cmd.ToString).Tables(0)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-                lsοrgVlaue = dt.Rows(0).Item("DesignationID")
+                lsDesignationID = dt.Rows(0).Item("DesignationID")
             End If
         Catch exp As Exception
-            lsοrgVlaue = ""
+            lsDesignationID = ""
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CommonSqlFunctions", "GetDesignationIDs", exp.Message)
         Finally
             cmd = Nothing
         End Try
-        DesignationID = lsοrgVlaue
+        DesignationID = lsDesignationID
         Return DesignationID
     End Function
     Public Function UpdateLocationFlag(ByVal LocationFlag As Long, ByVal LocationID As Long) As Boolean
