@@ -114,7 +114,6 @@ Public Class CommonSqlFunctions
         Dim cmd As New Text.StringBuilder
         Dim dt As New DataTable
         Dim OrgDocDeptRltnID As Integer = 0
-        Dim DesignationID As String
         Dim lsSQL As String
         Dim lsDesignationID As String = ""
         Dim dsOrgDocDeptID As New DataSet
@@ -135,13 +134,11 @@ Public Class CommonSqlFunctions
         Finally
             cmd = Nothing
         End Try
-        DesignationID = lsDesignationID
-        Return DesignationID
+        Return lsDesignationID
     End Function
     Public Function GetDesignationIDs(ByVal iOrgID As Long, ByVal iDocID As Integer, ByVal iDeptID As Integer, ByVal enSendProposal As Integer, ByVal ORRGC As Integer) As String
         Dim cmd As New Text.StringBuilder
         Dim dt As New DataTable
-        Dim DesignationID As String
         Dim lsDesignationID As String = ""
         Try
             cmd.Append(" EXEC SP_WorkflowDesignationID ").Append(iOrgID).Append(",").Append(iDocID).Append(",").Append(iDeptID).Append(",").Append(enSendProposal).Append(",").Append(ORRGC)
@@ -155,8 +152,7 @@ Public Class CommonSqlFunctions
         Finally
             cmd = Nothing
         End Try
-        DesignationID = lsDesignationID
-        Return DesignationID
+        Return lsDesignationID
     End Function
     Public Function UpdateLocationFlag(ByVal LocationFlag As Long, ByVal LocationID As Long) As Boolean
         Dim lsourceimpSQL As String
