@@ -546,11 +546,9 @@ Public Class B_ProposalChallanReceipt
     ''' </summary>
     Public Function GetUnCutomLogicAppliedCount(ByVal ChallanId As Integer) As Integer
         Dim lsSQL As New StringBuilder
-        Dim ssql As String
         Dim data As Object
         lsSQL.Append("SELECT COUNT(*) from B_ProposalChallanReceipt WHERE IsCustomLogic=0 AND ChallanId=" & ChallanId)
-        ssql = lsSQL.ToString
-        data = clsDataAccessFunctions.GetValue(ssql, "DataSource")
+        data = clsDataAccessFunctions.GetValue(lsSQL.ToString, "DataSource")
         ' COUNT(*) always returns one row, so a challan with no receipts gives 0.
         GetUnCutomLogicAppliedCount = CInt(data)
     End Function

@@ -1746,9 +1746,7 @@ Public Class B_SanctionBuildings
                     ' BuldingId is spelled as the column is named in tmpBuildingDetails. Changing
                     ' the spelling here alone breaks the query.
                     lsSql = "Select BuldingId, Name, PName, Permisible, Proposed, Approved, Remarks from tmpBuildingDetails Where ProposalId=" & iProposalId & " Order By BuldingId "
-                    Dim pdData As System.Data.DataSet
-                    pdData = clsDataAccessFunctions.GetData(lsSql, , , "DataSource")
-                    GetPivotBuildingDetails = pdData
+                    GetPivotBuildingDetails = clsDataAccessFunctions.GetData(lsSql, , , "DataSource")
 
                 Catch ex As Exception
                     clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "Reports", "GetPivotBuildingDetails", ex.Message)

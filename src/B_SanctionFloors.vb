@@ -600,9 +600,7 @@ Public Class B_SanctionFloors
             End If
             Dim objDs As DataSet
             objDs = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSql, , , "TCDataSource")
-            Dim iArea As Double
-            iArea = objDs.Tables(0).Rows(0).Item("TotalArea")
-            Return iArea
+            Return objDs.Tables(0).Rows(0).Item("TotalArea")
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionFloors", "GetTotalFloorBuiltUpArea", ex.Message)
         End Try
@@ -626,9 +624,7 @@ Public Class B_SanctionFloors
             End If
             Dim objDs As DataSet
             objDs = RALNETEC.DataAccess.clsDataAccessFunctions.GetData(sSql, , , "TCDataSource")
-            Dim iArea As Double
-            iArea = objDs.Tables(0).Rows(0).Item("TotalSlabArea")
-            Return iArea
+            Return objDs.Tables(0).Rows(0).Item("TotalSlabArea")
 
         Catch ex As Exception
             RALNETEC.DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionFloors", "GetTotalFloorSlabArea", ex.Message)

@@ -2921,7 +2921,6 @@ Public Class B_SanctionPlots
     Public Shared Function GetMaxBuildingHeight(ByVal plProposalID As Long, Optional penIsCheckBy As clsEnums.enPlotDetails = clsEnums.enPlotDetails.None) As Double
 
         Dim lsSQLString As New StringBuilder(500)
-        Dim ldtValue As Double
         Try
             lsSQLString.Append(" Select TOP 1 BuildingHeight from B_SanctionBuildings SB").
                 Append(" Inner Join B_SanctionPlots SP on SP.PlotId= SB.PlotId").
@@ -2931,8 +2930,7 @@ Public Class B_SanctionPlots
             End If
             lsSQLString.Append(" order by BuildingHeight DESC")
 
-            ldtValue = GetValue(lsSQLString.ToString, "TCDataSource")
-            Return ldtValue
+            Return GetValue(lsSQLString.ToString, "TCDataSource")
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_SanctionPlots", "GetAllBuildingFloorCount", Ex.Message)
         Finally

@@ -462,7 +462,6 @@ Public Class B_TokenAssignment
     Function GetBussyTokenList(ByVal piTokenStatus As Int32, ByVal piAutoScrutinyStatus As Int32) As String
         Dim lsSql As String
         Dim lods As DataSet
-        Dim lsBussyTokenList As String
         Dim liCont As Integer
         Dim lsTokenDetail As String
         Try
@@ -491,8 +490,7 @@ Public Class B_TokenAssignment
             Else
                 lsTokenDetail = ""
             End If
-            lsBussyTokenList = lsTokenDetail
-            Return lsBussyTokenList
+            Return lsTokenDetail
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_TokenAssignment", "GetBussyTokenList", ex.Message)
