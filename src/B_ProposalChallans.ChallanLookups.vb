@@ -23,7 +23,7 @@ Partial Public Class B_ProposalChallans
     ''' Loads one challan by ChallanId, with optional type, number, status and stage filters.
     ''' The first row found fills this object and the DataSet is returned.
     ''' </summary>
-    Function GetChallanByChallanID(ByVal plChallanID As Integer, Optional ByVal psChallanType As clsEnums.enChallanType = clsEnums.enChallanType.All, Optional ByVal psChallanNo As String = "ALL", Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "", Optional ByVal SortBy As SortOrder = 1, Optional ByVal penChallanStage As clsEnums.enChallanStage = clsEnums.enChallanStage.All) As DataSet
+    Function GetChallanByChallanID(ByVal plChallanID As Integer, Optional ByVal psChallanType As clsEnums.enChallanType = clsEnums.enChallanType.All, Optional ByVal psChallanNo As String = "ALL", Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "", Optional ByVal SortBy As SortOrder = SortOrder.Ascending, Optional ByVal penChallanStage As clsEnums.enChallanStage = clsEnums.enChallanStage.All) As DataSet
 
         Dim strQuery As String
         Dim dsProposal As New DataSet
@@ -143,7 +143,7 @@ Partial Public Class B_ProposalChallans
     ''' <summary>
     ''' Same query and filters as GetChallanByChallanID, loading the first row into this object.
     ''' </summary>
-    Function GetMyDetail(ByVal plChallanID As Integer, Optional ByVal psChallanType As clsEnums.enChallanType = clsEnums.enChallanType.All, Optional ByVal psChallanNo As String = "ALL", Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "", Optional ByVal SortBy As SortOrder = 1, Optional ByVal penChallanStage As clsEnums.enChallanStage = clsEnums.enChallanStage.All)
+    Function GetMyDetail(ByVal plChallanID As Integer, Optional ByVal psChallanType As clsEnums.enChallanType = clsEnums.enChallanType.All, Optional ByVal psChallanNo As String = "ALL", Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "", Optional ByVal SortBy As SortOrder = SortOrder.Ascending, Optional ByVal penChallanStage As clsEnums.enChallanStage = clsEnums.enChallanStage.All)
 
         Dim strQuery As String
         Dim dsProposal As New DataSet
@@ -219,7 +219,7 @@ Partial Public Class B_ProposalChallans
                                         , Optional ByVal pdtFromDate As Date = #1/1/1900# _
                                         , Optional ByVal pdtToDate As Date = #1/1/1900# _
                                         , Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "" _
-                                        , Optional ByVal SortBy As SortOrder = 1 _
+                                        , Optional ByVal SortBy As SortOrder = SortOrder.Ascending _
                                         , Optional ByVal mPaymentStatus As clsEnums.enPaymentStatus = clsEnums.enPaymentStatus.None _
                                         , Optional ByVal piDeptType As String = "-1" _
                                         , Optional ByVal psChallanNo As String = "" _
