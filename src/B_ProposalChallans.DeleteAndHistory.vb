@@ -203,7 +203,7 @@ Partial Public Class B_ProposalChallans
             objSB.Append(" SELECT ChallanStatus FROM B_ProposalChallans WHERE Proposalid = ").Append(plProposalID).Append(" And ChallanID = ").Append(plChallanID)
             liChallanStatus = CShort(clsDataAccessFunctions.GetValue(objSB.ToString, "TCDataSource", Nothing))
             If (iCheckChallanStatus) Then
-                If (liChallanStatus = 0) Then
+                If (liChallanStatus = clsEnums.enChallanStatus.Draft) Then
                     objSB = New StringBuilder
                     objSB.Append(" DELETE FROM B_ProposalChallanHeads WHERE ChallanID = ").Append(plChallanID)
                     status = clsDataAccessFunctions.DeleteData(objSB.ToString, "TCDataSource", Nothing)
