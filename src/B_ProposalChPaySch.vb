@@ -496,13 +496,13 @@ Public Class B_ProposalChPaySch
                 lsSQL = lsSQL & " AND IsAdvance IN (" & CheckInList(IsAdvance) & ")"
             End If
             If SortOrder <> "Description" Then
-                If Orderby = 1 Then
+                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " ASC , Description ASC"
                 Else
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " DESC , Description ASC"
                 End If
             Else
-                If Orderby = 1 Then
+                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL = lsSQL & " order by " & SortOrder & " ASC"
                 Else
                     lsSQL = lsSQL & " order by " & SortOrder & " DESC"
@@ -551,13 +551,13 @@ Public Class B_ProposalChPaySch
                 lsSQL = lsSQL & " AND IsAdvance IN (" & CheckInList(IsAdvance) & ")"
             End If
             If SortOrder <> "Description" Then
-                If Orderby = 1 Then
+                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " ASC , Description ASC"
                 Else
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " DESC , Description ASC"
                 End If
             Else
-                If Orderby = 1 Then
+                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL = lsSQL & " order by " & SortOrder & " ASC"
                 Else
                     lsSQL = lsSQL & " order by " & SortOrder & " DESC"
@@ -644,13 +644,13 @@ Public Class B_ProposalChPaySch
                 lsSQL.Append("   AND PS.IsAdvance IN (" & CheckInList(IsAdvance) & ")")
             End If
             If SortOrder <> "Description" Then
-                If Orderby = 1 Then
+                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL.Append(" order by " & CheckSortColumn(SortOrder) & " ASC , Description ASC")
                 Else
                     lsSQL.Append(" order by " & CheckSortColumn(SortOrder) & " DESC , Description ASC")
                 End If
             Else
-                If Orderby = 1 Then
+                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL.Append(" order by " & SortOrder & " ASC")
                 Else
                     lsSQL.Append(" order by " & SortOrder & " DESC")
