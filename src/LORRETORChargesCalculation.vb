@@ -649,8 +649,8 @@ Public Class LORRETORChargesCalculation
         Try
             Dim msSql As String
             Dim i As Integer
-            Dim mivariable As Integer
-            Dim mbyUbFlag As String
+            Dim liPairIndex As Integer
+            Dim lsUpperBound As String
             Dim dblArea As Double
             Dim dblRate As Double
             Dim dblMax As Double
@@ -665,11 +665,11 @@ Public Class LORRETORChargesCalculation
             Dim dblDefaultAmt As Double
 
 
-            mbyUbFlag = CStr(UBound(pvFlagValue))
+            lsUpperBound = CStr(UBound(pvFlagValue))
             ' An even upper bound means an odd number of items, so a name would lack its value.
             ' For example, two pairs give four items with UBound 3, which passes. No pairs give
             ' UBound -1, which also passes, and no substitution happens.
-            If (CDbl(mbyUbFlag) Mod 2) = 0 Then
+            If (CDbl(lsUpperBound) Mod 2) = 0 Then
                 CalculateCharges = -1
                 Exit Function
             End If
@@ -713,14 +713,14 @@ Public Class LORRETORChargesCalculation
                     sTmpArea = sArea
 
                     'ONLY CONDITION
-                    For mivariable = 0 To CInt(mbyUbFlag) Step 2
+                    For liPairIndex = 0 To CInt(lsUpperBound) Step 2
                         ' The colons delimit each name, so "PA" does not match inside ":PARes:"
                         ' and the order of the pairs does not matter. A token with no matching
                         ' pair stays in the text as written.
-                        sTmpCondition = Replace(sTmpCondition, ":" & pvFlagValue(mivariable) & ":", pvFlagValue(mivariable + 1))
-                        sTmpArea = Replace(sTmpArea, ":" & pvFlagValue(mivariable) & ":", pvFlagValue(mivariable + 1))
-                        sMINimum = Replace(sMINimum, ":" & pvFlagValue(mivariable) & ":", pvFlagValue(mivariable + 1))
-                        sMAXimum = Replace(sMAXimum, ":" & pvFlagValue(mivariable) & ":", pvFlagValue(mivariable + 1))
+                        sTmpCondition = Replace(sTmpCondition, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
+                        sTmpArea = Replace(sTmpArea, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
+                        sMINimum = Replace(sMINimum, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
+                        sMAXimum = Replace(sMAXimum, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
                     Next
 
                     'IF AREA IS EMPTY THEN CONSIDER IT AS 0 .
