@@ -1076,25 +1076,25 @@ Public Class LORRETORSanctBuildingFloor
     ''' </summary>
     Public Function DeleteSanctionBuildingFloor(ByVal plUnitID As Long, ByVal plUnitType As enUnitType, Optional ByVal plPrevSanctionID As Long = 0)
         Dim lblnTrans As Boolean
-        Dim lstrDeleteDroidMABSMessage As New StringBuilder
+        Dim lstrDeleteSanctionBuildingDetail As New StringBuilder
         Try
             lblnTrans = BeginTrans("TCDataSource")
             ' For a building, this branch deletes the rows whose ParentID is that building, which
             ' are its floors. The building row itself is not deleted here.
             If plUnitType = LORRETORSanctBuildingFloor.enUnitType.Building Then
-                lstrDeleteDroidMABSMessage.Append("Delete From ELLANO_SANCTIONBUILDINGFLR where ParentID = " & plUnitID)
-                DeleteData(lstrDeleteDroidMABSMessage.ToString, "TCDataSource")
+                lstrDeleteSanctionBuildingDetail.Append("Delete From ELLANO_SANCTIONBUILDINGFLR where ParentID = " & plUnitID)
+                DeleteData(lstrDeleteSanctionBuildingDetail.ToString, "TCDataSource")
             ElseIf plUnitType = LORRETORSanctBuildingFloor.enUnitType.All Then
                 ' With plPrevSanctionID 0, nothing is deleted, and the empty transaction is still
                 ' committed.
                 If plPrevSanctionID <> 0 Then
-                    lstrDeleteDroidMABSMessage.Append("Delete From ELLANO_SANCTIONBUILDINGFLR where PrevSanctionID = " & plPrevSanctionID)
-                    DeleteData(lstrDeleteDroidMABSMessage.ToString, "TCDataSource")
+                    lstrDeleteSanctionBuildingDetail.Append("Delete From ELLANO_SANCTIONBUILDINGFLR where PrevSanctionID = " & plPrevSanctionID)
+                    DeleteData(lstrDeleteSanctionBuildingDetail.ToString, "TCDataSource")
                 End If
             Else
                 ' The row must match both the id and the type.
-                lstrDeleteDroidMABSMessage.Append("Delete From ELLANO_SANCTIONBUILDINGFLR where UnitID = " & plUnitID & " and UnitType = " & plUnitType)
-                DeleteData(lstrDeleteDroidMABSMessage.ToString, "TCDataSource")
+                lstrDeleteSanctionBuildingDetail.Append("Delete From ELLANO_SANCTIONBUILDINGFLR where UnitID = " & plUnitID & " and UnitType = " & plUnitType)
+                DeleteData(lstrDeleteSanctionBuildingDetail.ToString, "TCDataSource")
             End If
 
             CommitTrans(lblnTrans, "TCDataSource")
@@ -1103,7 +1103,7 @@ Public Class LORRETORSanctBuildingFloor
             RollBackTrans(lblnTrans, "TCDataSource")
             Exit Function
         Finally
-            lstrDeleteDroidMABSMessage = Nothing
+            lstrDeleteSanctionBuildingDetail = Nothing
         End Try
     End Function
     ''' <summary>
