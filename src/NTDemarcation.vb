@@ -223,7 +223,7 @@ Public Class NTDemarcation
     Public Function GetNTDemarcationDetailsByID(Optional ByVal plDemarcationID As Long = -1, _
                                                Optional ByVal plDemarcationDetailID As Long = -1) As DataTable
         Dim lsSQL As StringBuilder = New StringBuilder
-        Dim ldtHerbiage As DataTable
+        Dim ldtDemarcationDetails As DataTable
 
         Try
             lsSQL.Append("SELECT DemarcationDetailID, DemarcationID, MeasurementRegNo, MeasurementDate ")
@@ -236,9 +236,9 @@ Public Class NTDemarcation
                 lsSQL.Append(" AND DemarcationDetailID = " & plDemarcationDetailID)
             End If
 
-            ldtHerbiage = GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
+            ldtDemarcationDetails = GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
 
-            Return ldtHerbiage
+            Return ldtDemarcationDetails
 
         Catch ex As Exception
             ErrorLog(Today.Date, "RALNETEC.BPAMS.FormTemplates", "NTDemarcation", "GetNTDemarcationDetailsByID", ex.Message)
