@@ -143,8 +143,8 @@ Public Class NTIndenmitAff
     Public Function GetULCIndemnityByID(ByVal plULCID As Long) As ArrayList
         Dim lsSQL As New StringBuilder
         Dim ldtList As DataSet
-        Dim ayDocumentRule As New ArrayList
-        Dim lyAuthdocs As New NTIndenmitAff
+        Dim ayIndemnityList As New ArrayList
+        Dim lyIndemnity As New NTIndenmitAff
         Try
             Try
                 lsSQL.Append(" Select ULCID, OwnerID, OwnerName, ") _
@@ -156,14 +156,14 @@ Public Class NTIndenmitAff
                 If ldtList.Tables(0).Rows.Count <> 0 Then
                     Dim liCount As Integer
                     For liCount = 0 To ldtList.Tables(0).Rows.Count - 1
-                        lyAuthdocs = New NTIndenmitAff
-                        Ini_NTULCIndemnity(ldtList.Tables(0).Rows(liCount), lyAuthdocs)
-                        ayDocumentRule.Add(lyAuthdocs)
+                        lyIndemnity = New NTIndenmitAff
+                        Ini_NTULCIndemnity(ldtList.Tables(0).Rows(liCount), lyIndemnity)
+                        ayIndemnityList.Add(lyIndemnity)
                     Next
                 Else
                     mlULCID = 0
                 End If
-                Return ayDocumentRule
+                Return ayIndemnityList
             Catch ex As Exception
                 ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
                 Throw
