@@ -21,7 +21,7 @@ Public Class NTVarifyDocument
 		Dim rowCount As Integer
 		Dim ldoc As New NT_DocumentMaster()
 		Dim appendixA As New ProposalAppendixA()
-		Dim dsRtrUlcSearch As New System.Data.DataSet
+		Dim dsMissingDocuments As New System.Data.DataSet
 		appendixA.getCALRERAProposalAppendixA(1, plProposalID)
 
 		' CheckPlotAttached reads this field, so it must be set before any plot check below.
@@ -478,10 +478,10 @@ Public Class NTVarifyDocument
 		End If
 		''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-		dsRtrUlcSearch.Tables.Add(ayRptDataTable)
+		dsMissingDocuments.Tables.Add(ayRptDataTable)
 		' A DataTable can belong to only one DataSet. The fresh table from createTable is what
 		' lets each call add its table without an error.
-		Return dsRtrUlcSearch
+		Return dsMissingDocuments
 	End Function
 	''' <summary>
 	''' Returns the Checked value for this proposal and check ID. If the query throws, the error
