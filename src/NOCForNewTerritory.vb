@@ -248,18 +248,18 @@ Public Class NTDevelopmentLayout
     Public Function GetNTDevLayoutByID(ByVal plProposalID As Long, Optional ByVal plDevLayoutID As Long = 0)
         Dim lsSQL As New System.Text.StringBuilder
         Dim ldt As DataTable
-        Dim lNTDevLayoutID As NTDevelopmentLayout
+        Dim lNTDevLayout As NTDevelopmentLayout
         Try
             lsSQL.Append("SELECT DevLayoutID, ProposalID,").Append("OutwardNo, DevLayoutDate,").Append("DevLayoutRemarks").Append(" FROM NT_DevelopmentLayout ").Append("WHERE ProposalID = ").Append(plProposalID)
             If plDevLayoutID <> 0 Then lsSQL.Append(" AND DevLayoutID = ").Append(plDevLayoutID)
             ldt = GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
 
-            lNTDevLayoutID = New NTDevelopmentLayout()
-            lNTDevLayoutID.ProposalID = plProposalID
+            lNTDevLayout = New NTDevelopmentLayout()
+            lNTDevLayout.ProposalID = plProposalID
             If ldt.Rows.Count <> 0 Then
-                Initialise_NTDevLayout(lNTDevLayoutID, ldt.Rows(0))
+                Initialise_NTDevLayout(lNTDevLayout, ldt.Rows(0))
             End If
-            Return lNTDevLayoutID
+            Return lNTDevLayout
         Catch myException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDevLayout", "GetNTDevLayoutByID", myException.Message)
             Throw
@@ -406,19 +406,19 @@ Public Class NTDevelopmentAgreement
     Public Function GetNTDevelopmentAgreementByID(ByVal plProposalID As Long, Optional ByVal plDevAgreementID As Long = 0)
         Dim lsSQL As New System.Text.StringBuilder
         Dim ldt As DataTable
-        Dim lNTDevAgreementID As NTDevelopmentAgreement
+        Dim lNTDevAgreement As NTDevelopmentAgreement
         Try
             lsSQL.Append("select ProposalID, DevAgreementID,").Append("IsAgrreementReg, AreaMentioned,").Append("NameOfDeveloper, AddressOfDeveloper,").Append("DevAgreementRemarks").Append(" FROM NT_DevelopmentAgreement").Append(" WHERE proposalid = ").Append(plProposalID)
             If plDevAgreementID <> 0 Then lsSQL.Append(" AND DevAgreementID = ").Append(plDevAgreementID)
             ldt = GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
 
-            lNTDevAgreementID = New NTDevelopmentAgreement()
-            lNTDevAgreementID.ProposalID = plProposalID
+            lNTDevAgreement = New NTDevelopmentAgreement()
+            lNTDevAgreement.ProposalID = plProposalID
             If ldt.Rows.Count <> 0 Then
-                lNTDevAgreementID = New NTDevelopmentAgreement()
-                Initialise_NTDevelopmentAgreement(lNTDevAgreementID, ldt.Rows(0))
+                lNTDevAgreement = New NTDevelopmentAgreement()
+                Initialise_NTDevelopmentAgreement(lNTDevAgreement, ldt.Rows(0))
             End If
-            Return lNTDevAgreementID
+            Return lNTDevAgreement
         Catch myException As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDevelopmentAgreement", "GetNTDevelopmentAgreementByID", myException.Message)
             Throw
