@@ -126,7 +126,7 @@ Public Class Misc_DocumentHead
         Catch lEx As Exception
             Call RollBackTrans(True, "DataSource")
             Call ErrorLog(Today, "RALNETEC.BPAMS", "B_GlobalSanctionData", "Create", lEx.Message)
-            Return CInt(0)
+            Return 0
         Finally
         End Try
     End Function

@@ -46,7 +46,7 @@ Public Class NTVarifyDocument
 		End If
 		' CheckDocmentAttached scans ayDS, so this must be loaded before any document check
 		' runs.
-		ayDS = ldoc.GetDocumentCheckList(CInt(liCaseID), NT_DocumentMaster.DocumentType.All, appendixA.ProposalID, _
+		ayDS = ldoc.GetDocumentCheckList(liCaseID, NT_DocumentMaster.DocumentType.All, appendixA.ProposalID, _
 										 False, 0, NT_DocumentMaster.DocumentGroup.All, -1, "  NTDM.DocumentID, DocumentGroupID, SortID ")
 		'get number of rows.
 		rowCount = ayDS.Tables(0).Rows.Count
