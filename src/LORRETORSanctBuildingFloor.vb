@@ -772,7 +772,6 @@ Public Class LORRETORSanctBuildingFloor
     ''' </summary>
     Public Function GetFloorDetailsByBuildingId(Optional ByVal plParentID As Long = -1) As DataSet
         Dim lobjDataSet As DataSet
-        Dim lobjDataSet1 As DataSet
         Dim lstrSQL As New System.Text.StringBuilder
         Try
             lstrSQL.Append(" Select   ").Append(" PrevSanctionID, UnitID, isnull(ParentID,-1) as ParentID , UnitType, CreatedOn, LastModified, ").Append(" UnitName, NoOfPworks, Terrace, Staircase, Lift, Passage,  ").Append(" Tenements, Coverage, BuildingHeight,  ").Append(" ProposedCommercial, ProposedProfOffice, ProposedResi, ProposedIndustrial, ProposedSpecialUse,  ").Append(" BalconyCommercial, BalconyResi, BalconyIndustrial, BalconySpecialUse, ").Append(" MarginFrontSide, MarginRearSide, MarginSide1, Marginside2, TotalPropArea, TotalCarpetArea, TotalBuildUpArea, ").Append(" TotalBalconyArea,BuildingUse,FloorNo,NameOfPWork,isnull(CertificateID,0) as CertificateID, ").Append(" TotalTerraceArea, BuildingSubUse, TotalSlab, TotalStair, TotalLift, CoveredParkingArea, WcNo, ").Append(" SlabResi, SlabCommercial, SlabIndustrial, SlabSpecial,  Proposed_Floors, Existing_Floors, WC_NO_Existing, ").Append(" ProposedUse, ExistingUse, PlinthId, CompletionId, OccupancyId, ExistingResi, ExistingCommercial, ").Append(" ExistingIndustrial, ExistingSpecialUse, ExistingProfOffice, BuildingUseCode, BuildingSubUseCode From ELLANO_SANCTIONBUILDINGFLR  ")
@@ -780,10 +779,8 @@ Public Class LORRETORSanctBuildingFloor
             lstrSQL.Append(" WHERE  ParentID = ").Append(plParentID)
             lstrSQL.Append(" AND UnitType = ").Append(enUnitType.Floor)
             lobjDataSet = GetData(lstrSQL.ToString, , , "TCDataSource")
-            ' lobjDataSet1 refers to the same object as lobjDataSet, so the Finally block disposes
-            ' the very DataSet that is returned.
-            lobjDataSet1 = lobjDataSet
-            Return lobjDataSet1
+            ' The Finally block disposes the very DataSet that is returned.
+            Return lobjDataSet
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORSanctBuildingFloor", "GetFloorDetailsByBuildingId", ex.Message)
             Exit Function
