@@ -119,14 +119,12 @@ Public Class NTDevelopmentZone
     Public Function GetNTDevelopmentZoneDetailsByID(Optional ByVal plZoneMapID As Long = -1, Optional ByVal plZoneMapDetailID As Long = -1) As DataTable
         Dim lsSQL As New StringBuilder
         Dim ldt As DataTable
-        Dim ldtZoneMapDetailID As DataTable
         Try
             lsSQL.Append("SELECT ZoneMapDetailID, ZoneMapID,").Append("OutwardNo, OutwardDate,").Append("RoadWideningEffect, ZoneDetails, ZoneMapDetails ").Append("FROM NT_DevelopmentZoneDetails ").Append("WHERE ZoneMapDetailID = ZoneMapDetailID")
             If plZoneMapID <> -1 Then lsSQL.Append(" AND ZoneMapID = ").Append(plZoneMapID)
             If plZoneMapDetailID <> -1 Then lsSQL.Append(" AND ZoneMapDetailID = ").Append(plZoneMapDetailID)
             ldt = GetData(lsSQL.ToString, "", Nothing, "TCDataSource", Nothing).Tables(0)
-            ldtZoneMapDetailID = ldt
-            Return ldtZoneMapDetailID
+            Return ldt
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTDevelopmentZone", "GetNTDevelopmentZoneDetailsByID", ex.Message)
         End Try
