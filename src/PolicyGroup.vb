@@ -159,8 +159,7 @@ Public Class BPM_FlowPolicyGroup
         lsSQL &= "   INNER JOIN Mst_Post Pst On Pst.ID=FPG.AuthPostID"
         lsSQL &= " WHERE FPG.PolicyID=" & piPolicyID
 
-        Dim loDT As DataTable = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", Nothing).Tables(0)
-        Return loDT
+        Return clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", Nothing).Tables(0)
     End Function
 #End Region
 End Class
@@ -327,8 +326,7 @@ Public Class BPM_FlowAlotPolicy
     Public Function GetList(ByVal piOrgID As Integer) As DataTable
         Dim lsSQL As String
         lsSQL = "SELECT * FROM BPM_FlowAlotPolicy WHERE OrgID=" & piOrgID
-        Dim loDT As DataTable = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", Nothing).Tables(0)
-        Return loDT
+        Return clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "DataSource", Nothing).Tables(0)
     End Function
 
     Public Function GetFlowPolicyGroup(ByVal piProposalID As Integer, ByVal piMessageID As Integer, ByVal piDesignationID As String) As DataRow
