@@ -302,9 +302,7 @@ Public Class Misc_DocumentProcess
                             lsSql = lsSql & " DESC "
                         Case System.Windows.Forms.SortOrder.None
                     End Select
-                    Dim lds As DataSet
-                    lds = clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
-                    GetDocumentProcessList = lds
+                    GetDocumentProcessList = clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
                 End If
             End If
         Catch ex As Exception
@@ -518,9 +516,7 @@ Public Class Misc_DocumentProcess
                     If Trim(msStatus) <> "-1" Then
                         lsSql = lsSql & " AND   Status IN (" & msStatus & ")"
                     End If
-                    Dim lds As DataSet
-                    lds = clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
-                    GetDocumentListWithAttachment = lds
+                    GetDocumentListWithAttachment = clsDataAccessFunctions.GetData(lsSql, "", Nothing, "TCDataSource", Nothing)
                 End If
             End If
         Catch ex As Exception
