@@ -1527,9 +1527,7 @@ Public Class NT_Objections
                             Dim objLORRETORPreviousSanctionData As New LORRETORPreviousSanctionData
 
                             objLORRETORPreviousSanctionData.GetPreviousSanctionData(.ProposalID)
-                            Dim lProposalID As Long
-                            lProposalID = objLORRETORPreviousSanctionData.ProposalID
-                            If lProposalID = 0 Then
+                            If objLORRETORPreviousSanctionData.ProposalID = 0 Then
                                 abRetVal = False
                                 Call AddRowToayDTChkSendDocumentStatus("Present sanction details are not enterd !")
                             End If
