@@ -357,7 +357,7 @@ Public Class CALRERAChargesCalculation
         Dim mdMaxAmt As Double
         Dim ERetVal As Double
         Dim lintI As Integer
-        Dim lintTokenIndex As Integer
+        Dim liPairIndex As Integer
         Dim mdDefaultAmt As Double
         Dim lsCondition1, lsCondition2, lsCondition3, lsCondition4 As String
         Dim lsEvalCondition, lsEvalArea As String
@@ -397,11 +397,11 @@ Public Class CALRERAChargesCalculation
                     ' replaced by its value as text. With "PA", 250 the text ":PA: > 100"
                     ' becomes "250 > 100". Rate and DefaultAmt are not substituted and must be
                     ' plain numbers.
-                    For lintTokenIndex = 0 To CInt(lsUpperBound) Step 2
-                        lsEvalCondition = Replace(lsEvalCondition, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
-                        lsEvalArea = Replace(lsEvalArea, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
-                        lsCondition4 = Replace(lsCondition4, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
-                        lsCondition3 = Replace(lsCondition3, ":" & pvFlagValue(lintTokenIndex) & ":", pvFlagValue(lintTokenIndex + 1))
+                    For liPairIndex = 0 To CInt(lsUpperBound) Step 2
+                        lsEvalCondition = Replace(lsEvalCondition, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
+                        lsEvalArea = Replace(lsEvalArea, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
+                        lsCondition4 = Replace(lsCondition4, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
+                        lsCondition3 = Replace(lsCondition3, ":" & pvFlagValue(liPairIndex) & ":", pvFlagValue(liPairIndex + 1))
                     Next
 
                     ' An empty area formula becomes "0", so a rule with no area gives just its
