@@ -126,16 +126,16 @@ Partial Public Class clsXML
         Dim blnBALCONY As Boolean
         Dim strBUILDING_USE As String
         Dim strBUILDING_SUBUSE As String
-        Dim strBALCONY_Coverage As String
-        Dim strBALCONY_HEIGHT As String
-        Dim strBALCONY_TERRACE As String
-        Dim strBALCONY_STAIRCASE As String
-        Dim strBALCONY_LIFT As String
-        Dim strBALCONY_PASSAGE As String
-        Dim strBALCONY_No_Of_Tenemnets As String
-        Dim strBALCONY_No_Of_Staircases As String
-        Dim strBALCONY_No_Of_Lifts As String
-        Dim strBALCONY_Refuge_Area As String
+        Dim strBUILDING_Coverage As String
+        Dim strBUILDING_HEIGHT As String
+        Dim strBUILDING_TERRACE As String
+        Dim strBUILDING_STAIRCASE As String
+        Dim strBUILDING_LIFT As String
+        Dim strBUILDING_PASSAGE As String
+        Dim strBUILDING_No_Of_Tenemnets As String
+        Dim strBUILDING_No_Of_Staircases As String
+        Dim strBUILDING_No_Of_Lifts As String
+        Dim strBUILDING_Refuge_Area As String
         Dim strBLDG_BUA As String
         Dim strBuaex As String
         Dim strBLDG_FAR As String
@@ -581,9 +581,9 @@ Partial Public Class clsXML
                         oNewRow = .NewRow
                         oNewRow.BeginEdit()
                         vBuildingId = Nothing : shtNO_OF_PWORK = 0 : strPWORKNAME_10 = Nothing : strFLOOR_NO = Nothing
-                        strBUILDING_USE = Nothing : strBUILDING_SUBUSE = Nothing : strBALCONY_Coverage = Nothing : strBALCONY_HEIGHT = Nothing
-                        strBALCONY_TERRACE = Nothing : strBALCONY_STAIRCASE = Nothing : strBALCONY_LIFT = Nothing : strBALCONY_PASSAGE = Nothing
-                        strBALCONY_No_Of_Tenemnets = Nothing : strBALCONY_No_Of_Staircases = Nothing : strBALCONY_No_Of_Lifts = Nothing : strBALCONY_Refuge_Area = Nothing
+                        strBUILDING_USE = Nothing : strBUILDING_SUBUSE = Nothing : strBUILDING_Coverage = Nothing : strBUILDING_HEIGHT = Nothing
+                        strBUILDING_TERRACE = Nothing : strBUILDING_STAIRCASE = Nothing : strBUILDING_LIFT = Nothing : strBUILDING_PASSAGE = Nothing
+                        strBUILDING_No_Of_Tenemnets = Nothing : strBUILDING_No_Of_Staircases = Nothing : strBUILDING_No_Of_Lifts = Nothing : strBUILDING_Refuge_Area = Nothing
                         strBLDG_BUA = Nothing : strBuaex = Nothing : strBLDG_FAR = Nothing
                         strCOMM_FSI = Nothing : strRESIFSI = Nothing : strIND_FSI = Nothing : strSPECIAL_FSI = Nothing
                         strRESI_BAL = Nothing : strCOMM_BAL = Nothing : strIND_BAL = Nothing : strSPECIAL_BAL = Nothing
@@ -618,25 +618,25 @@ Partial Public Class clsXML
                                 Case "COVERAGE"
                                     ' Building COVERAGE has its own variable, so the plot-level
                                     ' COVERAGE never reaches building rows.
-                                    strBALCONY_Coverage = oSubNode.text
+                                    strBUILDING_Coverage = oSubNode.text
                                 Case "HEIGHT"
-                                    strBALCONY_HEIGHT = oSubNode.text
+                                    strBUILDING_HEIGHT = oSubNode.text
                                 Case "TERRACE"
-                                    strBALCONY_TERRACE = oSubNode.text
+                                    strBUILDING_TERRACE = oSubNode.text
                                 Case "STAIRCASE"
-                                    strBALCONY_STAIRCASE = oSubNode.text
+                                    strBUILDING_STAIRCASE = oSubNode.text
                                 Case "LIFT"
-                                    strBALCONY_LIFT = oSubNode.text
+                                    strBUILDING_LIFT = oSubNode.text
                                 Case "PASSAGE"
-                                    strBALCONY_PASSAGE = oSubNode.text
+                                    strBUILDING_PASSAGE = oSubNode.text
                                 Case "NO_OF_TENEMNETS"
-                                    strBALCONY_No_Of_Tenemnets = oSubNode.text
+                                    strBUILDING_No_Of_Tenemnets = oSubNode.text
                                 Case "NO_OF_STAIRCASES"
-                                    strBALCONY_No_Of_Staircases = oSubNode.text
+                                    strBUILDING_No_Of_Staircases = oSubNode.text
                                 Case "NO_OF_LIFTS"
-                                    strBALCONY_No_Of_Lifts = oSubNode.text
+                                    strBUILDING_No_Of_Lifts = oSubNode.text
                                 Case "REFUGE_AREA"
-                                    strBALCONY_Refuge_Area = oSubNode.text
+                                    strBUILDING_Refuge_Area = oSubNode.text
                                 Case "BLDG_BUA"
                                     strBLDG_BUA = oSubNode.text
                                 Case "BLDG_EXIST_BUA"
@@ -745,53 +745,53 @@ Partial Public Class clsXML
                                                 Else
                                                     oNewRow.Item("BLDG_SUBUSE") = ""
                                                 End If
-                                                If strBALCONY_Coverage IsNot Nothing Then
-                                                    oNewRow.Item("COVERAGE") = strBALCONY_Coverage
+                                                If strBUILDING_Coverage IsNot Nothing Then
+                                                    oNewRow.Item("COVERAGE") = strBUILDING_Coverage
                                                 Else
                                                     oNewRow.Item("COVERAGE") = "0"
                                                 End If
-                                                If strBALCONY_HEIGHT IsNot Nothing Then
-                                                    oNewRow.Item("HEIGHT") = strBALCONY_HEIGHT
+                                                If strBUILDING_HEIGHT IsNot Nothing Then
+                                                    oNewRow.Item("HEIGHT") = strBUILDING_HEIGHT
                                                 Else
                                                     oNewRow.Item("HEIGHT") = "0"
                                                 End If
-                                                If strBALCONY_TERRACE IsNot Nothing Then
-                                                    oNewRow.Item("TERRACE") = strBALCONY_TERRACE
+                                                If strBUILDING_TERRACE IsNot Nothing Then
+                                                    oNewRow.Item("TERRACE") = strBUILDING_TERRACE
                                                 Else
                                                     oNewRow.Item("TERRACE") = "0"
                                                 End If
-                                                If strBALCONY_STAIRCASE IsNot Nothing Then
-                                                    oNewRow.Item("STAIRCASE") = strBALCONY_STAIRCASE
+                                                If strBUILDING_STAIRCASE IsNot Nothing Then
+                                                    oNewRow.Item("STAIRCASE") = strBUILDING_STAIRCASE
                                                 Else
                                                     oNewRow.Item("STAIRCASE") = "0"
                                                 End If
-                                                If strBALCONY_LIFT IsNot Nothing Then
-                                                    oNewRow.Item("LIFT") = strBALCONY_LIFT
+                                                If strBUILDING_LIFT IsNot Nothing Then
+                                                    oNewRow.Item("LIFT") = strBUILDING_LIFT
                                                 Else
                                                     oNewRow.Item("LIFT") = "0"
                                                 End If
-                                                If strBALCONY_PASSAGE IsNot Nothing Then
-                                                    oNewRow.Item("PASSAGE") = strBALCONY_PASSAGE
+                                                If strBUILDING_PASSAGE IsNot Nothing Then
+                                                    oNewRow.Item("PASSAGE") = strBUILDING_PASSAGE
                                                 Else
                                                     oNewRow.Item("PASSAGE") = "0"
                                                 End If
-                                                If strBALCONY_No_Of_Tenemnets IsNot Nothing Then
-                                                    oNewRow.Item("NO_OF_TENEMNETS") = strBALCONY_No_Of_Tenemnets
+                                                If strBUILDING_No_Of_Tenemnets IsNot Nothing Then
+                                                    oNewRow.Item("NO_OF_TENEMNETS") = strBUILDING_No_Of_Tenemnets
                                                 Else
                                                     oNewRow.Item("NO_OF_TENEMNETS") = "0"
                                                 End If
-                                                If strBALCONY_No_Of_Staircases IsNot Nothing Then
-                                                    oNewRow.Item("NO_OF_Staircases") = strBALCONY_No_Of_Staircases
+                                                If strBUILDING_No_Of_Staircases IsNot Nothing Then
+                                                    oNewRow.Item("NO_OF_Staircases") = strBUILDING_No_Of_Staircases
                                                 Else
                                                     oNewRow.Item("NO_OF_Staircases") = "0"
                                                 End If
-                                                If strBALCONY_No_Of_Lifts IsNot Nothing Then
-                                                    oNewRow.Item("NO_OF_Lifts") = strBALCONY_No_Of_Lifts
+                                                If strBUILDING_No_Of_Lifts IsNot Nothing Then
+                                                    oNewRow.Item("NO_OF_Lifts") = strBUILDING_No_Of_Lifts
                                                 Else
                                                     oNewRow.Item("NO_OF_Lifts") = "0"
                                                 End If
-                                                If strBALCONY_Refuge_Area IsNot Nothing Then
-                                                    oNewRow.Item("REFUGE_AREA") = strBALCONY_Refuge_Area
+                                                If strBUILDING_Refuge_Area IsNot Nothing Then
+                                                    oNewRow.Item("REFUGE_AREA") = strBUILDING_Refuge_Area
                                                 Else
                                                     oNewRow.Item("REFUGE_AREA") = "0"
                                                 End If
@@ -936,53 +936,53 @@ Partial Public Class clsXML
                                                 Else
                                                     oNewRow.Item("BLDG_SUBUSE") = ""
                                                 End If
-                                                If strBALCONY_Coverage IsNot Nothing Then
-                                                    oNewRow.Item("COVERAGE") = strBALCONY_Coverage
+                                                If strBUILDING_Coverage IsNot Nothing Then
+                                                    oNewRow.Item("COVERAGE") = strBUILDING_Coverage
                                                 Else
                                                     oNewRow.Item("COVERAGE") = "0"
                                                 End If
-                                                If strBALCONY_HEIGHT IsNot Nothing Then
-                                                    oNewRow.Item("HEIGHT") = strBALCONY_HEIGHT
+                                                If strBUILDING_HEIGHT IsNot Nothing Then
+                                                    oNewRow.Item("HEIGHT") = strBUILDING_HEIGHT
                                                 Else
                                                     oNewRow.Item("HEIGHT") = "0"
                                                 End If
-                                                If strBALCONY_TERRACE IsNot Nothing Then
-                                                    oNewRow.Item("TERRACE") = strBALCONY_TERRACE
+                                                If strBUILDING_TERRACE IsNot Nothing Then
+                                                    oNewRow.Item("TERRACE") = strBUILDING_TERRACE
                                                 Else
                                                     oNewRow.Item("TERRACE") = "0"
                                                 End If
-                                                If strBALCONY_STAIRCASE IsNot Nothing Then
-                                                    oNewRow.Item("STAIRCASE") = strBALCONY_STAIRCASE
+                                                If strBUILDING_STAIRCASE IsNot Nothing Then
+                                                    oNewRow.Item("STAIRCASE") = strBUILDING_STAIRCASE
                                                 Else
                                                     oNewRow.Item("STAIRCASE") = "0"
                                                 End If
-                                                If strBALCONY_LIFT IsNot Nothing Then
-                                                    oNewRow.Item("LIFT") = strBALCONY_LIFT
+                                                If strBUILDING_LIFT IsNot Nothing Then
+                                                    oNewRow.Item("LIFT") = strBUILDING_LIFT
                                                 Else
                                                     oNewRow.Item("LIFT") = "0"
                                                 End If
-                                                If strBALCONY_PASSAGE IsNot Nothing Then
-                                                    oNewRow.Item("PASSAGE") = strBALCONY_PASSAGE
+                                                If strBUILDING_PASSAGE IsNot Nothing Then
+                                                    oNewRow.Item("PASSAGE") = strBUILDING_PASSAGE
                                                 Else
                                                     oNewRow.Item("PASSAGE") = "0"
                                                 End If
-                                                If strBALCONY_No_Of_Tenemnets IsNot Nothing Then
-                                                    oNewRow.Item("NO_OF_TENEMNETS") = strBALCONY_No_Of_Tenemnets
+                                                If strBUILDING_No_Of_Tenemnets IsNot Nothing Then
+                                                    oNewRow.Item("NO_OF_TENEMNETS") = strBUILDING_No_Of_Tenemnets
                                                 Else
                                                     oNewRow.Item("NO_OF_TENEMNETS") = "0"
                                                 End If
-                                                If strBALCONY_No_Of_Staircases IsNot Nothing Then
-                                                    oNewRow.Item("NO_OF_Staircases") = strBALCONY_No_Of_Staircases
+                                                If strBUILDING_No_Of_Staircases IsNot Nothing Then
+                                                    oNewRow.Item("NO_OF_Staircases") = strBUILDING_No_Of_Staircases
                                                 Else
                                                     oNewRow.Item("NO_OF_Staircases") = "0"
                                                 End If
-                                                If strBALCONY_No_Of_Lifts IsNot Nothing Then
-                                                    oNewRow.Item("NO_OF_Lifts") = strBALCONY_No_Of_Lifts
+                                                If strBUILDING_No_Of_Lifts IsNot Nothing Then
+                                                    oNewRow.Item("NO_OF_Lifts") = strBUILDING_No_Of_Lifts
                                                 Else
                                                     oNewRow.Item("NO_OF_Lifts") = "0"
                                                 End If
-                                                If strBALCONY_Refuge_Area IsNot Nothing Then
-                                                    oNewRow.Item("REFUGE_AREA") = strBALCONY_Refuge_Area
+                                                If strBUILDING_Refuge_Area IsNot Nothing Then
+                                                    oNewRow.Item("REFUGE_AREA") = strBUILDING_Refuge_Area
                                                 Else
                                                     oNewRow.Item("REFUGE_AREA") = "0"
                                                 End If
