@@ -254,30 +254,30 @@ Public Class NTBform
     'Procedure Name      : Initialise_NTBform
     'Purpose            : Initlises properties of NTBform with values provided in 
     '                        DataRow object.
-    'Inputs             : pdtDesignation -- DataRow that contains values.
+    'Inputs             : pdtNTBform -- DataRow that contains values.
     '                     pyNTBform -- NTBform objects whose properties will be 
     '                        initialised.
     'Date Of Last Change: 13/11/2007
     '******************************************************************************************
-    Private Sub Initialise_NTBform(ByRef pyNTBform As NTBform, ByVal pdtDesignation As DataRow)
+    Private Sub Initialise_NTBform(ByRef pyNTBform As NTBform, ByVal pdtNTBform As DataRow)
 
         ' The column names must match the SELECT in GetNTBFormByID. A DBNull in any column fails
         ' the late-bound conversion, and the caller's Catch logs it.
         With pyNTBform
-            .ProposalID = pdtDesignation("ProposalID")
-            .BFormID = pdtDesignation("BFormID")
-            .OutWordNo = (pdtDesignation("OutWordNo"))
-            .BFormDate = pdtDesignation("BFormDate")
-            .FinalPlotNo = pdtDesignation("FinalPlotNo")
-            .FinalPlotArea = pdtDesignation("FinalPlotArea")
-            .TownPlanScheme = pdtDesignation("TownPlanScheme")
-            .IsBetterMentReq = pdtDesignation("IsBetterMentReq")
-            .ChallanNo = pdtDesignation("ChallanNo")
-            .ChallanDate = pdtDesignation("ChallanDate")
-            .BFormRemaks = pdtDesignation("BFormRemaks")
-            .AppliedOn = pdtDesignation("AppliedOn")
-            .Location = pdtDesignation("Location")
-            .AAIUniqueID = pdtDesignation("AAIUniqueID")
+            .ProposalID = pdtNTBform("ProposalID")
+            .BFormID = pdtNTBform("BFormID")
+            .OutWordNo = (pdtNTBform("OutWordNo"))
+            .BFormDate = pdtNTBform("BFormDate")
+            .FinalPlotNo = pdtNTBform("FinalPlotNo")
+            .FinalPlotArea = pdtNTBform("FinalPlotArea")
+            .TownPlanScheme = pdtNTBform("TownPlanScheme")
+            .IsBetterMentReq = pdtNTBform("IsBetterMentReq")
+            .ChallanNo = pdtNTBform("ChallanNo")
+            .ChallanDate = pdtNTBform("ChallanDate")
+            .BFormRemaks = pdtNTBform("BFormRemaks")
+            .AppliedOn = pdtNTBform("AppliedOn")
+            .Location = pdtNTBform("Location")
+            .AAIUniqueID = pdtNTBform("AAIUniqueID")
         End With
     End Sub
 
