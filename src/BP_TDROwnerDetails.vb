@@ -312,10 +312,10 @@ Public Class BP_TDROwnerDetails
             lsSQL = lsSQL & " WHERE OwnerGroupID = " & mlOwnerGroupID & ""
 
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "Update", ex.Message)
         End Try
     End Function
