@@ -353,10 +353,10 @@ Public Class BP_TDROwnerDetails
                 clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
             End If
 
-            clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "UpdateFirmId", ex.Message)
         End Try
     End Function
