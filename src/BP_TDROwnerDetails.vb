@@ -148,7 +148,7 @@ Public Class BP_TDROwnerDetails
                 lsSQL = lsSQL & " And ParentID <> 0 "
             End If
             If psSortBy <> "" Then
-                lsSQL &= " Order By " & psSortBy
+                lsSQL &= " Order By " & GetSortColumn(psSortBy)
                 If Not pbSortAscending Then
                     lsSQL &= " DESC "
                 End If
@@ -359,6 +359,13 @@ Public Class BP_TDROwnerDetails
             clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "UpdateFirmId", ex.Message)
         End Try
+    End Function
+
+    Private Shared Function GetSortColumn(ByVal psSortBy As String) As String
+        If Not System.Text.RegularExpressions.Regex.IsMatch(psSortBy, "^[\w\.\[\]\s,]+$") Then
+            Throw New ArgumentException("Invalid sort column.")
+        End If
+        Return psSortBy
     End Function
 
     Private Shared Function ToIdList(ByVal psIds As String) As String
