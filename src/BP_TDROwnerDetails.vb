@@ -186,7 +186,7 @@ Public Class BP_TDROwnerDetails
                 lsSQL &= " And  OD.FirmId IN (" & ToIdList(psFirmId) & ")"
             End If
             If psSortBy <> "" Then
-                lsSQL &= " Order By " & psSortBy
+                lsSQL &= " Order By " & GetSortColumn(psSortBy)
                 If Not pbSortAscending Then
                     lsSQL &= " DESC "
                 End If
