@@ -205,7 +205,7 @@ Public Class BudgetMaster
 
             lsSql = lsSql & " FROM BPTMC_BudgetMaster A WHERE  1=1 "
 
-            If Not plID = "ALL" Then lsSql = lsSql & " AND A.ID in (" & plID & ")"
+            If Not plID = "ALL" Then lsSql = lsSql & " AND A.ID in (" & ToIdList(plID) & ")"
 
             If UCase(psBudgetHead) <> "ALL" Then
                 lsSql = lsSql & " AND A.BudgetHead = '" & Replace(psBudgetHead, "'", "''") & "' "
@@ -299,6 +299,18 @@ Public Class BudgetMaster
         Me.ParentID = pyDataRow("PARENTID")
         Me.Rate = pyDataRow("RATE")
     End Sub
+
+    Private Shared Function ToIdList(ByVal psIds As String) As String
+        Dim loIds As New System.Collections.Generic.List(Of String)
+        For Each lsPart As String In psIds.Split(","c)
+            Dim llId As Long
+            If Not Long.TryParse(lsPart.Trim(), llId) Then
+                Throw New ArgumentException("Invalid identifier list.")
+            End If
+            loIds.Add(llId.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        Next
+        Return String.Join(",", loIds)
+    End Function
 
 
 #End Region
