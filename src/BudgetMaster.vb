@@ -234,9 +234,9 @@ Public Class BudgetMaster
            
             If Len(Trim(SortOrder)) > 0 Then
                 If Orderby = System.Windows.Forms.SortOrder.Ascending Then
-                    lsSql = lsSql & " order by " & SortOrder & " ASC "
+                    lsSql = lsSql & " order by " & GetSortColumn(SortOrder) & " ASC "
                 Else
-                    lsSql = lsSql & " order by " & SortOrder & " DESC "
+                    lsSql = lsSql & " order by " & GetSortColumn(SortOrder) & " DESC "
                 End If
             Else
                 If Orderby = System.Windows.Forms.SortOrder.Ascending Then
@@ -299,6 +299,13 @@ Public Class BudgetMaster
         Me.ParentID = pyDataRow("PARENTID")
         Me.Rate = pyDataRow("RATE")
     End Sub
+
+    Private Shared Function GetSortColumn(ByVal psSortBy As String) As String
+        If Not System.Text.RegularExpressions.Regex.IsMatch(psSortBy, "^[\w\.\[\]\s,]+$") Then
+            Throw New ArgumentException("Invalid sort column.")
+        End If
+        Return psSortBy
+    End Function
 
     Private Shared Function ToIdList(ByVal psIds As String) As String
         Dim loIds As New System.Collections.Generic.List(Of String)
