@@ -641,8 +641,11 @@ Public Class CALRERAPlotDetails
             UpdateData(lsSQL, TCDataSource)
 
             CommitTrans(lbValue, TCDataSource)
+
+            UpdatePlotDetails = mlProposalID
         Catch Ex As Exception
             RollBackTrans(lbValue, TCDataSource)
+            UpdatePlotDetails = -1
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "UpdatePlotDetails", Ex.Message)
         End Try
 

@@ -158,10 +158,12 @@ Public Class PlotTests
         Assert.Equal("Residential", lobjRead.AreaZone)
         Assert.Equal(12.0, lobjRead.RoadWidth)
         lobjRead.SurveyorNote = "Boundaries tally"
-        lobjRead.UpdatePlotDetails(lobjRead.PlotDetailID)
+        Assert.Equal(804L, CLng(lobjRead.UpdatePlotDetails(lobjRead.PlotDetailID)))
         Dim lobjAll As DataTable = lobjRead.GetAllPlotDetails(804).Tables(0)
         Assert.Equal(1, lobjAll.Rows.Count)
         Assert.Equal("Boundaries tally", lobjAll.Rows(0)("SurveyorNote"))
+        lobjRead.AreaZone = New String("x"c, 101)
+        Assert.Equal(-1L, CLng(lobjRead.UpdatePlotDetails(lobjRead.PlotDetailID)))
     End Sub
 
     <Fact>
