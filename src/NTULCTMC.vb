@@ -455,14 +455,17 @@ Public Class NTULCTMC
             'DELETE from US19 DETAIL
             lstrSQLStmt.Append("Select ULCOrderID From NT_ULCOrder Where ULCID In (").Append(lstrULCID).Append(")")
             llngULCOrderID = clsDataAccessFunctions.GetValue(lstrSQLStmt.ToString, "TCDataSource", Nothing)
+            lstrSQLStmt = New StringBuilder
             lstrSQLStmt.Append(" Delete From NT_US19Detail Where ULCOrderID = ").Append(llngULCOrderID)
             clsDataAccessFunctions.DeleteData(lstrSQLStmt.ToString, "TCDataSource", Nothing)
 
             'DELETE from ULC ORDER
+            lstrSQLStmt = New StringBuilder
             lstrSQLStmt.Append(" Delete From NT_ULCOrder Where ULCID In (").Append(lstrULCID).Append(")")
             clsDataAccessFunctions.DeleteData(lstrSQLStmt.ToString, "TCDataSource", Nothing)
 
             'DELETE FROM ULC
+            lstrSQLStmt = New StringBuilder
             lstrSQLStmt.Append(" Delete From NT_ULC Where ULCID In (").Append(lstrULCID).Append(")")
             clsDataAccessFunctions.DeleteData(lstrSQLStmt.ToString, "TCDataSource", Nothing)
 
