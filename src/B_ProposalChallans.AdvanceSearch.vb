@@ -209,6 +209,7 @@ Partial Public Class B_ProposalChallans
         Dim ls_sql As String
         Dim dtResult As New DataSet
         Dim dtTemp1 As New DataSet
+        Dim loParams As New SortedList
         Try
             ls_sql = "SELECT   ChallanId, PC.ProposalID, PC.CreatedOn, LastModifiedOn, CreatorClsId, " & vbCrLf & _
                     " CreatorId, ChallanNo, Challandate, ChallanType, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " & vbCrLf & _
@@ -247,7 +248,8 @@ Partial Public Class B_ProposalChallans
                 ls_sql += " AND PaymentStatus IN (" & mPaymentStatus & ")"
             End If
             If piDeptType <> "-1" Then
-                ls_sql += " AND DeptType In ('" & piDeptType & "')"
+                ls_sql += " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
             If bChallanNoLike = False Then
                 If Trim(psChallanNo) <> "" Then
@@ -281,7 +283,7 @@ Partial Public Class B_ProposalChallans
                     ls_sql += " order by ChallanId DESC"
                 End If
             End If
-            dtResult = clsDataAccessFunctions.GetData(ls_sql.ToString, "", Nothing, "TCDataSource", Nothing)
+            dtResult = clsDataAccessFunctions.GetData(ls_sql.ToString, "", Nothing, "TCDataSource", loParams)
 
             Return dtResult
         Catch ex As Exception
@@ -295,6 +297,7 @@ Partial Public Class B_ProposalChallans
         Dim ls_sql As String
         Dim dtResult As New DataSet
         Dim dtTemp1 As New DataSet
+        Dim loParams As New SortedList
         Try
             ls_sql = "SELECT   ChallanId, PC.ProposalID, PC.CreatedOn, LastModifiedOn, CreatorClsId, " & vbCrLf & _
                     " CreatorId, ChallanNo, Challandate, ChallanType, TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt, " & vbCrLf & _
@@ -331,7 +334,8 @@ Partial Public Class B_ProposalChallans
                 ls_sql += " AND PaymentStatus IN (" & mPaymentStatus & ")"
             End If
             If piDeptType <> "-1" Then
-                ls_sql += " AND DeptType In ('" & piDeptType & "')"
+                ls_sql += " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
             If bChallanNoLike = False Then
                 If Trim(psChallanNo) <> "" Then
@@ -366,7 +370,7 @@ Partial Public Class B_ProposalChallans
                     ls_sql += " order by ChallanId DESC"
                 End If
             End If
-            dtResult = clsDataAccessFunctions.GetData(ls_sql.ToString, "", Nothing, "TCDataSource", Nothing)
+            dtResult = clsDataAccessFunctions.GetData(ls_sql.ToString, "", Nothing, "TCDataSource", loParams)
 
             Return dtResult
         Catch ex As Exception

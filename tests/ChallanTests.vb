@@ -370,4 +370,12 @@ Public Class ChallanTests
         Assert.Null(lobjList.GetChallanRecordByProposalId(liProposal, psChallanCreatedBy:="1) OR (1=1"))
     End Sub
 
+    <Fact>
+    Public Sub DepartmentTypeWithAQuoteFiltersTheLists()
+        Dim lobjChallan As B_ProposalChallans = NewChallan(22, "CH/13", 10)
+        lobjChallan.DeptType = "Collector's" : lobjChallan.CreateChallan()
+        NewChallan(22, "CH/14", 10).CreateChallan()
+        Assert.Equal("CH/13", Column(lobjChallan.GetConsultantChallanList(piDeptType:="Collector's"), "ChallanNo"))
+    End Sub
+
 End Class
