@@ -22,6 +22,7 @@ Partial Public Class B_ProposalChallans
 
         Dim ldstemp As New DataSet
         Dim strBuilder As String
+        Dim loParams As New SortedList
         Dim ldstBPAMC As New DataSet
         Try
             strBuilder = "Select Count(ProposalID) as Total From ELLANO_TemplateProposals "
@@ -105,7 +106,8 @@ Partial Public Class B_ProposalChallans
             End If
 
             If piDeptType <> "-1" Then
-                strBuilder = strBuilder & " AND DeptType In ('" & piDeptType & "')"
+                strBuilder = strBuilder & " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
             If bChallanNoLike = False Then
                 If Trim(psChallanNo) <> "" Then
@@ -156,7 +158,7 @@ Partial Public Class B_ProposalChallans
                 End If
             End If
 
-            ldstemp = clsDataAccessFunctions.GetData(strBuilder.ToString, "", Nothing, "TCDataSource", Nothing)
+            ldstemp = clsDataAccessFunctions.GetData(strBuilder.ToString, "", Nothing, "TCDataSource", loParams)
             GetChallanRecordByType = ldstemp
 
         Catch objExp As Exception
@@ -171,6 +173,7 @@ Partial Public Class B_ProposalChallans
 
         Dim ldstemp As New DataSet
         Dim strBuilder As String
+        Dim loParams As New SortedList
 
         Try
             strBuilder = "SELECT   ChallanId, PC.ProposalID, CreatedOn, LastModifiedOn, CreatorClsId, " & vbCrLf & _
@@ -221,7 +224,8 @@ Partial Public Class B_ProposalChallans
 
 
             If piDeptType <> "-1" Then
-                strBuilder = strBuilder & " AND DeptType In ('" & piDeptType & "')"
+                strBuilder = strBuilder & " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
             If bChallanNoLike = False Then
                 If Trim(psChallanNo) <> "" Then
@@ -252,7 +256,7 @@ Partial Public Class B_ProposalChallans
                 End If
             End If
 
-            ldstemp = clsDataAccessFunctions.GetData(strBuilder.ToString, "", Nothing, "DataSource", Nothing)
+            ldstemp = clsDataAccessFunctions.GetData(strBuilder.ToString, "", Nothing, "DataSource", loParams)
             GetChallanRecordByFirmId = ldstemp
 
         Catch objExp As Exception
@@ -268,6 +272,7 @@ Partial Public Class B_ProposalChallans
 
         Dim ldstemp As New DataSet
         Dim strBuilder As String
+        Dim loParams As New SortedList
 
         Try
 
@@ -331,7 +336,8 @@ Partial Public Class B_ProposalChallans
 
 
             If piDeptType <> "-1" Then
-                strBuilder = strBuilder & " AND DeptType In ('" & piDeptType & "')"
+                strBuilder = strBuilder & " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
             If Trim(psChallanNo) <> "" Then
                 strBuilder = strBuilder & " AND ChallanNo ='" & Replace(psChallanNo, "'", "''") & "'"
@@ -352,7 +358,7 @@ Partial Public Class B_ProposalChallans
                 End If
             End If
 
-            ldstemp = clsDataAccessFunctions.GetData(strBuilder.ToString, "", Nothing, "TCDataSource", Nothing)
+            ldstemp = clsDataAccessFunctions.GetData(strBuilder.ToString, "", Nothing, "TCDataSource", loParams)
             GetChallanByArchitectId = ldstemp
 
         Catch objExp As Exception

@@ -376,6 +376,7 @@ Public Class ChallanTests
         lobjChallan.DeptType = "Collector's" : lobjChallan.CreateChallan()
         NewChallan(22, "CH/14", 10).CreateChallan()
         Assert.Equal("CH/13", Column(lobjChallan.GetConsultantChallanList(piDeptType:="Collector's"), "ChallanNo"))
+        Assert.Equal("CH/13", Column(lobjChallan.GetChallanRecordByType(22, piDeptType:="Collector's"), "ChallanNo"))
     End Sub
 
 End Class
