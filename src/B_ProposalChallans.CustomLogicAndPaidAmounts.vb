@@ -10,6 +10,7 @@ Partial Public Class B_ProposalChallans
     Public Function GetChallanListByConsultantId(Optional ByVal plConsultantID As Long = -1, Optional ByVal plChallanID As Long = -1, Optional ByVal psChallanType As clsEnums.enChallanType = clsEnums.enChallanType.All, Optional ByVal pdtFromDate As Date = #1/1/1900#, Optional ByVal pdtToDate As Date = #1/1/1900#, Optional ByVal miChallanStatus As clsEnums.enChallanStatus = clsEnums.enChallanStatus.None, Optional ByVal psSortOnColumn As String = "", Optional ByVal SortBy As SortOrder = SortOrder.Ascending, Optional ByVal mPaymentStatus As enPaymentStatus = clsEnums.enPaymentStatus.None, Optional ByVal piDeptType As String = "-1", Optional ByVal psChallanNo As String = "", Optional ByVal plFirmId As Long = -1, Optional ByVal penChallanStage As clsEnums.enChallanStage = clsEnums.enChallanStage.All, Optional ByVal piRSAppID As Integer = 0) As DataSet
         Dim dsChallanHeads As New DataSet
         Dim sCriteria As String
+        Dim loParams As New SortedList
 
         Try
             sCriteria = "SELECT   PC.ChallanId, PC.CreatedOn, PC.LastModifiedOn, CreatorClsId, Isnull(ReceiptNo,'') as ReceiptNo , Isnull(PaymentDate,'1900-01-01 12:00:00.000') as PaymentDate, " & vbCrLf & _
@@ -66,7 +67,8 @@ Partial Public Class B_ProposalChallans
                 End If
             End If
             If piDeptType <> "-1" Then
-                sCriteria &= " AND DeptType In ('" & piDeptType & "')"
+                sCriteria &= " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
             If Trim(psChallanNo) <> "" Then
                 sCriteria &= " AND ChallanNo ='" & psChallanNo.Replace("'", "''") & "'"
@@ -92,7 +94,7 @@ Partial Public Class B_ProposalChallans
             End If
 
 
-            dsChallanHeads = GetData(sCriteria.ToString, "", Nothing, "TCDataSource", Nothing)
+            dsChallanHeads = GetData(sCriteria.ToString, "", Nothing, "TCDataSource", loParams)
             Return dsChallanHeads
 
         Catch ex As Exception
@@ -107,6 +109,7 @@ Partial Public Class B_ProposalChallans
         Dim dsChallanHeads As New DataSet
         Dim dsProposalCount As New DataSet
         Dim sCriteria As String
+        Dim loParams As New SortedList
         Try
             sCriteria = "Select Count(ProposalID) as Total From ELLANO_TemplateProposals "
             dsProposalCount = GetData(sCriteria.ToString, "", Nothing, "TCDataSource", Nothing)
@@ -201,7 +204,8 @@ Partial Public Class B_ProposalChallans
             End If
 
             If piDeptType <> "-1" Then
-                sCriteria &= " AND DeptType In ('" & piDeptType & "')"
+                sCriteria &= " AND DeptType In (@DeptType)"
+                loParams.Add("@DeptType", New DBParameter("@DeptType", DbType.String, piDeptType))
             End If
 
             If bChallanNoLike = False Then
@@ -246,7 +250,7 @@ Partial Public Class B_ProposalChallans
             End If
 
 
-            dsChallanHeads = GetData(sCriteria.ToString, "", Nothing, "TCDataSource", Nothing)
+            dsChallanHeads = GetData(sCriteria.ToString, "", Nothing, "TCDataSource", loParams)
             Return dsChallanHeads
 
         Catch ex As Exception

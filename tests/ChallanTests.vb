@@ -377,6 +377,8 @@ Public Class ChallanTests
         NewChallan(22, "CH/14", 10).CreateChallan()
         Assert.Equal("CH/13", Column(lobjChallan.GetConsultantChallanList(piDeptType:="Collector's"), "ChallanNo"))
         Assert.Equal("CH/13", Column(lobjChallan.GetChallanRecordByType(22, piDeptType:="Collector's"), "ChallanNo"))
+        Assert.NotNull(lobjChallan.GetReceiptRecordByProposalId(22, piDeptType:="Collector's"))
+        Assert.NotNull(lobjChallan.GetChallanListByConsultantId(piDeptType:="Collector's"))
     End Sub
 
 End Class
