@@ -173,6 +173,7 @@ Public Class CALRERAReconcilChallan
             clsDataAccessFunctions.CommitTrans(lTransID, "DataSource")
         Catch ex As Exception
             Create = -1
+            clsDataAccessFunctions.RollBackTrans(lTransID, "DataSource")
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "Create", ex.Message)
             Throw (ex)
         Finally

@@ -297,6 +297,9 @@ Public Class ReceiptTests
         Assert.Equal(850.0, CDbl(lobjList.Rows(1)("ReconcilAmmount")))
         ' A sort text that is not a column name falls back to the challan order.
         Assert.Equal("C/71,C/72", Column(lobjLoaded.GetReconciliationChallan(7, "1;drop").Tables(0), "ChallanNo"))
+        ' A failed insert leaves no transaction open behind it.
+        Assert.ThrowsAny(Of Exception)(Function() New CALRERAReconcilChallan With {.ChallanId = 73, .ChallanNo = New String("7"c, 51)}.Create())
+        Assert.False(RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "DataSource"))
     End Sub
 
     <Fact>
