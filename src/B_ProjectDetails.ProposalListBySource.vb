@@ -169,7 +169,7 @@ Partial Public Class B_ProjectDetails
                 End If
             End If
             If psResponderActive <> "" Then
-                lsQuery.Append(" AND MT.ResponderActive IN (").Append(clsFunctions.GetQuoteForIn((psResponderActive))).Append(") ")
+                lsQuery.Append(" AND Msg.MsgID IN (SELECT MT.MsgID FROM Message_Flow_Target MT WHERE MT.ResponderActive IN (").Append(clsFunctions.GetQuoteForIn((psResponderActive))).Append(")) ")
             End If
 
             If pdtStartFromDate <> #1/1/1900# Then

@@ -100,6 +100,8 @@ Public Class DashboardTests
         Run("UPDATE BP_Proposal_Status SET ConstructionPeriodStatus = 2, OtherStatus = 0 WHERE ProposalID = 601")
         Assert.Equal(1, B_ProjectDetails.GetProposalListBySorceId(piMsgTypId:=3, psState:="2", psSubState:=clsEnums.enProposalScrutiny.ConstructionPeriod,
                                                                   psFinalState:="2").Rows.Count)
+        ' The responder filter reads the message's flow targets.
+        Assert.Equal(1, B_ProjectDetails.GetProposalListBySorceId(piMsgTypId:=3, psState:="2", psResponderActive:="1").Rows.Count)
         Dim lobjInbox As DataTable = BP_Proposal_Status.GetMessage_Process(piMsgTypId:=3, psState:="2", psTargetPostID:="70", psResponderActive:="1")
         Assert.Equal(1, lobjInbox.Rows.Count)
         Assert.Equal("T-701", lobjInbox.Rows(0)("FileNo"))
