@@ -651,7 +651,7 @@ Public Class B_Project_AnnexureA1
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_Project_AnnexureA1", "GetByProposalID", ex.Message)
         Finally
-            ldsTemp.Dispose()
+            If Not ldsTemp Is Nothing Then ldsTemp.Dispose()
             ldsTemp = Nothing
             lsSQL = Nothing
         End Try

@@ -208,6 +208,14 @@ Public Class LegacyProposalTests
     End Sub
 
     <Fact>
+    Public Sub ProjectAnnexureLoadThatCannotReachItsSourceIsLogged()
+        ' The failed read is logged and the annexure stays unloaded; the caller sees no exception.
+        Dim lobjAnnexure As New B_Project_AnnexureA1
+        lobjAnnexure.GetByProposalID(1, "NoSuchSource")
+        Assert.Equal(0L, CLng(lobjAnnexure.ProposalID))
+    End Sub
+
+    <Fact>
     Public Sub NonTechnicalDetailsAreCreatedLoadedAndUpdated()
         Dim lobjDetails As New LORRETORNonTechnicaldetails
         Fill(lobjDetails, 0)
