@@ -500,7 +500,11 @@ Partial Public Class B_ProjectDetails
                     lsSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
 
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
-                    lsSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
+                    If psFinalState <> "" Then
+                        lsSQL.Append(" AND BPS.CourtCasesStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
+                    Else
+                        lsSQL.Append(" AND BPS.CourtCasesStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
+                    End If
 
                 ElseIf psSubState = clsEnums.enProposalScrutiny.OwnershipVerification Then
                     lsSQL.Append(" AND BPS.OwnershipVerificationStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")

@@ -158,7 +158,11 @@ Partial Public Class B_ProjectDetails
                 ElseIf psSubState = clsEnums.enProposalScrutiny.ConstructionPeriod Then
                     lsQuery.Append(" AND BPS.ConstructionPeriodStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
-                    lsQuery.Append(" AND BPS.ConstructionPeriodStatus IN (").Append(psFinalState).Append(") ")
+                    If psFinalState <> "" Then
+                        lsQuery.Append(" AND BPS.CourtCasesStatus IN (").Append(psFinalState).Append(") ")
+                    Else
+                        lsQuery.Append(" AND BPS.CourtCasesStatus IN (").Append(CInt(psSubState)).Append(") ")
+                    End If
                 ElseIf psSubState = clsEnums.enProposalScrutiny.OwnershipVerification Then
                     lsQuery.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.MiscRejection Then

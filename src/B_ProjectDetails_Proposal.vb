@@ -279,7 +279,7 @@ Partial Public Class B_ProjectDetails
                 ElseIf psSubState = clsEnums.enProposalScrutiny.ConstructionPeriod Then
                     strSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
-                    strSQL.Append(" AND BPS.ConstructionPeriodStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
+                    If psFinalState <> "" Then strSQL.Append(" AND BPS.CourtCasesStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ") Else strSQL.Append(" AND BPS.CourtCasesStatus IN (SELECT VALUE FROM FN_Split(@SubState)) ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.OwnershipVerification Then
                     strSQL.Append(" AND BPS.OwnershipVerificationStatus IN (SELECT VALUE FROM FN_Split(@FinalState)) ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.MiscRejection Then

@@ -102,6 +102,13 @@ Public Class DashboardTests
                                                                   psFinalState:="2").Rows.Count)
         ' The responder filter reads the message's flow targets.
         Assert.Equal(1, B_ProjectDetails.GetProposalListBySorceId(piMsgTypId:=3, psState:="2", psResponderActive:="1").Rows.Count)
+        ' The court-cases stage filters on its own status column: the final state when given, else the stage.
+        Run("UPDATE BP_Proposal_Status SET CourtCasesStatus = 1 WHERE ProposalID = 601")
+        Assert.Equal(1, B_ProjectDetails.GetProposalList(piMsgTypId:=3, psState:="2", psSubState:=clsEnums.enProposalScrutiny.CourtCases, psFinalState:="1").Rows.Count)
+        Assert.Equal(1, B_ProjectDetails.GetProposalListBySorceId(piMsgTypId:=3, psState:="2", psSubState:=clsEnums.enProposalScrutiny.CourtCases, psFinalState:="1").Rows.Count)
+        Assert.Equal(1, B_ProjectDetails.GetDistinctProposalList(piMsgTypId:=3, psState:="2", psSubState:=clsEnums.enProposalScrutiny.CourtCases, psFinalState:="1").Rows.Count)
+        Run("UPDATE BP_Proposal_Status SET CourtCasesStatus = 7 WHERE ProposalID = 601")
+        Assert.Equal(1, B_ProjectDetails.GetDistinctProposalList(piMsgTypId:=3, psState:="2", psSubState:=clsEnums.enProposalScrutiny.CourtCases).Rows.Count)
         Dim lobjInbox As DataTable = BP_Proposal_Status.GetMessage_Process(piMsgTypId:=3, psState:="2", psTargetPostID:="70", psResponderActive:="1")
         Assert.Equal(1, lobjInbox.Rows.Count)
         Assert.Equal("T-701", lobjInbox.Rows(0)("FileNo"))

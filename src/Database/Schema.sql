@@ -54,6 +54,9 @@ CREATE VIEW dbo.sysobjects AS
 -- FN_Split(list, delimiter): one row per item.
 CREATE FUNCTION dbo.FN_Split(list text, delimiter text DEFAULT ',') RETURNS TABLE (Value varchar) LANGUAGE sql IMMUTABLE AS
   $$ SELECT trim(s)::varchar FROM unnest(string_to_array(list, delimiter)) AS s WHERE trim(s) <> '' $$;
+-- FN_Split(number): a number handed for the list is its text, as SQL Server converts it.
+CREATE FUNCTION dbo.FN_Split(list int, delimiter text DEFAULT ',') RETURNS TABLE (Value varchar) LANGUAGE sql IMMUTABLE AS
+  $$ SELECT list::varchar $$;
 
 -- DECODE(x, k, v), as Oracle's: v where x equals k, else NULL; it keeps v's type.
 CREATE FUNCTION dbo.decode(x anycompatible, k anycompatible, v anyelement) RETURNS anyelement LANGUAGE sql IMMUTABLE AS
