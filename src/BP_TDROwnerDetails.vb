@@ -148,7 +148,7 @@ Public Class BP_TDROwnerDetails
                 lsSQL = lsSQL & " And ParentID <> 0 "
             End If
             If psSortBy <> "" Then
-                lsSQL &= " Order By " & psSortBy
+                lsSQL &= " Order By " & GetSortColumn(psSortBy)
                 If Not pbSortAscending Then
                     lsSQL &= " DESC "
                 End If
@@ -186,7 +186,7 @@ Public Class BP_TDROwnerDetails
                 lsSQL &= " And  OD.FirmId IN (" & ToIdList(psFirmId) & ")"
             End If
             If psSortBy <> "" Then
-                lsSQL &= " Order By " & psSortBy
+                lsSQL &= " Order By " & GetSortColumn(psSortBy)
                 If Not pbSortAscending Then
                     lsSQL &= " DESC "
                 End If
@@ -312,10 +312,10 @@ Public Class BP_TDROwnerDetails
             lsSQL = lsSQL & " WHERE OwnerGroupID = " & mlOwnerGroupID & ""
 
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "Update", ex.Message)
         End Try
     End Function
@@ -353,12 +353,19 @@ Public Class BP_TDROwnerDetails
                 clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
             End If
 
-            clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDRSurveyReport", "UpdateFirmId", ex.Message)
         End Try
+    End Function
+
+    Private Shared Function GetSortColumn(ByVal psSortBy As String) As String
+        If Not System.Text.RegularExpressions.Regex.IsMatch(psSortBy, "^[\w\.\[\]\s,]+$") Then
+            Throw New ArgumentException("Invalid sort column.")
+        End If
+        Return psSortBy
     End Function
 
     Private Shared Function ToIdList(ByVal psIds As String) As String

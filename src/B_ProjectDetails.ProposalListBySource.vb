@@ -158,7 +158,11 @@ Partial Public Class B_ProjectDetails
                 ElseIf psSubState = clsEnums.enProposalScrutiny.ConstructionPeriod Then
                     lsQuery.Append(" AND BPS.ConstructionPeriodStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.CourtCases Then
-                    lsQuery.Append(" AND BPS.ConstructionPeriodStatus IN (").Append(psFinalState).Append(") ")
+                    If psFinalState <> "" Then
+                        lsQuery.Append(" AND BPS.CourtCasesStatus IN (").Append(psFinalState).Append(") ")
+                    Else
+                        lsQuery.Append(" AND BPS.CourtCasesStatus IN (").Append(CInt(psSubState)).Append(") ")
+                    End If
                 ElseIf psSubState = clsEnums.enProposalScrutiny.OwnershipVerification Then
                     lsQuery.Append(" AND BPS.OwnershipVerificationStatus IN (").Append(psFinalState).Append(") ")
                 ElseIf psSubState = clsEnums.enProposalScrutiny.MiscRejection Then
@@ -169,7 +173,7 @@ Partial Public Class B_ProjectDetails
                 End If
             End If
             If psResponderActive <> "" Then
-                lsQuery.Append(" AND MT.ResponderActive IN (").Append(clsFunctions.GetQuoteForIn((psResponderActive))).Append(") ")
+                lsQuery.Append(" AND Msg.MsgID IN (SELECT MT.MsgID FROM Message_Flow_Target MT WHERE MT.ResponderActive IN (").Append(clsFunctions.GetQuoteForIn((psResponderActive))).Append(")) ")
             End If
 
             If pdtStartFromDate <> #1/1/1900# Then

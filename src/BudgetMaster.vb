@@ -205,7 +205,7 @@ Public Class BudgetMaster
 
             lsSql = lsSql & " FROM BPTMC_BudgetMaster A WHERE  1=1 "
 
-            If Not plID = "ALL" Then lsSql = lsSql & " AND A.ID in (" & plID & ")"
+            If Not plID = "ALL" Then lsSql = lsSql & " AND A.ID in (" & ToIdList(plID) & ")"
 
             If UCase(psBudgetHead) <> "ALL" Then
                 lsSql = lsSql & " AND A.BudgetHead = '" & Replace(psBudgetHead, "'", "''") & "' "
@@ -234,9 +234,9 @@ Public Class BudgetMaster
            
             If Len(Trim(SortOrder)) > 0 Then
                 If Orderby = System.Windows.Forms.SortOrder.Ascending Then
-                    lsSql = lsSql & " order by " & SortOrder & " ASC "
+                    lsSql = lsSql & " order by " & GetSortColumn(SortOrder) & " ASC "
                 Else
-                    lsSql = lsSql & " order by " & SortOrder & " DESC "
+                    lsSql = lsSql & " order by " & GetSortColumn(SortOrder) & " DESC "
                 End If
             Else
                 If Orderby = System.Windows.Forms.SortOrder.Ascending Then
@@ -299,6 +299,25 @@ Public Class BudgetMaster
         Me.ParentID = pyDataRow("PARENTID")
         Me.Rate = pyDataRow("RATE")
     End Sub
+
+    Private Shared Function GetSortColumn(ByVal psSortBy As String) As String
+        If Not System.Text.RegularExpressions.Regex.IsMatch(psSortBy, "^[\w\.\[\]\s,]+$") Then
+            Throw New ArgumentException("Invalid sort column.")
+        End If
+        Return psSortBy
+    End Function
+
+    Private Shared Function ToIdList(ByVal psIds As String) As String
+        Dim loIds As New System.Collections.Generic.List(Of String)
+        For Each lsPart As String In psIds.Split(","c)
+            Dim llId As Long
+            If Not Long.TryParse(lsPart.Trim(), llId) Then
+                Throw New ArgumentException("Invalid identifier list.")
+            End If
+            loIds.Add(llId.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        Next
+        Return String.Join(",", loIds)
+    End Function
 
 
 #End Region
