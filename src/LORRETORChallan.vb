@@ -458,12 +458,12 @@ Public Class LORRETORChallan
             If lsSqlFormat = "ORACLE" Then
                 lsSql = "SELECT  BPTP.ProposalID as ProposalID,BPTP.ArchitectTypeName as Architect_Name, BPTP.Casetype, BPTP.RevNo, BPTP.OwnerFname || ' ' || BPTP.OwnerMName || ' ' || BPTP.OwnerLName as Owner_Name," & vbCrLf _
                     & " BPTP.PahFname || ' ' || BPTP.PahMName || ' ' || BPTP.PahLName as PAH_Name,BPTC.DeptType," & vbCrLf _
-                    & " Case rtrim(ltrim(BPTP.BCPNo))  When '' Then  BPTP.TempNo  Else BPTP.BCPNo end as BCP_NO,BPTC.BCP_NO as BPNO," & vbCrLf _
-                    & " RL.LocationName || Case rtrim(ltrim(BPTP.TikaNo)) When '' Then  ' '  Else  ' Survey NO: ' || BPTP.TikaNo End " & vbCrLf _
-                    & "|| Case rtrim(ltrim(BPTP.HISSANO)) When '' Then ' ' Else  ' Hissa NO: ' || BPTP.HISSANO End " & vbCrLf _
-                    & "|| Case rtrim(ltrim(BPTP.PlotNo)) When '' Then ' ' Else + ' Plot NO: ' || BPTP.PlotNo  End " & vbCrLf _
-                    & "|| Case rtrim(ltrim(BPTP.FinalPlotNo)) When '' Then ' ' Else  ' Final Plot NO: ' || BPTP.FinalPlotNo End " & vbCrLf _
-                    & "|| Case rtrim(ltrim(BPTP.CTSNo)) When '' Then ' ' Else  ' CTS NO: ' || BPTP.CTSNo End as Address," & vbCrLf _
+                    & " Case When rtrim(ltrim(BPTP.BCPNo)) Is Null Then  BPTP.TempNo  Else BPTP.BCPNo end as BCP_NO,BPTC.BCP_NO as BPNO," & vbCrLf _
+                    & " RL.LocationName || Case When rtrim(ltrim(BPTP.TikaNo)) Is Null Then  ' '  Else  ' Survey NO: ' || BPTP.TikaNo End " & vbCrLf _
+                    & "|| Case When rtrim(ltrim(BPTP.HISSANO)) Is Null Then ' ' Else  ' Hissa NO: ' || BPTP.HISSANO End " & vbCrLf _
+                    & "|| Case When rtrim(ltrim(BPTP.PlotNo)) Is Null Then ' ' Else + ' Plot NO: ' || BPTP.PlotNo  End " & vbCrLf _
+                    & "|| Case When rtrim(ltrim(BPTP.FinalPlotNo)) Is Null Then ' ' Else  ' Final Plot NO: ' || BPTP.FinalPlotNo End " & vbCrLf _
+                    & "|| Case When rtrim(ltrim(BPTP.CTSNo)) Is Null Then ' ' Else  ' CTS NO: ' || BPTP.CTSNo End as Address," & vbCrLf _
                     & " TotalChallanAmount,TotalRadaRodaCharges,BPTC.ChallanNo as ChallanNo,BPTC.Area as Area from ELLANO_TemplateChallan BPTC" & vbCrLf _
                     & " INNER JOIN ELLANO_TemplateProposals BPTP ON BPTP.ProposalId = BPTC.ProposalId  " & vbCrLf _
                     & " INNER JOIN " & clsFunctions.GetDatabaseName("DataSource") & "." & DBUser & "Record" & "$location RL ON RL.LocationId = BPTP.Areacode " _
