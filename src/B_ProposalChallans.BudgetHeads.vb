@@ -21,12 +21,12 @@ Partial Public Class B_ProposalChallans
                 Case "ORACLE"
                     lsSql = "SELECT  BPTP.ProposalID as ProposalID,BPTP.ArchitectTypeName as Architect_Name, BPTP.Casetype, BPTP.RevNo, BPTP.OwnerFname || ' ' || BPTP.OwnerMName || ' ' || BPTP.OwnerLName as Owner_Name," _
                     & vbCrLf & " BPTP.PahFname || ' ' || BPTP.PahMName || ' ' || BPTP.PahLName as PAH_Name,BPTC.DeptType," _
-                    & vbCrLf & " Case rtrim(ltrim(BPTP.BCPNo))  When '' Then  BPTP.TempNo  Else BPTP.BCPNo end as BCP_NO,BPTC.FileNo as BPNO," _
-                    & vbCrLf & " RL.LocationName || Case rtrim(ltrim(BPTP.TikaNo)) When '' Then  ' '  Else  ' Survey NO: ' || BPTP.TikaNo End " _
-                    & vbCrLf & "|| Case rtrim(ltrim(BPTP.HISSANO)) When '' Then ' ' Else  ' Hissa NO: ' || BPTP.HISSANO End " _
-                    & vbCrLf & "|| Case rtrim(ltrim(BPTP.PlotNo)) When '' Then ' ' Else + ' Plot NO: ' || BPTP.PlotNo  End " _
-                    & vbCrLf & "|| Case rtrim(ltrim(BPTP.FinalPlotNo)) When '' Then ' ' Else  ' Final Plot NO: ' || BPTP.FinalPlotNo End " _
-                    & vbCrLf & "|| Case rtrim(ltrim(BPTP.CTSNo)) When '' Then ' ' Else  ' CTS NO: ' || BPTP.CTSNo End as Address," _
+                    & vbCrLf & " Case When rtrim(ltrim(BPTP.BCPNo)) Is Null Then  BPTP.TempNo  Else BPTP.BCPNo end as BCP_NO,BPTC.FileNo as BPNO," _
+                    & vbCrLf & " RL.LocationName || Case When rtrim(ltrim(BPTP.TikaNo)) Is Null Then  ' '  Else  ' Survey NO: ' || BPTP.TikaNo End " _
+                    & vbCrLf & "|| Case When rtrim(ltrim(BPTP.HISSANO)) Is Null Then ' ' Else  ' Hissa NO: ' || BPTP.HISSANO End " _
+                    & vbCrLf & "|| Case When rtrim(ltrim(BPTP.PlotNo)) Is Null Then ' ' Else + ' Plot NO: ' || BPTP.PlotNo  End " _
+                    & vbCrLf & "|| Case When rtrim(ltrim(BPTP.FinalPlotNo)) Is Null Then ' ' Else  ' Final Plot NO: ' || BPTP.FinalPlotNo End " _
+                    & vbCrLf & "|| Case When rtrim(ltrim(BPTP.CTSNo)) Is Null Then ' ' Else  ' CTS NO: ' || BPTP.CTSNo End as Address," _
                     & vbCrLf & " TotalAmountBySystem,TotalAmountByAuthority,GrossAmount,AvblForAdjustment,AdjustedAmt,BPTC.ChallanNo as ChallanNo, BPTC.ChallanDate as ChallanDate, ValidityDate, BPTC.PaidAmount, BPTC.ChallanStage,BPTC.ULBCode " _
                     & vbCrLf & " From B_ProposalChallans BPTC " _
                     & vbCrLf & " Left Outer JOIN ELLANO_TemplateProposals BPTP ON BPTP.ProposalId = BPTC.ProposalId  " _
