@@ -1187,7 +1187,7 @@ Public Class NT_DocumentMaster
                 If psAttachFileName <> "" Then
                     lsbSql.Append(" ATTACHMENTFILENAME = ").Append(GetQuote(psAttachFileName)).Append(",")
                 End If
-                If piVersion <> 0 Then
+                If piVersion <> -1 Then
                     lsbSql.Append(" Version = ").Append(piVersion).Append(",")
                 End If
                 If piAEStatus <> 0 Then

@@ -118,6 +118,10 @@ Public Class DocumentTests
         ' Another version is a row of its own.
         lobjChecklist.SaveDocmentCheckList(80, 5, 0, 0, 0, NewCase, plDepartmentID:=3, piVersion:=2)
         Assert.Equal(2L, clsDataAccessFunctions.GetValue("SELECT COUNT(*) FROM NT_Document_CheckList WHERE ProposalId = 80", "TCDataSource"))
+
+        ' Without a version every version's row is changed, each keeping its own version.
+        lobjChecklist.SaveDocmentCheckList(80, 5, -1, -1, 4, NewCase)
+        Assert.Equal(2L, clsDataAccessFunctions.GetValue("SELECT COUNT(*) FROM NT_Document_CheckList WHERE PageNo = 4 AND Version IN (1, 2)", "TCDataSource"))
     End Sub
 
     <Fact>
