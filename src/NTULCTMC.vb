@@ -136,7 +136,7 @@ Public Class NTULCTMC
         Dim lblnTrans As Boolean
         Dim lsrtULCTMC As NTULCTMC
         Try
-            lblnTrans = clsDataAccessFunctions.BeginTrans("DataSource")
+            lblnTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
             lsrtULCTMC = New NTULCTMC
             ' A positive ULCID means the row already exists, so Create updates it. Zero or a
             ' negative value inserts a new row.
@@ -145,9 +145,9 @@ Public Class NTULCTMC
             Else
                 CreateWithNoTransaction()
             End If
-            clsDataAccessFunctions.CommitTrans(lblnTrans, "DataSource")
+            clsDataAccessFunctions.CommitTrans(lblnTrans, "TCDataSource")
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(lblnTrans, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(lblnTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "Create", ex.Message)
         Finally
         End Try
