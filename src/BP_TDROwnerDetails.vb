@@ -267,7 +267,7 @@ Public Class BP_TDROwnerDetails
 
         Try
 
-            lblnXActControl = clsDataAccessFunctions.BeginTrans("DataSource")
+            lblnXActControl = clsDataAccessFunctions.BeginTrans("TCDataSource")
 
             lsSQL = "INSERT INTO BP_TDROwnerDetails(ProposalID,OwnerNames,OwnerAddress,TotalArea, "
             lsSQL = lsSQL & " ParentID,TransferArea, DCRNO, ApplicationType,DRCType, DRCZone, FirmId )" & vbCrLf & "VALUES("
@@ -276,12 +276,12 @@ Public Class BP_TDROwnerDetails
 
             OwnerGroupID = clsDataAccessFunctions.AddData(lsSQL, "BP_TDROwnerDetails", "TCDataSource", Nothing)
 
-            clsDataAccessFunctions.CommitTrans(True, "DataSource")
+            clsDataAccessFunctions.CommitTrans(True, "TCDataSource")
 
             Return OwnerGroupID
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(True, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(True, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_TDROwnerDetails", "Create", ex.Message)
             Return 0
         Finally
