@@ -264,7 +264,7 @@ Public Class NTULCTMC
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
         Finally
-            ldsULC.Dispose()
+            If Not ldsULC Is Nothing Then ldsULC.Dispose()
             ldsULC = Nothing
             lstrSQL = Nothing
         End Try
