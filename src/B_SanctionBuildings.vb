@@ -661,9 +661,8 @@ Public Class B_SanctionBuildings
     ''' Copies one row of B_SanctionBuildings into the object through the property setters. Every
     ''' column read here must be present and non-null, because CStr, CLng, CInt and CDbl throw on
     ''' DBNull. When called from GetBuildingById, such an exception is logged there, and the fields
-    ''' set before the failing column keep their new values. The four margin remarks and
-    ''' ParentReferenceID are selected by the loaders but not read here, so those fields keep
-    ''' whatever the object held before the call.
+    ''' set before the failing column keep their new values. ParentReferenceID is selected by the
+    ''' loaders but not read here.
     ''' </summary>
     Friend Sub Ini_BuildingDetails(ByVal pyDataRow As System.Data.DataRow)
         PlotId = CLng(pyDataRow("PlotId"))
@@ -696,6 +695,10 @@ Public Class B_SanctionBuildings
         AppRearMargin = CDbl(pyDataRow("AppRearMargin"))
         AppSide1Margin = CDbl(pyDataRow("AppSide1Margin"))
         AppSide2Margin = CDbl(pyDataRow("AppSide2Margin"))
+        FrontMarginRemarks = CStr(pyDataRow("FrontMarginRemarks"))
+        RearMarginRemarks = CStr(pyDataRow("RearMarginRemarks"))
+        Side1MarginRemarks = CStr(pyDataRow("Side1MarginRemarks"))
+        Side2MarginRemarks = CStr(pyDataRow("Side2MarginRemarks"))
 
         NO_OF_ResiToilet = CInt(pyDataRow("NO_OF_ResiToilet"))
         NO_OF_NonResiToilet = CInt(pyDataRow("NO_OF_NonResiToilet"))

@@ -128,6 +128,7 @@ Public Class SanctionTests
         Assert.Equal(30.0, lobjBuilding.BuildingHeight)
 
         lobjBuilding.NoOfBasement = 2 : lobjBuilding.UpdateBuildingDetails()
+        Assert.Equal("ok", lobjBuilding.GetSantionBuildings(llPlot).Tables(0).Rows(0)("FrontMarginRemarks"))
         lobjBuilding.UpdateSetBack(CInt(llId), 2.75, "Relaxed", B_SanctionBuildings.SetBackType.FrontSetBack)
         Assert.Equal(2, CInt(lobjBuilding.GetSantionBuildings(llPlot).Tables(0).Rows(0)("NoOfBasement")))
         Assert.Equal(CInt(llId), lobjBuilding.GetBuildingID(llPlot, "Tower"))
