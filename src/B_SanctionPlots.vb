@@ -1877,8 +1877,8 @@ Public Class B_SanctionPlots
     '=========================================='Public Function-Update Master data'======================================================
 
     Public Function UpdatePlotData()
-        ' Writes this object's fields back to the row with this PlotID. CreatedOn, IsCheckBy,
-        ' ExtraFSI and AdditionalFSI are not in the SET list, so they keep their stored values;
+        ' Writes this object's fields back to the row with this PlotID. CreatedOn and IsCheckBy
+        ' are not in the SET list, so they keep their stored values;
         ' IsCheckBy changes only through UpdateIscheckby. The SET list, the insert lists in
         ' SaveSanctionPlots and the reads in Ini_PlotData are kept separately. A new column has to
         ' be added to all of them.
@@ -1905,6 +1905,8 @@ Public Class B_SanctionPlots
                 Append(" Existing_StructureArea =  ").Append(mdExisting_StructureArea).Append(",").
                 Append(" Surrendered_Area =  ").Append(mdSurrendered_Area).Append(",").
                 Append(" TemporaryConstArea =  ").Append(mdTemporaryConstArea).Append(",").
+                Append(" ExtraFSI =  ").Append(mdExtraFSI).Append(",").
+                Append(" AdditionalFSI =  ").Append(mdAdditionalFSI).Append(",").
                 Append(" Hardship_Area =  ").Append(mdHardship_Area).Append(",").
                 Append(" SubStructure_No =  ").Append(clsFunctions.GetQuote(msSubStructure_No)).Append(",").
                 Append(" SubStructure_Area =  ").Append(mdSubStructure_Area).Append(",").

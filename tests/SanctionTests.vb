@@ -79,10 +79,12 @@ Public Class SanctionTests
         Assert.Equal(1000.5, lobjPlot.GrossPlotArea)
         Assert.Equal(#3/1/2024#, lobjPlot.ScrutinyDate)
 
-        lobjPlot.NetPlotArea = 950 : lobjPlot.UpdatePlotData()
+        lobjPlot.NetPlotArea = 950 : lobjPlot.ExtraFSI = 1.5 : lobjPlot.AdditionalFSI = 0.5 : lobjPlot.UpdatePlotData()
         lobjPlot.UpdateHardshipbyPlotId(CInt(llIds(0)), 12.5, 1)
         Dim lobjRow As DataRow = lobjPlot.GetSanctionPlotsByProposalId(501).Rows(0)
         Assert.Equal(950.0, CDbl(lobjRow("NetPlotArea")))
+        Assert.Equal(1.5, CDbl(lobjRow("ExtraFSI")))
+        Assert.Equal(0.5, CDbl(lobjRow("AdditionalFSI")))
         Assert.Equal(12.5, CDbl(lobjRow("Hardship_Area")))
         Assert.Equal("Town planning", lobjRow("CaseDept"))
         Assert.Equal(990.0, CDbl(lobjRow("ColonyPlotArea")))
