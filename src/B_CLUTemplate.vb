@@ -286,6 +286,7 @@ Public Class B_CLUTemplate
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_CLUTemplate", "GetDetailsByProposalId", ex.Message)
+            Throw ex
         Finally
             lsSQL = Nothing
             loDs = Nothing

@@ -196,6 +196,9 @@ Public Class ProposalTests
         lobjAgain.GetDetailsByProposalId(41)
         Assert.Equal("Mill", lobjAgain.NameOfIndustry)
         Assert.Equal(4, lobjAgain.Circle)
+        ' A row the details can't be read from is an error to the caller, as a failed save or update is.
+        Run("INSERT INTO B_CLUTemplate (ProposalID) VALUES (42)")
+        Assert.ThrowsAny(Of Exception)(Function() New B_CLUTemplate().GetDetailsByProposalId(42))
     End Sub
 
     <Fact>
