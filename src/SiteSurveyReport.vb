@@ -1175,7 +1175,6 @@ Public Class SiteSurveyReport
 
             ltTrans = clsDataAccessFunctions.BeginTrans("DataSource")
             clsDataAccessFunctions.AddData(lsSQL, "BP_SiteSurveyReport", "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(ltTrans, "DataSource")
             Try
                 lsTrans = "INSERT INTO BP_SubSiteSurveyReport (ProposalID,MunEstateSchemeNo,plotboundedblackfalls,plotisreserved,Plotiswithin,PlotDisZonalseparline,IsHeightoftheStrucDCR,IsplotfallsdistanJuhuNOC ,IsPlotfallsbetweenAMS,IsPermisHhtstrucAMSL,IsPlotfalls_AirportRef," & _
                       "IsPermisStructureAMSL,IsWSESPlotboundary,IsBlockplanCORREC, IsPlotboundariesnotTally,IsPlotboundariesNotref,IsNostoreyNotstated,IsProposedexiStructur,IsStructDemolApproved,IsRemarksOfferedDP , IsAbseDetalRemarksOwner,IsMRTSMonorailPlotAffec,IsPlotWithinlometerLago,IsRemarksCentralComm,IsNOCAsstLabourComm,IsHeritage,PropertyComesSrNo , SiteAbuttingHeritBldgNo," & _
@@ -1198,7 +1197,6 @@ Public Class SiteSurveyReport
                       & "," & clsFunctions.GetQuote(StructureDemolishedAppr, False) & "," & clsFunctions.GetQuote(SiteAbutHeritaBldgNo, False) & "," & clsFunctions.GetQuote(RoadInformation, False) _
                       & "," & clsFunctions.GetQuote(DistancesoftheCaves, False) & "," & clsFunctions.GetQuote(plotAffectMTwideRegular, False) & "," & MunicipalProperty _
                      & ")"
-                ltTrans = clsDataAccessFunctions.BeginTrans("DataSource")
                 clsDataAccessFunctions.AddData(lsTrans, "BP_SubSiteSurveyReport", "TCDataSource", Nothing)
                 clsDataAccessFunctions.CommitTrans(ltTrans, "DataSource")
 
@@ -1219,7 +1217,6 @@ Public Class SiteSurveyReport
     End Function
     Public Function UpdateSiteVisitSurveyReport()
         Dim ltTrans As Boolean
-        Dim ltTrans2 As Boolean
         Try
             Dim lsSQL As String
             Dim lsTrans As String
@@ -1236,7 +1233,6 @@ Public Class SiteSurveyReport
                         ",Reserved_designation=" & clsFunctions.GetQuote(msReserved_designation, False) & ",ZoneType=" & clsFunctions.GetQuote(msZoneType, False) & ",CheckHeritage=" & mbCheckHeritage & " WHERE ProposalId=" & ProposalId & " AND SiteSurveyID=" & SiteSurveyID
             ltTrans = clsDataAccessFunctions.BeginTrans("DataSource")
             clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource", Nothing)
-            clsDataAccessFunctions.CommitTrans(ltTrans, "DataSource")
 
             Try
                 lsTrans = "UPDATE BP_SubSiteSurveyReport SET MunEstateSchemeNo=" & clsFunctions.GetQuote(MunEstateSchemeNo, False) & ",plotboundedblackfalls=" & clsFunctions.GetQuote(Plotshownboundedblackfalls, False) & ",plotisreserved=" & clsFunctions.GetQuote(plotisreserved, False) & ",Plotiswithin=" & clsFunctions.GetQuote(Plotiswithin, False) & ",PlotDisZonalseparline=" & clsFunctions.GetQuote(PlotDistancefromzonalseparationline, False) & _
@@ -1249,13 +1245,12 @@ Public Class SiteSurveyReport
                           ",PlotTransmNOCSecreAdvis=" & clsFunctions.GetQuote(PlotTransmissionNOCSecretaryAdvisory, False) & ",IsPlotProhibitedregudar=" & clsFunctions.GetQuote(IsPlotWithinProhibitedregulatedareas, False) & ",IsAuthenticityexistloft=" & clsFunctions.GetQuote(IsAuthenticityexistingloft, False) & ",PortionMarked=" & clsFunctions.GetQuote(PortionMarked, False) & ",PortionMarkedTO=" & clsFunctions.GetQuote(PortionMarkedTO, False) & ",Plotfallsdistance=" & clsFunctions.GetQuote(Plotfallsdistance, False) & _
                           ",plotfallsbetween=" & clsFunctions.GetQuote(plotfallsbetween, False) & ",PlotfallsbetweenAnd=" & clsFunctions.GetQuote(PlotfallsbetweenAnd, False) & ",Permisheightstructure=" & clsFunctions.GetQuote(Permisheightstructure, False) & ",PlotJuhuAirportrefpoint=" & clsFunctions.GetQuote(PlotJuhuAirportrefpoint, False) & ",PlotfallsbetweenAirport=" & clsFunctions.GetQuote(PlotfallsbetweenAirport, False) & ",PermissStructureAMSL=" & clsFunctions.GetQuote(PermissStructureAMSL, False) & _
                           ",StructureDemolishedAppr=" & clsFunctions.GetQuote(StructureDemolishedAppr, False) & ",SiteAbutHeritaBldgNo=" & clsFunctions.GetQuote(SiteAbutHeritaBldgNo, False) & ",RoadInformation=" & clsFunctions.GetQuote(RoadInformation, False) & ",DistancesCaves=" & clsFunctions.GetQuote(DistancesoftheCaves, False) & ",plotAffectMTwideRegular=" & clsFunctions.GetQuote(plotAffectMTwideRegular, False) & ",MunicipalProperty=" & MunicipalProperty & " WHERE ProposalId=" & ProposalId
-                ltTrans2 = clsDataAccessFunctions.BeginTrans("DataSource")
 
                 clsDataAccessFunctions.UpdateData(lsTrans, "TCDataSource", Nothing)
-                clsDataAccessFunctions.CommitTrans(ltTrans2, "DataSource")
+                clsDataAccessFunctions.CommitTrans(ltTrans, "DataSource")
             Catch ex As Exception
                 clsFunctions.ErrorLog(DateTime.Now, "RALNETEC.BPAMS", "ClsSiteSurveyReport", "SaveSiteSurveyReport", ex.Message)
-                clsDataAccessFunctions.RollBackTrans(ltTrans2, "DataSource")
+                clsDataAccessFunctions.RollBackTrans(ltTrans, "DataSource")
                 Return False
             End Try
             Return True

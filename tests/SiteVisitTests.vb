@@ -210,6 +210,18 @@ Public Class SiteVisitTests
         lobjAgain.GetSiteSurveyReport(901, 3)
         Assert.Equal("Ward B", lobjAgain.VillageName)
         Assert.Equal("MES-5", lobjAgain.MunEstateSchemeNo)
+
+        ' A sub-report that cannot be written takes its main row with it, on save and on update.
+        lobjAgain.VillageName = "Ward C"
+        lobjAgain.RoadInformation = New String("r"c, 501)
+        Assert.False(lobjAgain.UpdateSiteVisitSurveyReport())
+        Dim lobjFailed As New SiteSurveyReport With {.ProposalId = 902, .PostId = 3, .RoadInformation = New String("r"c, 501)}
+        Assert.False(lobjFailed.SaveSiteSurveyReport())
+        Dim lobjNone As New SiteSurveyReport
+        lobjNone.GetSiteSurveyReport(902)
+        Assert.Equal(0, lobjNone.SiteSurveyID)
+        lobjNone.GetSiteSurveyReport(901)
+        Assert.Equal("Ward B", lobjNone.VillageName)
     End Sub
 
     <Fact>
