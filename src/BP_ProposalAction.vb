@@ -299,6 +299,7 @@ Public Class BP_ProposalAction
             DataAccess.clsDataAccessFunctions.CommitTrans(lbStatus, "DataSource")
 
         Catch eERR As Exception
+            DataAccess.clsDataAccessFunctions.RollBackTrans(lbStatus, "DataSource")
             Call DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "BP_ProposalActions", "Create", eERR.Message)
         Finally
             lsSQL = Nothing

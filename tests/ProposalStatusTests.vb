@@ -171,6 +171,10 @@ Public Class ProposalStatusTests
         lobjRead.GetDetailByID(2, BP_ProposalAction.ProposalAction.TimeExtension, 3)
         Assert.Equal(lobjAction.ProposalActionID, lobjRead.ProposalActionID)
         Assert.Equal(0, lobjRead.GenerateFlag)
+        ' A detail that cannot be written leaves no transaction open behind it.
+        Dim lobjFailed As New BP_ProposalAction With {.ProposalID = 3, .MsgType = 3, .StageType = BP_ProposalAction.ProposalAction.TimeExtension, .FileNo = New String("F"c, 51)}
+        lobjFailed.Create()
+        Assert.False(clsDataAccessFunctions.RollBackTrans(True, "DataSource"))
     End Sub
 
     <Fact>
