@@ -481,7 +481,8 @@ Public Class BPTMC_Reservation_Detail
     ''' <summary>
     ''' Every column is written except ReservationID and OrgID, so a record's org is never changed
     ''' here. ResId must be set first, for example by GetMyDetailByID, or the WHERE matches only a
-    ''' row whose id is 0.
+    ''' row whose id is 0. Returns the id when saved; if anything throws, the work is rolled back and
+    ''' 0 is returned, as in Create.
     ''' </summary>
     Public Function Update()
         Try
@@ -513,10 +514,11 @@ Public Class BPTMC_Reservation_Detail
 
             UpdateData(lsSQL, "TCDataSource", Nothing)
             CommitTrans(True, "DataSource")
+            Return mlReservationID
         Catch ex As Exception
             RollBackTrans(True, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_Reservation_Details", "Update", ex.Message)
-
+            Return 0
         Finally
         End Try
     End Function

@@ -71,7 +71,7 @@ Public Class ReservationTests
         Assert.Equal("DP/12/A", lobjRead.ReservationNo)
         Assert.Equal(#3/1/2024#, lobjRead.TDRDate)
         lobjRead.AreaUtilized = 400
-        lobjRead.Update()
+        Assert.Equal(lobjDetail.ResId, CLng(lobjRead.Update()))
 
         Dim lobjList As DataTable = lobjRead.GetListOfReservationDetails(CInt(liType))
         Assert.Equal(1, lobjList.Rows.Count)
@@ -82,6 +82,8 @@ Public Class ReservationTests
         Dim lobjByNo As New BPTMC_Reservation_Detail
         lobjByNo.GetMyDetails("DP/12/A", 2)
         Assert.Equal(400.0, lobjByNo.AreaUtilized)
+        lobjByNo.VillageName = New String("w"c, 201)
+        Assert.Equal(0, CLng(lobjByNo.Update()))
     End Sub
 
     <Fact>
