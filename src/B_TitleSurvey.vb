@@ -136,10 +136,11 @@ Public Class B_TitleSurvey
 
 
         Catch ex As Exception
-            ' The rollback runs before logging, and the exception is not rethrown.
+            ' The rollback runs before logging, and the exception is rethrown.
             lbTrans = True
             clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS", "B_TitleScrutinyDetails", "Update", ex.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try

@@ -291,6 +291,8 @@ Public Class SiteVisitTests
         lobjRead.Remarks = "Chain of title verified"
         lobjRead.Update()
         Assert.Equal("Chain of title verified", lobjRead.GetTitleSurvey(921, bCheckNoOfDocument:=True).Rows(0)("Remarks"))
+        lobjRead.SurveyNo = New String("S"c, 101)
+        Assert.ThrowsAny(Of Exception)(Function() lobjRead.Update())
 
         Dim lobjLines As New B_TitleSurveyDetails
         Dim lobjJoined As DataTable = lobjLines.GetTitleSurveyDetails(921, psFlag:="1, '2'")
