@@ -328,7 +328,7 @@ Public Class LORRETORPlintCertificate
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "GetPlotDetailsRecord", ex.Message)
         Finally
-            oDs.Dispose()
+            If Not oDs Is Nothing Then oDs.Dispose()
             oDs = Nothing
         End Try
     End Function
@@ -475,7 +475,7 @@ Public Class LORRETORPlintCertificate
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "GetPlotDetailsRecord", ex.Message)
         Finally
-            oDs.Dispose()
+            If Not oDs Is Nothing Then oDs.Dispose()
             oDs = Nothing
         End Try
     End Function
