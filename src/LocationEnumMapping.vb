@@ -179,7 +179,7 @@ Public Class LocationEnumMapping
 
     Friend Sub FillMe(ByVal pyDataRow As DataRow)
         ID = pyDataRow.Item("ID")
-        OrgID = pyDataRow.Item("OrgID")
+        OrgID = IIf(IsDBNull(pyDataRow.Item("OrgID")), 0, pyDataRow.Item("OrgID"))
         LocationID = pyDataRow.Item("LocationID")
         FlagType = pyDataRow.Item("FlagType")
         FlagValue = pyDataRow.Item("FlagValue")

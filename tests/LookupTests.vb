@@ -256,6 +256,15 @@ Public Class LookupTests
     End Sub
 
     <Fact>
+    Public Sub LocationEnumMappingForEveryOrganisationIsLoaded()
+        Dim llId As Long = Run("INSERT INTO LocationEnumMapping (LocationID, FlagType, FlagValue) VALUES (7, 1, @p0) RETURNING ID", 47)
+        Dim lobjRead As New LocationEnumMapping
+        lobjRead.GetMyDetail(llId)
+        Assert.Equal(0, lobjRead.OrgID)
+        Assert.Equal(47, lobjRead.FlagValue)
+    End Sub
+
+    <Fact>
     Public Sub MiscEntryWithSemicolonInTextGetsItsId()
         Dim lobjMisc As BP_Misc = AddMisc(BP_Misc.enUseType.LandUse, 0, "M", "Mixed; use")
         Dim lobjRead As New BP_Misc
