@@ -296,9 +296,9 @@ Public Class B_User_OTP
             If ldtbResult.Rows.Count > 0 Then
                 liUserId = ldtbResult.Rows(0)("UserId")
                 lsSql = ""
-                ''Update Status for same userId as Verified
+                ''Update Status for same userId and user type as Verified
                 lsSql = " Update B_User_OTP Set Status=" & enOTPStatus.Verified
-                lsSql = lsSql & " Where UserId=" & liUserId
+                lsSql = lsSql & " Where UserId=" & liUserId & " And UserType=" & ldtbResult.Rows(0)("UserType")
 
                 UpdateData(lsSql.ToString, "DataSource", Nothing)
             Else

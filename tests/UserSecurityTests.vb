@@ -91,6 +91,17 @@ Public Class UserSecurityTests
     End Sub
 
     <Fact>
+    Public Sub CheckedCodeLeavesTheCodeOfAFirmWithTheSameIdPending()
+        Dim lobjOtp As B_User_OTP = SaveOtp(43, "CA/4", "IMEI-C", B_User_OTP.enDeviceType.Android, "555555", 10)
+        Dim lobjFirmOtp As B_User_OTP = SaveOtp(43, "DEV/4", "IMEI-D", B_User_OTP.enDeviceType.Android, "666666", 10)
+        ' Firm 43 (a developer) shares its number with person 43; its code is re-issued under its own user type.
+        lobjFirmOtp.UserType = B_User_OTP.enPersonType.Developer
+        lobjFirmOtp.Save()
+        Assert.Equal(43, lobjOtp.CheckOTP("CA/4", "IMEI-C", "555555"))
+        Assert.True(lobjOtp.IsValid("DEV/4", "IMEI-D", "666666"))
+    End Sub
+
+    <Fact>
     Public Sub DeviceIsRegisteredCountedUpdatedAndDeactivated()
         Dim lobjDevice As New Person_Security With {.PersonID = 12, .Description = "Office PC", .Caption = "Desk", .MACAddress = "00-1A-2B-3C-4D-5E",
             .MobileNo = "9833333333", .PersonName = "A. Rao", .IsActive = 1, .MachineName = "WS-12", .DeviceType = Person_Security.enDeviceType.System,
