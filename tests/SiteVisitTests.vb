@@ -210,6 +210,18 @@ Public Class SiteVisitTests
         lobjAgain.GetSiteSurveyReport(901, 3)
         Assert.Equal("Ward B", lobjAgain.VillageName)
         Assert.Equal("MES-5", lobjAgain.MunEstateSchemeNo)
+
+        ' A sub-report that cannot be written takes its main row with it, on save and on update.
+        lobjAgain.VillageName = "Ward C"
+        lobjAgain.RoadInformation = New String("r"c, 501)
+        Assert.False(lobjAgain.UpdateSiteVisitSurveyReport())
+        Dim lobjFailed As New SiteSurveyReport With {.ProposalId = 902, .PostId = 3, .RoadInformation = New String("r"c, 501)}
+        Assert.False(lobjFailed.SaveSiteSurveyReport())
+        Dim lobjNone As New SiteSurveyReport
+        lobjNone.GetSiteSurveyReport(902)
+        Assert.Equal(0, lobjNone.SiteSurveyID)
+        lobjNone.GetSiteSurveyReport(901)
+        Assert.Equal("Ward B", lobjNone.VillageName)
     End Sub
 
     <Fact>
@@ -279,6 +291,8 @@ Public Class SiteVisitTests
         lobjRead.Remarks = "Chain of title verified"
         lobjRead.Update()
         Assert.Equal("Chain of title verified", lobjRead.GetTitleSurvey(921, bCheckNoOfDocument:=True).Rows(0)("Remarks"))
+        lobjRead.SurveyNo = New String("S"c, 101)
+        Assert.ThrowsAny(Of Exception)(Function() lobjRead.Update())
 
         Dim lobjLines As New B_TitleSurveyDetails
         Dim lobjJoined As DataTable = lobjLines.GetTitleSurveyDetails(921, psFlag:="1, '2'")
