@@ -639,14 +639,15 @@ Public Class NT_Objections
             ' proposal's checklist does not hold counts as not verified.
             If dsDataSet.Tables(0).Rows.Count > 0 Then iIsVerified = CInt(dsDataSet.Tables(0).Rows(0).Item("VerifiedFlag"))
             ' The objection row is stored only for a document whose VerifiedFlag is 1. Any
-            ' other value leaves without storing anything and without clearing the flags at
-            ' the end of this method.
+            ' other value stores nothing and leaves blnObjectionInserted as it was, but still
+            ' clears blnIsBINotChecked so that the next step starts clear.
             If iIsVerified = 1 Then
                 strQuery = "INSERT INTO NT_ObjectionDetails(ObjHeadID, ObjectionID, Remarks) " & _
                             "VALUES(" & mlObjectionHeadID & ", " & plObjectionID & _
                             ", " & clsFunctions.GetQuote(msRemarks) & ")"
                 clsDataAccessFunctions.AddData(strQuery, _ObjectionTableName)
             Else
+                blnIsBINotChecked = False
                 Exit Sub
             End If
         Else
@@ -661,9 +662,9 @@ Public Class NT_Objections
             End If
         End If
 
-        ' This reset is reached only after an objection was stored or listed. The extract and
-        ' property-card checks test blnIsBINotChecked after each step, so the next step starts
-        ' clear only when this line has run.
+        ' This reset is reached after an objection was stored or listed; the unverified branch
+        ' above clears blnIsBINotChecked itself. The extract and property-card checks test
+        ' blnIsBINotChecked after each step, so the next step starts clear.
         blnIsBINotChecked = False
         blnObjectionInserted = True
     End Sub

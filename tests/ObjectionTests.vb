@@ -214,6 +214,18 @@ Public Class ObjectionTests
     End Sub
 
     <Fact>
+    Public Sub ObjectionOnAnUnverifiedDocumentDoesNotCarryIntoTheNextCheck()
+        AddObjectionMasters()
+        AddDocuments(30)
+        Run("INSERT INTO NT_ObjectionMaster (ObjectionID, ObjectionDesciption, DocumentID, DocumentName) VALUES (2, 'Extract not checked', 30, ''), (3, 'Extract owner not checked', 1, '')")
+        ' The extract is unchecked, but its objection's document 30 is not in the checklist; its owner is checked.
+        AddLandRecords(408, #6/1/2024#, #6/1/2024#, "Ravi Patil", "Ravi Patil")
+        Run("UPDATE NT_ExtractDetails SET BIChecked = 0 WHERE ProposalID = 408")
+
+        Assert.Empty(Raise(408))
+    End Sub
+
+    <Fact>
     Public Sub SendStatusNamesWhatStopsAProposalMovingOn()
         AddProposal(451, #6/1/2024#)
         Dim lobjEngine As New NT_Objections
