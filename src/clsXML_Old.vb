@@ -372,9 +372,10 @@ SaveXML_Exit:
                     Case "BUILDING"
 
 
-                        ' The building name is the first attribute of BUILDING, whatever that
-                        ' attribute is called.
+                        ' The building name and number are the first attribute of BUILDING,
+                        ' whatever that attribute is called.
                         sBuildingName = objChild1.attributes.item(0).text
+                        sBuildingNo = objChild1.attributes.item(0).text
                         For Each objChild2 In objChild1.childNodes
                             ' This local objRoot hides the class field, so the field set by
                             ' addNode is left untouched.

@@ -192,6 +192,19 @@ Public Class AutoDCRXmlTests
         Assert.Equal(4, lvCount)
     End Sub
 
+    ''' <summary>The older LORRETOR reader takes floors straight under BUILDING and tags each with the building's number.</summary>
+    <Fact>
+    Public Sub XmlOldLorretorFloorsCarryTheirBuildingNumber()
+        Dim lsPath As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(lsPath, "<DRAWING><LORRETOR><BUILDING No=""7""><FLOOR><NAME>Ground</NAME><IND_FLAT>" &
+            "<FLAT NO=""G1"" PROP=""50"" CARPET=""40"" BUA=""55"" BAL=""5"" TER=""2""/></IND_FLAT></FLOOR></BUILDING></LORRETOR></DRAWING>")
+        Dim lobjXml As New clsXML_Old
+        lobjXml.XMLFilePath = lsPath
+        lobjXml.LoadXML()
+        Dim lobjFloor As DataRow = lobjXml.readBuildingDetailsLORRETOR("LORRETOR", Nothing).Tables(0).Rows(0)
+        Assert.Equal(New Object() {"7", "Ground", "50"}, {lobjFloor("BUILDINGNO"), lobjFloor("FLOORNAME"), lobjFloor("TOTALPROPAREA")})
+    End Sub
+
     ''' <summary>Property-tax tables (building name from the second attribute, a row per flat child),
     ''' AMC area and building details by child position, challan fee rows by fee-type ID.</summary>
     <Fact>
