@@ -1550,6 +1550,8 @@ Public Class NT_DocumentMaster
 
             If lblnStatus = True Then
                 clsDataAccessFunctions.CommitTrans(lblnIsTrans)
+            Else
+                clsDataAccessFunctions.RollBackTrans(lblnIsTrans)
             End If
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(lblnIsTrans)
