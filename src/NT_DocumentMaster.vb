@@ -1629,6 +1629,7 @@ Public Class NT_DocumentMaster
             clsDataAccessFunctions.CommitTrans(lblnIsTrans)
 
         Catch ex As Exception
+            clsDataAccessFunctions.RollBackTrans(lblnIsTrans)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_DocumentMaster", "UpdateDocChecklist", ex.Message())
             Throw ex
         Finally

@@ -125,6 +125,27 @@ Public Class DocumentTests
     End Sub
 
     <Fact>
+    Public Sub FailedChecklistUpdateIsUndone()
+        Dim lobjChecklist As New NT_DocumentMaster
+        lobjChecklist.SaveDocmentCheckList(81, 5, 1, 0, 3, NewCase, plDepartmentID:=3, psVerifiedRemarks:="seen", piVersion:=1)
+        Dim liId As Integer = clsDataAccessFunctions.GetValue("SELECT Id FROM NT_Document_CheckList", "TCDataSource")
+        lobjChecklist.GetDocCheckListById(liId)
+        lobjChecklist.VerifiedRemarks = "verified"
+        lobjChecklist.UpdateDocChecklist()
+        ' A reference number too long for its column fails the update, which leaves no transaction
+        ' open: a caller's own transaction after it is still the caller's to undo.
+        lobjChecklist.ReferanceNo = New String("x"c, 101)
+        Assert.ThrowsAny(Of Exception)(Sub() lobjChecklist.UpdateDocChecklist())
+        lobjChecklist.ReferanceNo = "R-1"
+        lobjChecklist.VerifiedRemarks = "undone"
+        Dim lbOuter As Boolean = clsDataAccessFunctions.BeginTrans("TCDataSource")
+        lobjChecklist.UpdateDocChecklist()
+        clsDataAccessFunctions.RollBackTrans(lbOuter, "TCDataSource")
+        lobjChecklist.GetDocCheckListById(liId)
+        Assert.Equal("verified", lobjChecklist.VerifiedRemarks)
+    End Sub
+
+    <Fact>
     Public Sub AttachedDocumentsAwaitingVerificationOrValidationAreCounted()
         Dim lobjChecklist As New NT_DocumentMaster
         lobjChecklist.SaveDocmentCheckList(90, 1, 1, 0, 0, NewCase, piValidateFlag:=1, plDepartmentID:=3)
