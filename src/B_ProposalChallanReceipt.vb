@@ -465,6 +465,7 @@ Public Class B_ProposalChallanReceipt
             ID = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_ProposalChallanReceipt", "TCDataSource")
             clsDataAccessFunctions.CommitTrans(blnIsTrans, "DataSource")
         Catch ex As Exception
+            clsDataAccessFunctions.RollBackTrans(blnIsTrans, "DataSource")
             ' A caller that catches the rethrown exception sees ID = -1.
             ID = -1
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_ChallanReceipt", "Create", ex.Message)

@@ -78,6 +78,9 @@ Public Class ReceiptTests
         Assert.Equal("R/1", Column(lobjReceipt.GetReconciliationChallan(liProposal, "BPCR.PaymentDate, ReceiptNo").Tables(0), "ReceiptNo"))
         ' A sort text that is not a list of column names is refused before any SQL runs.
         Assert.Throws(Of ArgumentException)(Function() lobjReceipt.GetReconciliationChallan(liProposal, "ReceiptNo; DELETE FROM Person"))
+        ' A receipt that cannot be written leaves no transaction open behind it.
+        Assert.ThrowsAny(Of Exception)(Function() NewReceipt(llChallan, New String("R"c, 51)))
+        Assert.False(RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "DataSource"))
     End Sub
 
     <Fact>
