@@ -687,7 +687,7 @@ Public Class B_ProposalChallanReceipt
         lstrSQL += " WHERE BPC.PRoposalId = " & mliProposalID
 
         ' With no SortOrder, rows are ordered by ChallanId. An Orderby value other than ASCENDING
-        ' or DESCENDING adds no ORDER BY at all.
+        ' or DESCENDING adds no ORDER BY, unless SortOrder ends in its own ASC or DESC.
         If (Len(Trim(SortOrder)) <> 0) Then
             ' Only a comma-separated list of names made of word characters, dots and square
             ' brackets passes, each with an optional ASC or DESC. "BPCR.PaymentDate, [ReceiptNo]"
@@ -698,8 +698,11 @@ Public Class B_ProposalChallanReceipt
             End If
 
             ' The direction from Orderby is appended once after the whole SortOrder text, so in
-            ' SQL it applies only to the last column listed.
-            If (Orderby = SortOrderEnum.ASCENDING) Then
+            ' SQL it applies only to the last column listed. When that column carries its own ASC
+            ' or DESC, nothing is appended and its own direction stands.
+            If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                lstrSQL = lstrSQL + " order by " + SortOrder
+            ElseIf (Orderby = SortOrderEnum.ASCENDING) Then
                 lstrSQL = lstrSQL + " order by " + SortOrder + " ASC"
             ElseIf (Orderby = SortOrderEnum.DESCENDING) Then
                 lstrSQL = lstrSQL + " order by " + SortOrder + " DESC"

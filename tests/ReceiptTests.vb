@@ -115,6 +115,8 @@ Public Class ReceiptTests
         Assert.Equal(CStr(llFirst), Column(lobjDone, "ReceiptID"))
         Assert.Equal(liProposal, CInt(lobjDone.Rows(0)("ProposalID")))
         Assert.Equal(CStr(llSecond), Column(lobjReceipt.GetReceiptByReconcileStatus(0).Tables(0), "ReceiptID"))
+        ' A sort column that carries its own direction keeps it.
+        Assert.Equal("R/31,R/22,R/21", Column(lobjReceipt.GetReconciliationChallan(liProposal, "ReceiptNo DESC").Tables(0), "ReceiptNo"))
 
         ' One receipt of the challan by its id; none by an id it doesn't hold.
         Assert.Equal("R/22", Column(lobjReceipt.getReconcilationChallanByID(llChallan, llSecond).Tables(0), "ReceiptNo"))
