@@ -749,6 +749,7 @@ Public Class B_ProposalChPaySch
             clsDataAccessFunctions.UpdateData(lsSQL.ToString, "DataSource", Nothing)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChPaySch", "UpdateReceiptId", ex.Message)
+            Throw ex
         Finally
             lsSQL = Nothing
             lds = Nothing
