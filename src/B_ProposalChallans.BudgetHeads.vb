@@ -274,6 +274,7 @@ Partial Public Class B_ProposalChallans
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "B_ProposalChallans", "GetTotalBudgetHeadAmtById", ex.Message)
+            Throw
         Finally
             If Not loDs Is Nothing Then loDs.Dispose()
             loDs = Nothing

@@ -123,6 +123,8 @@ Public Class ChallanTests
         Assert.Equal(700.0, lobjHeads.GetTotalBudgetHeadAmt(12, liDevelopment, "1"))
         Assert.Equal(700.0, lobjHeads.GetTotalBudgetHeadPaidAmt(12, liDevelopment, "1,2"))
         Assert.Equal(1700.0, lobjChallan.GetTotalBudgetHeadAmtById(liScrutiny & "," & liDevelopment, 12))
+        ' A total the database could not work out (here the heads are named, not numbered) is an error, not a zero total.
+        Assert.ThrowsAny(Of Exception)(Function() lobjChallan.GetTotalBudgetHeadAmtById("Scrutiny Fee", 12))
         Assert.Equal(1500.0, lobjHeads.GetTotalPenalityAmt(12, clsEnums.enChallanType.Scrutiny))
     End Sub
 
