@@ -223,12 +223,14 @@ Public Class LORRETORReconChallan
             objDataset = GetData(msSQLString, "", Nothing, "TCDataSource", Nothing)
             ' Only the first row is loaded into this instance. With the default sort that is
             ' the lowest ChallanId when ascending and the highest when descending. When no row
-            ' matches, Rows(0) throws, the exception is ignored and the fields keep their
-            ' earlier values.
+            ' matches, Rows(0) throws, and that error, like a failed query, is logged and passed
+            ' on to the caller.
             Ini_ReconciliationChallan(objDataset.Tables(0).Rows(0))
 
         Catch objException As Exception
-
+            ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
+                  "LORRETORReconciliationChallan ", "GetReconciliationChallan", objException.Message)
+            Throw objException
         Finally
         End Try
     End Function

@@ -317,6 +317,8 @@ Public Class ReceiptTests
         lobjLoaded.GetReconciliationChallan(8)
         Assert.Equal("CQ-1", lobjLoaded.DraftChqNo)
         Assert.Equal(#3/9/2024#, lobjLoaded.ReconcileDate)
+        ' A proposal with no reconciled challan is an error to the caller, not an object left as it was.
+        Assert.ThrowsAny(Of Exception)(Function() New LORRETORReconChallan().GetReconciliationChallan(9))
         lobjLoaded.ChallanAmount = 750
         lobjLoaded.UpdateReconciliationChallan(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalIDwithChallanID, 8, 81)
 
