@@ -360,6 +360,7 @@ Public Class LORRETORReconChallan
             RollBackTrans(mbCommitflag, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", _
                                   "LORRETORReconciliationChallan ", "UpdateReconiliationChallan", objException.Message)
+            Throw objException
         Finally
         End Try
 

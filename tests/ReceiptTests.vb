@@ -336,6 +336,9 @@ Public Class ReceiptTests
         Dim lobjMany As LORRETORReconChallan() = lobjLoaded.GetReconciliationChallanRecord(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalID, 8)
         Assert.Equal(2, lobjMany.Length)
         Assert.Equal("L/81,L/82", String.Join(",", lobjMany.Where(Function(o) o IsNot Nothing).OrderBy(Function(o) o.ChallanId).Select(Function(o) o.ChallanNo)))
+        ' An update the database refuses is an error to the caller, after its rollback.
+        lobjOne.ChallanNo = New String("L"c, 51)
+        Assert.ThrowsAny(Of Exception)(Function() lobjOne.UpdateReconciliationChallan(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalIDwithChallanID, 8, 81))
     End Sub
 
 End Class
