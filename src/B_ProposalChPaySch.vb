@@ -496,7 +496,9 @@ Public Class B_ProposalChPaySch
                 lsSQL = lsSQL & " AND IsAdvance IN (" & CheckInList(IsAdvance) & ")"
             End If
             If SortOrder <> "Description" Then
-                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
+                If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                    lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " , Description ASC"
+                ElseIf Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " ASC , Description ASC"
                 Else
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " DESC , Description ASC"
@@ -551,7 +553,9 @@ Public Class B_ProposalChPaySch
                 lsSQL = lsSQL & " AND IsAdvance IN (" & CheckInList(IsAdvance) & ")"
             End If
             If SortOrder <> "Description" Then
-                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
+                If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                    lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " , Description ASC"
+                ElseIf Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " ASC , Description ASC"
                 Else
                     lsSQL = lsSQL & " order by " & CheckSortColumn(SortOrder) & " DESC , Description ASC"
@@ -644,7 +648,9 @@ Public Class B_ProposalChPaySch
                 lsSQL.Append("   AND PS.IsAdvance IN (" & CheckInList(IsAdvance) & ")")
             End If
             If SortOrder <> "Description" Then
-                If Orderby = System.Windows.Forms.SortOrder.Ascending Then
+                If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                    lsSQL.Append(" order by " & CheckSortColumn(SortOrder) & " , Description ASC")
+                ElseIf Orderby = System.Windows.Forms.SortOrder.Ascending Then
                     lsSQL.Append(" order by " & CheckSortColumn(SortOrder) & " ASC , Description ASC")
                 Else
                     lsSQL.Append(" order by " & CheckSortColumn(SortOrder) & " DESC , Description ASC")

@@ -193,6 +193,8 @@ Public Class ChallanTests
 
         Dim lobjSchedule2 As New B_ProposalChPaySch
         Assert.Equal(2, lobjSchedule2.GetInstallmentList(liChallan).Tables(0).Rows.Count)
+        ' A sort column that carries its own direction keeps it.
+        Assert.Equal("2,1", Column(New B_ProposalChPaySch().GetInstallmentList(liChallan, SortOrder:="InstallmentNo DESC"), "InstallmentNo"))
         lobjSchedule2.GetCurrentUnpaidInstallment(liChallan)
         Assert.Equal(lobjSchedules(0).ID, lobjSchedule2.ID)
 
