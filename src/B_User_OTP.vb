@@ -265,7 +265,7 @@ Public Class B_User_OTP
         Dim ldtbResult As DataTable
         Try
             lsSql = "Select Id, UserType, UserId, UniqueNo, MobileNo, IMEI_No, Device_Type, OTP_No, CreatedOn, ValidTill, Status  From B_User_OTP Where Status=" & enOTPStatus.Pending & " And UniqueNo='" & Replace(psUniqueNo, "'", "''") & "' And IMEI_No='" & Replace(sIMEIno, "'", "''") & "' And OTP_No='" & Replace(iUserOTP, "'", "''") & "'"
-            lsSql = lsSql & "And ValidTill>='" & Date.Now & "'"
+            lsSql = lsSql & " And ValidTill>=" & GetQuote(Date.Now, False)
             ldtbResult = GetData(lsSql, "", Nothing, "DataSource", Nothing).Tables(0)
             If ldtbResult.Rows.Count > 0 Then
                 Return True

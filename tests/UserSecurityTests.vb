@@ -88,6 +88,16 @@ Public Class UserSecurityTests
         SaveOtp(42, "CA/3", "IMEI-X", B_User_OTP.enDeviceType.Android, "444444", -1)
         Assert.False(lobjOtp.IsValid("CA/3", "IMEI-X", "444444"))
         Assert.Equal(0, lobjOtp.CheckOTP("CA/3", "IMEI-X", "444444"))
+
+        ' The same holds on a server whose culture writes dates in another calendar.
+        Dim lobjCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("th-TH")
+        Try
+            Assert.True(lobjOtp.IsValid("CA/1", "IMEI-A", "333333"))
+            Assert.False(lobjOtp.IsValid("CA/3", "IMEI-X", "444444"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = lobjCulture
+        End Try
     End Sub
 
     <Fact>
