@@ -301,6 +301,7 @@ Public Class BP_ProposalAction
         Catch eERR As Exception
             DataAccess.clsDataAccessFunctions.RollBackTrans(lbStatus, "DataSource")
             Call DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "BP_ProposalActions", "Create", eERR.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try
@@ -364,6 +365,7 @@ Public Class BP_ProposalAction
         Catch eERR As Exception
             DataAccess.clsDataAccessFunctions.RollBackTrans(True, "DataSource")
             Call DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "BP_ProposalActions", "Update", eERR.Message)
+            Throw
         Finally
             lsSQL = Nothing
         End Try

@@ -160,6 +160,8 @@ Public Class ProposalStatusTests
         Assert.Equal(1, lobjFile.VerifyFlag)
         Assert.Equal(#4/1/2024 2:20:00 PM#, lobjFile.ENDDate)
         Assert.Equal(1, lobjFile.GetProposalAction(301).Tables(0).Rows.Count)
+        lobjFile.FileNo = New String("F"c, 51)
+        Assert.ThrowsAny(Of Exception)(Function() lobjFile.Update(1))
     End Sub
 
     <Fact>
@@ -173,7 +175,7 @@ Public Class ProposalStatusTests
         Assert.Equal(0, lobjRead.GenerateFlag)
         ' A detail that cannot be written leaves no transaction open behind it.
         Dim lobjFailed As New BP_ProposalAction With {.ProposalID = 3, .MsgType = 3, .StageType = BP_ProposalAction.ProposalAction.TimeExtension, .FileNo = New String("F"c, 51)}
-        lobjFailed.Create()
+        Assert.ThrowsAny(Of Exception)(Function() lobjFailed.Create())
         Assert.False(clsDataAccessFunctions.RollBackTrans(True, "DataSource"))
     End Sub
 
