@@ -213,6 +213,7 @@ Public Class Mst_Signer
         Catch ex As Exception
 
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "Mst_Signer", "Save", ex.Message)
+            Throw ex
 
         Finally
 

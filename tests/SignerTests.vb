@@ -29,6 +29,8 @@ Public Class SignerTests
         Assert.Equal(45.25D, CDec(lobjList.Rows(0)("XPosition")))
         Assert.Equal(60.5D, CDec(lobjList.Rows(0)("BoxWidth")))
         Assert.Equal(1, CInt(lobjList.Rows(0)("IsMultiple")))
+        Dim lobjLong As New Mst_Signer With {.Name = New String("N"c, 201)}
+        Assert.ThrowsAny(Of Exception)(Function() lobjLong.Save())
     End Sub
 
     <Fact>
