@@ -247,6 +247,7 @@ Public Class B_PropAllotmentDetails
 
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_PropAllotmentDetails", "GetDetailByProposalId", ex.Message)
+            Throw ex
         End Try
     End Function
 

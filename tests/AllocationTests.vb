@@ -193,6 +193,9 @@ Public Class AllocationTests
         Assert.Equal(0, lobjStay.GetDetailListByParentId(liParent, 99).Tables(0).Rows.Count)
         ' A status list that is not whole numbers is logged and answered with Nothing.
         Assert.Null(lobjStay.GetDetailListByParentId(liParent, 12, "1,,2"))
+        ' A stay stored without a file number cannot be loaded, and the caller is told so.
+        Run("INSERT INTO B_PropAllotmentDetails (ParentId, ProposalId, InwardDate, OutwardDate, Status) VALUES (@p0, 502, @p1, @p1, 1)", liParent, #3/6/2024#)
+        Assert.ThrowsAny(Of Exception)(Function() lobjStay.GetDetailByProposalId(502, liParent, 12, 1))
     End Sub
 
     <Fact>
