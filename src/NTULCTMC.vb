@@ -241,7 +241,7 @@ Public Class NTULCTMC
         Dim lstrSQL As New StringBuilder
         Dim ldsULC As DataSet
         Try
-            lstrSQL.Append(" Select ULCID, ProposalID, ExtractDetailID, DocumentStatus, GroupNo, OwnerName ") _
+            lstrSQL.Append(" Select ULCID, ProposalID, ExtractDetailID, DocumentStatus, GroupNo, OwnerName, DocumentType ") _
                     .Append(" From NT_ULC where 1 = 1 ")
 
             lstrSQL.Append(" AND ProposalID = ").Append(plProposalID)
@@ -277,13 +277,13 @@ Public Class NTULCTMC
     ' Added on       :     7-FEB-08
     '*******************************************************
     Friend Sub Ini_NTULC(ByVal pyDataRow As DataRow)
-        ' OwnerName and DocumentType are not read from the row, so they keep whatever the object
-        ' held before.
         ULCID = pyDataRow("ULCID")
         ProposalID = pyDataRow("ProposalID")
         ExtractDetailID = pyDataRow("ExtractDetailID")
         DocumentStatus = pyDataRow("DocumentStatus")
         GroupNo = pyDataRow("GroupNo")
+        OwnerName = pyDataRow("OwnerName")
+        DocumentType = pyDataRow("DocumentType")
     End Sub
 
     '*******************************************************

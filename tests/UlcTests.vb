@@ -41,6 +41,8 @@ Public Class UlcTests
         Dim lobjRead As New NTULCTMC
         lobjRead.GetULCByID(501, 71, 1)
         Assert.Equal(lobjUlc.ULCID, lobjRead.ULCID)
+        Assert.Equal("S. Patil", lobjRead.OwnerName)
+        Assert.Equal(NTULCTMC.enDocumentType.Extract712, lobjRead.DocumentType)
         Dim lobjReadOrder As NTULCORDERTMC = lobjRead.ULCORDER(0)
         Assert.Equal("ULC/84/12", lobjReadOrder.OrderNo)
         Dim lobjReadHead As ULCUS84HeadCALRERA = lobjReadOrder.ULCUS84(0)
@@ -59,6 +61,7 @@ Public Class UlcTests
         lobjRead.UpDate()
         Dim lobjList As DataRow = lobjRead.GetULCList(501, 71).Tables(0).Rows(0)
         Assert.Equal("S. and R. Patil", lobjList("OwnerName"))
+        Assert.Equal(1, CInt(lobjList("DocumentType")))
         Assert.Equal("Order checked", lobjReadOrder.getULCORDERList(lobjRead.ULCID).Tables(0).Rows(0)("Remarks"))
 
         lobjRead.Delete()
