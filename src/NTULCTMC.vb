@@ -149,6 +149,7 @@ Public Class NTULCTMC
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(lblnTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "Create", ex.Message)
+            Throw ex
         Finally
         End Try
     End Function

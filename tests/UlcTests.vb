@@ -75,6 +75,8 @@ Public Class UlcTests
         ' Section 19: the US19 detail and the ULD documents are written, the US84 entry is ignored.
         Dim lobjUlc As New NTULCTMC With {.ProposalID = 511, .GroupNo = 3, .OwnerName = "R. Joshi"}
         lobjUlc.Create()
+        ' A save that fails (an owner name too long for its column) is an error to the caller.
+        Assert.ThrowsAny(Of Exception)(Function() New NTULCTMC With {.ProposalID = 512, .OwnerName = New String("x"c, 501)}.Create())
         Dim lobjUS19 As New NTULCORDER With {.ULCID = lobjUlc.ULCID, .UnderSection = NTULCORDER.ULCUnderSection.US19, .OrderNo = "ULC/19/4", .Remarks = ""}
         lobjUS19.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 3, .Area = 420.25})
         lobjUS19.ULCUS84.Add(New ULCUS84Details With {.SurplusArea = 99})
