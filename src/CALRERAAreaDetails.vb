@@ -473,8 +473,8 @@ Public Class CALRERAAreaDetails
 
 
     ''' <summary>
-    ''' Errors are rolled back and logged, not rethrown. The result is never assigned, so it returns
-    ''' Nothing either way.
+    ''' Errors are rolled back and logged, not rethrown, and the result is -1, as a failed
+    ''' CreateAreaDetails gives. On success the result is Nothing.
     ''' </summary>
     Public Function UpdateCALRERAAreaDetails()
         Dim lblnRetVal As Boolean
@@ -533,6 +533,7 @@ Public Class CALRERAAreaDetails
             clsDataAccessFunctions.RollBackTrans(lblnRetVal, "TCDataSource")
 
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAAreaDetails", "UpdateAreaDetails", ex.Message)
+            UpdateCALRERAAreaDetails = -1
 
 
         Finally
@@ -595,6 +596,7 @@ Public Class CALRERAAreaDetails
             clsDataAccessFunctions.RollBackTrans(lblnRetVal, "TCDataSource")
 
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAAreaDetails", "UpdateAreaDetails", ex.Message)
+            UpdateCALRERAAreaDetailByProposalId = -1
 
 
         Finally
@@ -948,7 +950,7 @@ Public Class CALRERAAreaDetails
     ''' <summary>
     ''' Keyed by Id alone. ProposalID and PlotID are not in the SET list, so the row stays with its
     ''' proposal and plot. Id must be loaded first, e.g. by GetMyDetail. Errors are rolled back and
-    ''' logged, not rethrown.
+    ''' logged, not rethrown, and the result is -1; on success it is Nothing.
     ''' </summary>
     Public Function UpdateById()
         Dim lblnRetVal As Boolean
@@ -1000,6 +1002,7 @@ Public Class CALRERAAreaDetails
             clsDataAccessFunctions.RollBackTrans(lblnRetVal, "TCDataSource")
 
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAAreaDetails", "UpdateById", ex.Message)
+            UpdateById = -1
 
 
         Finally

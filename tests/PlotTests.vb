@@ -208,6 +208,11 @@ Public Class PlotTests
         Assert.Equal(585.0, CDbl(lobjGrouped("Plot_Area")))
         Assert.Equal(5.0, CDbl(lobjGrouped("SketchArea")))
         Assert.Equal(1200.0, lobjRead.GetMinimumPlotArea(806))
+        ' An update that fails (remarks too long for their column) answers -1, as a failed create does.
+        lobjRead.Remarks = New String("x"c, 1001)
+        Assert.Equal(-1, CInt(lobjRead.UpdateCALRERAAreaDetails()))
+        Assert.Equal(-1, CInt(lobjRead.UpdateById()))
+        Assert.Equal(-1, CInt(lobjRead.UpdateCALRERAAreaDetailByProposalId(806, 1, "Owner")))
 
         lobjRead.DeleteExtract_AreaDetailByPlotID(806, llExtract)
         Assert.Equal(0, lobjRead.GetCALRERAAreaDetails(806).Tables(0).Rows.Count)
