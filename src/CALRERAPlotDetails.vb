@@ -748,6 +748,7 @@ Public Class CALRERAPlotDetails
 
         Catch Ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "GetPlotDetailsRecord", Ex.Message)
+            Throw
         End Try
 
     End Function

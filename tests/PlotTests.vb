@@ -164,6 +164,9 @@ Public Class PlotTests
         Assert.Equal("Boundaries tally", lobjAll.Rows(0)("SurveyorNote"))
         lobjRead.AreaZone = New String("x"c, 101)
         Assert.Equal(-1L, CLng(lobjRead.UpdatePlotDetails(lobjRead.PlotDetailID)))
+        ' A row the details can't be read from is an error to the caller, not a half-loaded object.
+        Run("INSERT INTO BPTMC_PlotDetails (ProposalID) VALUES (809)")
+        Assert.ThrowsAny(Of Exception)(Function() New CALRERAPlotDetails().GetPlotDetailsRecord(809))
     End Sub
 
     <Fact>
