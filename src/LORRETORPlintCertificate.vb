@@ -399,6 +399,7 @@ Public Class LORRETORPlintCertificate
         Catch ex As Exception
             RollBackTrans(bTrans, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "UpdatePlotDetails", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -440,6 +441,7 @@ Public Class LORRETORPlintCertificate
         Catch ex As Exception
             RollBackTrans(bTrans, "DataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "LORRETORPlotDetails", "UpdatePlotDetails", ex.Message)
+            Throw
         End Try
     End Function
 

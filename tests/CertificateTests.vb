@@ -205,6 +205,10 @@ Public Class CertificateTests
         Assert.Equal(0, lobjRead.GetListofCertificates("T/3", LORRETORPlintCertificate.CertificateTypeEnum.Occupancy).Tables(0).Rows.Count)
         Run("INSERT INTO B_ProjectDetails (ProposalId, TempNo, FileNo) VALUES (@p0, 'T/34', 'F/34') RETURNING ProposalId", liProposal)
         Assert.Equal("F/34", lobjRead.GetListofCertificatesSMC("T/34", piApplicationType:=0).Tables(0).Rows(0)("FileNo"))
+        ' An update that fails (a PCC number too long for its column) is an error to the caller.
+        lobjRead.PCCNo = New String("x"c, 51)
+        Assert.ThrowsAny(Of Exception)(Function() lobjRead.UpdatePllinthDetails())
+        Assert.ThrowsAny(Of Exception)(Function() lobjRead.UpdatePllinthByMsgId(77))
     End Sub
 
     <Fact>
