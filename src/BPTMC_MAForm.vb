@@ -430,9 +430,10 @@ Public Class BPTMC_MAForm
         Catch ex As Exception
             lbTrans = True
             Call DataAccess.clsDataAccessFunctions.RollBackTrans(lbTrans, "DataSource")
-            ' The error is logged and swallowed, and Update returns Nothing in every case. A
-            ' caller cannot tell a failed update from a successful one.
+            ' The error is logged and rethrown, so a caller can tell a failed update from a
+            ' successful one.
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BPTMC_MAForm", "Update", ex.Message)
+            Throw
         Finally
 
         End Try
@@ -492,8 +493,8 @@ Public Class BPTMC_MAForm
             DataAccess.clsDataAccessFunctions.DeleteData(lsSQL.ToString, "TCDataSource", Nothing)
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BPTMC_MAForm", "Delete", ex.Message)
-            ' Like GetMyDetail and unlike the other methods, Delete logs and rethrows, so the
-            ' caller sees the failure.
+            ' Like GetMyDetail and Update and unlike the other methods, Delete logs and rethrows,
+            ' so the caller sees the failure.
             Throw ex
         Finally
             lsSQL = Nothing

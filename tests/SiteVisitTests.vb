@@ -265,6 +265,9 @@ Public Class SiteVisitTests
         lobjRead.Village = "Ward D"
         lobjRead.Update()
         Assert.Equal("Ward D", lobjRead.GetListOfMAForm(liProposal, llId).Rows(0)("Village"))
+        ' An update that fails (a village name too long for its column) is an error to the caller, as a failed delete is.
+        lobjRead.Village = New String("x"c, 201)
+        Assert.ThrowsAny(Of Exception)(Function() lobjRead.Update())
 
         Dim lobjJoined As DataTable = lobjRead.GetMAFormDetails(4, 12).Tables(0)
         Assert.Equal("BCP/1", lobjJoined.Rows(0)("BCPNO"))
