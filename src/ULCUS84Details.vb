@@ -44,7 +44,7 @@ Public Class ULCUS84Details
     Private mdNoDevFSIArea As Double = 0
     Private mdNonAccessArea As Double = 0
     Private miNonAccessIncFSI As Integer = 0
-    Private miNonAccessFSIArea As Integer = 0
+    Private mdNonAccessFSIArea As Double = 0
     Private mdNoDevZoneArea As Double = 0
     Private miNoDevZoneIncFSI As Integer = 0
     Private mdNoDevZoneFSIArea As Double = 0
@@ -386,12 +386,12 @@ Public Class ULCUS84Details
             miNonAccessIncFSI = Value
         End Set
     End Property
-    Public Property NonAccessFSIArea() As Integer
+    Public Property NonAccessFSIArea() As Double
         Get
-            NonAccessFSIArea = miNonAccessFSIArea
+            NonAccessFSIArea = mdNonAccessFSIArea
         End Get
-        Set(ByVal Value As Integer)
-            miNonAccessFSIArea = Value
+        Set(ByVal Value As Double)
+            mdNonAccessFSIArea = Value
         End Set
     End Property
     Public Property NoDevZoneArea() As Double

@@ -91,7 +91,7 @@ Public Class UlcTests
 
         ' Section 84: the US84 detail is written and loaded back; Update writes only the groups flagged as changed.
         Dim lobjUS84 As New NTULCORDER With {.ULCID = 32, .UnderSection = NTULCORDER.ULCUnderSection.US84Order, .OrderNo = "ULC/84/5", .Remarks = ""}
-        lobjUS84.ULCUS84.Add(New ULCUS84Details With {.AreaUnderBLDG = 300, .SurplusArea = 75.5, .OthersDesc = "Well", .US20SchemeDate = #6/1/2001#})
+        lobjUS84.ULCUS84.Add(New ULCUS84Details With {.AreaUnderBLDG = 300, .SurplusArea = 75.5, .NonAccessFSIArea = 12.5, .OthersDesc = "Well", .US20SchemeDate = #6/1/2001#})
         lobjUS84.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 1})
         lobjUS84.create()
         Assert.Equal(1, Count("NT_US19Detail"))
@@ -100,6 +100,7 @@ Public Class UlcTests
         lobjRead.GetULCOrderByID(32)
         Dim lobjDetail As ULCUS84Details = lobjRead.ULCUS84(0)
         Assert.Equal(75.5, lobjDetail.SurplusArea)
+        Assert.Equal(12.5, lobjDetail.NonAccessFSIArea)
         Assert.Equal(#6/1/2001#, lobjDetail.US20SchemeDate)
         Assert.Equal(0, lobjRead.ULCUS19.Count)
         lobjDetail.SurplusArea = 60

@@ -5,7 +5,7 @@ CREATE TABLE dbo.NT_US84Details (ULCOrderID int, AreaUnderBLDG numeric(18,4), La
   DPDate timestamp, RPArea numeric(18,4), RPHandedOver int, RPPossReciptNo varchar(500), RPDate timestamp, US205Area numeric(18,4),
   US205HandedOver int, US205PossReciptNo varchar(500), US205Date timestamp, US215Area numeric(18,4), US215HandedOver int,
   US215PossReciptNo varchar(500), US215Date timestamp, NoDevPlanArea numeric(18,4), NoDevIncFSI int, NoDevFSIArea numeric(18,4),
-  NonAccessArea numeric(18,4), NonAccessIncFSI int, NonAccessFSIArea int, NoDevZoneArea numeric(18,4), NoDevZoneIncFSI int,
+  NonAccessArea numeric(18,4), NonAccessIncFSI int, NonAccessFSIArea numeric(18,4), NoDevZoneArea numeric(18,4), NoDevZoneIncFSI int,
   NoDevZoneFSIArea numeric(18,4), PartiallyAcqArea numeric(18,4), PartiallyAcqIncFSI int, PartiallyAcqFSIArea numeric(18,4),
   Playground numeric(18,4), Garden numeric(18,4), OthersDesc varchar(500), OthersArea numeric(18,4), TotalVacant numeric(18,4),
   Retainable numeric(18,4), SurplusArea numeric(18,4), MarginalExemArea numeric(18,4), MarginalExemOrderNo varchar(500),
