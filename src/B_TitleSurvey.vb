@@ -227,9 +227,10 @@ Public Class B_TitleSurvey
             clsDataAccessFunctions.DeleteData(lsSql.ToString, "TCDataSource", Nothing)
             clsDataAccessFunctions.CommitTrans(lbTrans, "TCDataSource")
         Catch ex As Exception
-            ' The error is logged before the rollback, and it is not rethrown.
+            ' The error is logged before the rollback, and then rethrown.
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_TitleSurvey", "Delete", ex.Message)
             clsDataAccessFunctions.RollBackTrans(lbTrans, "TCDataSource")
+            Throw
         Finally
             lsSql = Nothing
         End Try
