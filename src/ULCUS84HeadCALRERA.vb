@@ -304,6 +304,7 @@ Public Class ULCUS84HeadCALRERA
             Call getULCUS84Details()
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS84Details", "getUS84Details", ex.Message)
+            Throw ex
         End Try
     End Function
 

@@ -68,6 +68,9 @@ Public Class UlcTests
         Assert.Equal(0, lobjRead.GetULCList(501).Tables(0).Rows.Count)
         Assert.Equal(0, Count("NT_ULCOrder"))
         Assert.Equal(0, Count("NT_ULCUnderSection84"))
+        ' A head row that can't be read is an error to the caller, as a failed save or update is.
+        Run("INSERT INTO NT_ULCUnderSection84 (ULCOrderID) VALUES (99)")
+        Assert.ThrowsAny(Of Exception)(Function() New ULCUS84HeadCALRERA().getUS84Head(99))
     End Sub
 
     <Fact>
