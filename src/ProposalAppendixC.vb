@@ -304,7 +304,7 @@ Public Class ProposalAppendixC
     ''' <summary>
     ''' Loads the stored row for the given proposal into this object's properties. If no row
     ''' exists, the properties keep whatever values they already had, so a reused instance is
-    ''' not reset. Errors are logged and not rethrown, and the result is always Nothing.
+    ''' not reset. Errors are logged and rethrown, and the result is always Nothing.
     ''' </summary>
     Public Function GetDetailByProposalId(ByVal piProposalID As Long)
         Dim lsSql As String
@@ -324,6 +324,7 @@ Public Class ProposalAppendixC
             End If
         Catch ex As Exception
             ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "BP_Project_AnnexureC", "GetDetailById", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             lodt = Nothing

@@ -179,6 +179,9 @@ Public Class LegacyProposalTests
         Dim lobjUpdated As New ProposalAppendixC
         lobjUpdated.GetDetailByProposalId(lobjAnnexure.ProposalId)
         Assert.Empty(Differences(lobjLoaded, lobjUpdated))
+        ' A row that can't be read is an error to the caller, as a failed save or update is.
+        Run("INSERT INTO BP_Project_AnnexureC (ProposalId) VALUES (42)")
+        Assert.ThrowsAny(Of Exception)(Function() New ProposalAppendixC().GetDetailByProposalId(42))
     End Sub
 
     <Theory>
