@@ -500,6 +500,7 @@ Partial Public Class ProposalAppendixA
                                     piOldApplicantId & "," & piNewApplicantId & "," & _
                                     "'" & Replace(psApplicantName, "'", "''") & "'" & "," & piApplicantType
                 Call GetValue(sSqlString, "DataSource", Nothing)
+                UpdateNewApplicantDetails = True
 
             End If
 
