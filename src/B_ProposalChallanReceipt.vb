@@ -465,6 +465,7 @@ Public Class B_ProposalChallanReceipt
             ID = clsDataAccessFunctions.AddData(lsSQL.ToString, "B_ProposalChallanReceipt", "TCDataSource")
             clsDataAccessFunctions.CommitTrans(blnIsTrans, "DataSource")
         Catch ex As Exception
+            clsDataAccessFunctions.RollBackTrans(blnIsTrans, "DataSource")
             ' A caller that catches the rethrown exception sees ID = -1.
             ID = -1
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "BP_ChallanReceipt", "Create", ex.Message)
@@ -686,7 +687,7 @@ Public Class B_ProposalChallanReceipt
         lstrSQL += " WHERE BPC.PRoposalId = " & mliProposalID
 
         ' With no SortOrder, rows are ordered by ChallanId. An Orderby value other than ASCENDING
-        ' or DESCENDING adds no ORDER BY at all.
+        ' or DESCENDING adds no ORDER BY, unless SortOrder ends in its own ASC or DESC.
         If (Len(Trim(SortOrder)) <> 0) Then
             ' Only a comma-separated list of names made of word characters, dots and square
             ' brackets passes, each with an optional ASC or DESC. "BPCR.PaymentDate, [ReceiptNo]"
@@ -697,8 +698,11 @@ Public Class B_ProposalChallanReceipt
             End If
 
             ' The direction from Orderby is appended once after the whole SortOrder text, so in
-            ' SQL it applies only to the last column listed.
-            If (Orderby = SortOrderEnum.ASCENDING) Then
+            ' SQL it applies only to the last column listed. When that column carries its own ASC
+            ' or DESC, nothing is appended and its own direction stands.
+            If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                lstrSQL = lstrSQL + " order by " + SortOrder
+            ElseIf (Orderby = SortOrderEnum.ASCENDING) Then
                 lstrSQL = lstrSQL + " order by " + SortOrder + " ASC"
             ElseIf (Orderby = SortOrderEnum.DESCENDING) Then
                 lstrSQL = lstrSQL + " order by " + SortOrder + " DESC"

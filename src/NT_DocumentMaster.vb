@@ -1550,6 +1550,8 @@ Public Class NT_DocumentMaster
 
             If lblnStatus = True Then
                 clsDataAccessFunctions.CommitTrans(lblnIsTrans)
+            Else
+                clsDataAccessFunctions.RollBackTrans(lblnIsTrans)
             End If
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(lblnIsTrans)
@@ -1627,6 +1629,7 @@ Public Class NT_DocumentMaster
             clsDataAccessFunctions.CommitTrans(lblnIsTrans)
 
         Catch ex As Exception
+            clsDataAccessFunctions.RollBackTrans(lblnIsTrans)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_DocumentMaster", "UpdateDocChecklist", ex.Message())
             Throw ex
         Finally

@@ -123,6 +123,8 @@ Public Class ChallanTests
         Assert.Equal(700.0, lobjHeads.GetTotalBudgetHeadAmt(12, liDevelopment, "1"))
         Assert.Equal(700.0, lobjHeads.GetTotalBudgetHeadPaidAmt(12, liDevelopment, "1,2"))
         Assert.Equal(1700.0, lobjChallan.GetTotalBudgetHeadAmtById(liScrutiny & "," & liDevelopment, 12))
+        ' A total the database could not work out (here the heads are named, not numbered) is an error, not a zero total.
+        Assert.ThrowsAny(Of Exception)(Function() lobjChallan.GetTotalBudgetHeadAmtById("Scrutiny Fee", 12))
         Assert.Equal(1500.0, lobjHeads.GetTotalPenalityAmt(12, clsEnums.enChallanType.Scrutiny))
     End Sub
 
@@ -191,6 +193,8 @@ Public Class ChallanTests
 
         Dim lobjSchedule2 As New B_ProposalChPaySch
         Assert.Equal(2, lobjSchedule2.GetInstallmentList(liChallan).Tables(0).Rows.Count)
+        ' A sort column that carries its own direction keeps it.
+        Assert.Equal("2,1", Column(New B_ProposalChPaySch().GetInstallmentList(liChallan, SortOrder:="InstallmentNo DESC"), "InstallmentNo"))
         lobjSchedule2.GetCurrentUnpaidInstallment(liChallan)
         Assert.Equal(lobjSchedules(0).ID, lobjSchedule2.ID)
 

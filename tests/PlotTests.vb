@@ -164,6 +164,9 @@ Public Class PlotTests
         Assert.Equal("Boundaries tally", lobjAll.Rows(0)("SurveyorNote"))
         lobjRead.AreaZone = New String("x"c, 101)
         Assert.Equal(-1L, CLng(lobjRead.UpdatePlotDetails(lobjRead.PlotDetailID)))
+        ' A row the details can't be read from is an error to the caller, not a half-loaded object.
+        Run("INSERT INTO BPTMC_PlotDetails (ProposalID) VALUES (809)")
+        Assert.ThrowsAny(Of Exception)(Function() New CALRERAPlotDetails().GetPlotDetailsRecord(809))
     End Sub
 
     <Fact>
@@ -208,6 +211,11 @@ Public Class PlotTests
         Assert.Equal(585.0, CDbl(lobjGrouped("Plot_Area")))
         Assert.Equal(5.0, CDbl(lobjGrouped("SketchArea")))
         Assert.Equal(1200.0, lobjRead.GetMinimumPlotArea(806))
+        ' An update that fails (remarks too long for their column) answers -1, as a failed create does.
+        lobjRead.Remarks = New String("x"c, 1001)
+        Assert.Equal(-1, CInt(lobjRead.UpdateCALRERAAreaDetails()))
+        Assert.Equal(-1, CInt(lobjRead.UpdateById()))
+        Assert.Equal(-1, CInt(lobjRead.UpdateCALRERAAreaDetailByProposalId(806, 1, "Owner")))
 
         lobjRead.DeleteExtract_AreaDetailByPlotID(806, llExtract)
         Assert.Equal(0, lobjRead.GetCALRERAAreaDetails(806).Tables(0).Rows.Count)

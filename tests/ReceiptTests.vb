@@ -78,6 +78,9 @@ Public Class ReceiptTests
         Assert.Equal("R/1", Column(lobjReceipt.GetReconciliationChallan(liProposal, "BPCR.PaymentDate, ReceiptNo").Tables(0), "ReceiptNo"))
         ' A sort text that is not a list of column names is refused before any SQL runs.
         Assert.Throws(Of ArgumentException)(Function() lobjReceipt.GetReconciliationChallan(liProposal, "ReceiptNo; DELETE FROM Person"))
+        ' A receipt that cannot be written leaves no transaction open behind it.
+        Assert.ThrowsAny(Of Exception)(Function() NewReceipt(llChallan, New String("R"c, 51)))
+        Assert.False(RALNETEC.DataAccess.clsDataAccessFunctions.RollBackTrans(True, "DataSource"))
     End Sub
 
     <Fact>
@@ -112,6 +115,8 @@ Public Class ReceiptTests
         Assert.Equal(CStr(llFirst), Column(lobjDone, "ReceiptID"))
         Assert.Equal(liProposal, CInt(lobjDone.Rows(0)("ProposalID")))
         Assert.Equal(CStr(llSecond), Column(lobjReceipt.GetReceiptByReconcileStatus(0).Tables(0), "ReceiptID"))
+        ' A sort column that carries its own direction keeps it.
+        Assert.Equal("R/31,R/22,R/21", Column(lobjReceipt.GetReconciliationChallan(liProposal, "ReceiptNo DESC").Tables(0), "ReceiptNo"))
 
         ' One receipt of the challan by its id; none by an id it doesn't hold.
         Assert.Equal("R/22", Column(lobjReceipt.getReconcilationChallanByID(llChallan, llSecond).Tables(0), "ReceiptNo"))
@@ -312,6 +317,8 @@ Public Class ReceiptTests
         lobjLoaded.GetReconciliationChallan(8)
         Assert.Equal("CQ-1", lobjLoaded.DraftChqNo)
         Assert.Equal(#3/9/2024#, lobjLoaded.ReconcileDate)
+        ' A proposal with no reconciled challan is an error to the caller, not an object left as it was.
+        Assert.ThrowsAny(Of Exception)(Function() New LORRETORReconChallan().GetReconciliationChallan(9))
         lobjLoaded.ChallanAmount = 750
         lobjLoaded.UpdateReconciliationChallan(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalIDwithChallanID, 8, 81)
 
@@ -329,6 +336,9 @@ Public Class ReceiptTests
         Dim lobjMany As LORRETORReconChallan() = lobjLoaded.GetReconciliationChallanRecord(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalID, 8)
         Assert.Equal(2, lobjMany.Length)
         Assert.Equal("L/81,L/82", String.Join(",", lobjMany.Where(Function(o) o IsNot Nothing).OrderBy(Function(o) o.ChallanId).Select(Function(o) o.ChallanNo)))
+        ' An update the database refuses is an error to the caller, after its rollback.
+        lobjOne.ChallanNo = New String("L"c, 51)
+        Assert.ThrowsAny(Of Exception)(Function() lobjOne.UpdateReconciliationChallan(LORRETORReconChallan.FetchReconciliationChallanListbyCriteria.ProposalIDwithChallanID, 8, 81))
     End Sub
 
 End Class

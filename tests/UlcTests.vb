@@ -41,6 +41,8 @@ Public Class UlcTests
         Dim lobjRead As New NTULCTMC
         lobjRead.GetULCByID(501, 71, 1)
         Assert.Equal(lobjUlc.ULCID, lobjRead.ULCID)
+        Assert.Equal("S. Patil", lobjRead.OwnerName)
+        Assert.Equal(NTULCTMC.enDocumentType.Extract712, lobjRead.DocumentType)
         Dim lobjReadOrder As NTULCORDERTMC = lobjRead.ULCORDER(0)
         Assert.Equal("ULC/84/12", lobjReadOrder.OrderNo)
         Dim lobjReadHead As ULCUS84HeadCALRERA = lobjReadOrder.ULCUS84(0)
@@ -59,12 +61,16 @@ Public Class UlcTests
         lobjRead.UpDate()
         Dim lobjList As DataRow = lobjRead.GetULCList(501, 71).Tables(0).Rows(0)
         Assert.Equal("S. and R. Patil", lobjList("OwnerName"))
+        Assert.Equal(1, CInt(lobjList("DocumentType")))
         Assert.Equal("Order checked", lobjReadOrder.getULCORDERList(lobjRead.ULCID).Tables(0).Rows(0)("Remarks"))
 
         lobjRead.Delete()
         Assert.Equal(0, lobjRead.GetULCList(501).Tables(0).Rows.Count)
         Assert.Equal(0, Count("NT_ULCOrder"))
         Assert.Equal(0, Count("NT_ULCUnderSection84"))
+        ' A head row that can't be read is an error to the caller, as a failed save or update is.
+        Run("INSERT INTO NT_ULCUnderSection84 (ULCOrderID) VALUES (99)")
+        Assert.ThrowsAny(Of Exception)(Function() New ULCUS84HeadCALRERA().getUS84Head(99))
     End Sub
 
     <Fact>
@@ -72,6 +78,8 @@ Public Class UlcTests
         ' Section 19: the US19 detail and the ULD documents are written, the US84 entry is ignored.
         Dim lobjUlc As New NTULCTMC With {.ProposalID = 511, .GroupNo = 3, .OwnerName = "R. Joshi"}
         lobjUlc.Create()
+        ' A save that fails (an owner name too long for its column) is an error to the caller.
+        Assert.ThrowsAny(Of Exception)(Function() New NTULCTMC With {.ProposalID = 512, .OwnerName = New String("x"c, 501)}.Create())
         Dim lobjUS19 As New NTULCORDER With {.ULCID = lobjUlc.ULCID, .UnderSection = NTULCORDER.ULCUnderSection.US19, .OrderNo = "ULC/19/4", .Remarks = ""}
         lobjUS19.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 3, .Area = 420.25})
         lobjUS19.ULCUS84.Add(New ULCUS84Details With {.SurplusArea = 99})
@@ -86,7 +94,7 @@ Public Class UlcTests
 
         ' Section 84: the US84 detail is written and loaded back; Update writes only the groups flagged as changed.
         Dim lobjUS84 As New NTULCORDER With {.ULCID = 32, .UnderSection = NTULCORDER.ULCUnderSection.US84Order, .OrderNo = "ULC/84/5", .Remarks = ""}
-        lobjUS84.ULCUS84.Add(New ULCUS84Details With {.AreaUnderBLDG = 300, .SurplusArea = 75.5, .OthersDesc = "Well", .US20SchemeDate = #6/1/2001#})
+        lobjUS84.ULCUS84.Add(New ULCUS84Details With {.AreaUnderBLDG = 300, .SurplusArea = 75.5, .NonAccessFSIArea = 12.5, .OthersDesc = "Well", .US20SchemeDate = #6/1/2001#})
         lobjUS84.ULCUS19.Add(New ULCUS19Detail With {.Exemptions = 1})
         lobjUS84.create()
         Assert.Equal(1, Count("NT_US19Detail"))
@@ -95,6 +103,7 @@ Public Class UlcTests
         lobjRead.GetULCOrderByID(32)
         Dim lobjDetail As ULCUS84Details = lobjRead.ULCUS84(0)
         Assert.Equal(75.5, lobjDetail.SurplusArea)
+        Assert.Equal(12.5, lobjDetail.NonAccessFSIArea)
         Assert.Equal(#6/1/2001#, lobjDetail.US20SchemeDate)
         Assert.Equal(0, lobjRead.ULCUS19.Count)
         lobjDetail.SurplusArea = 60
