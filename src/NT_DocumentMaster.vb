@@ -1263,6 +1263,7 @@ Public Class NT_DocumentMaster
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(lblnIsTrans, psDatasource)
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_DocumentMaster", "SaveDocmentCheckList", ex.Message())
+            Throw ex
         Finally
             lsbSql = Nothing
         End Try
@@ -1278,6 +1279,7 @@ Public Class NT_DocumentMaster
             Next
         Catch ex As Exception
             clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates", "NT_DocumentMaster", "Save", ex.Message())
+            Throw ex
         Finally
             lsbSql = Nothing
         End Try

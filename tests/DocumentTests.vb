@@ -122,6 +122,9 @@ Public Class DocumentTests
         ' Without a version every version's row is changed, each keeping its own version.
         lobjChecklist.SaveDocmentCheckList(80, 5, -1, -1, 4, NewCase)
         Assert.Equal(2L, clsDataAccessFunctions.GetValue("SELECT COUNT(*) FROM NT_Document_CheckList WHERE PageNo = 4 AND Version IN (1, 2)", "TCDataSource"))
+
+        ' A row that cannot be written reaches the caller.
+        Assert.ThrowsAny(Of Exception)(Sub() lobjChecklist.SaveDocmentCheckList(80, 6, 1, 0, 3, NewCase, psReferanceNo:=New String("x"c, 101)))
     End Sub
 
     <Fact>
