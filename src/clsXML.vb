@@ -49,8 +49,8 @@ Partial Public Class clsXML
 
     ''' <summary>
     ''' Updates the text of an existing node or creates one. It does nothing unless LoadXML has
-    ''' run, and every exception is swallowed. "ROOT" and "NA" act as markers for "document
-    ''' root" and "not given".
+    ''' run. Returns True once done and False when it raises, as SaveXML does. "ROOT" and "NA"
+    ''' act as markers for "document root" and "not given".
     ''' </summary>
     Public Function addNode(ByVal psNodeName As String, _
                 ByVal psNodeText As String, _
@@ -79,6 +79,7 @@ Partial Public Class clsXML
 
 
             If Not mbFileExists Then Exit Function
+            addNode = True
 
             objRoot = objXML.documentElement
 
@@ -246,7 +247,7 @@ FoundNode:
                     lIXMLNode = objXML.createNode(1, psNodeName, "")
                     lIXMLNode.text = psNodeText
                     ' A Nothing parent raises here, and the Catch leaves the document as it
-                    ' was.
+                    ' was and answers False.
                     lIXMLNode = lIXMLParentNode.appendChild(lIXMLNode)
                 End If
             Else
@@ -259,6 +260,7 @@ FoundNode:
             End If
 
         Catch ex As Exception
+            addNode = False
         Finally
         End Try
     End Function

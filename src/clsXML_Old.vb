@@ -47,8 +47,8 @@ LoadXML_Err:
     ''' <summary>
     ''' Adds an element psNodeName with text psNodeText under psParentNode, or updates the text
     ''' when a matching element already exists. "NA" means the option is unused. psID is matched
-    ''' against the first attribute of an element, never against an attribute by name. All
-    ''' errors are swallowed, so callers cannot tell a failed add from a successful one.
+    ''' against the first attribute of an element, never against an attribute by name. Returns
+    ''' True once the node is added or updated and False when that raises, as SaveXML does.
     ''' </summary>
     Public Function addNode(ByVal psNodeName As String, ByVal psNodeText As String, Optional ByVal psParentNode As String = "ROOT", Optional ByVal psID As String = "NA", Optional ByVal pbIsChild As Boolean = False, Optional ByVal psParentNodeOfParent As String = "NA", Optional ByVal psAttributeOfParentNode As String = "NA", Optional ByVal psElementAttributeName As String = "Name")
         Dim rootNode As MSXML2.IXMLDOMNode
@@ -249,9 +249,11 @@ LoadXML_Err:
             If newNode Is Nothing Then newNode = objRoot.getElementsByTagName(psNodeName).item(0)
             newNode.text = psNodeText
         End If
+        addNode = True
         Exit Function
 
 addNode_Err:
+        addNode = False
 
 addNode_Exit:
 

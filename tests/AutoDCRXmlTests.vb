@@ -77,7 +77,8 @@ Public Class AutoDCRXmlTests
         Assert.Equal(0, lvCount)
         Assert.ThrowsAny(Of Exception)(Sub() lobjXml.addAttribute("NOSUCHNODE", "Checked", "Y"))
 
-        lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
+        Assert.True(lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS"))
+        Assert.False(lobjXml.addNode("NOTE", "n1", "NOPARENT"))
         lobjXml.RemoveNode("RECHARGING_PIT")
         lobjXml.addNode("REMARK", "checked", "DISCRETION", "Scooter", True)
         lobjXml.addNode("NOTE", "n1", "DISCRETION", "D2", False, "DISCRETIONS")
@@ -266,16 +267,16 @@ Public Class AutoDCRXmlTests
         File.Delete(lsPath)
     End Sub
 
-    ''' <summary>An edit whose parent node is missing raises inside addNode; it is swallowed and the
-    ''' document stays as it was, so later edits and SaveXML still work.</summary>
+    ''' <summary>An edit whose parent node is missing raises inside addNode, which answers False and
+    ''' leaves the document as it was, so later edits and SaveXML still work.</summary>
     <Fact>
     Public Sub AddNodeUnderMissingParentChangesNothing()
         Dim lsPath As String = DataFile("AutoDCR.xml", True)
         Dim lobjXml As New clsXML
         lobjXml.XMLFilePath = lsPath
         lobjXml.LoadXML()
-        lobjXml.addNode("NOTE", "n1", "NOPARENT")
-        lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS")
+        Assert.False(lobjXml.addNode("NOTE", "n1", "NOPARENT"))
+        Assert.True(lobjXml.addNode("ZONE", "R2", "PLOT_DETAILS"))
         lobjXml.SaveXML()
 
         Dim lobjReloaded As New clsXML
