@@ -560,9 +560,14 @@ Public Class NTULCTMC
                             Optional ByVal piDocumentType As Integer = -1) As Boolean
         Dim lstrSQL As New StringBuilder
         Try
-            ' Only plProposalID is used, so every NT_ULC row of the proposal is deleted. False is
-            ' returned on error.
+            ' A given extract detail or document type narrows the delete. False is returned on error.
             lstrSQL.Append(" DELETE FROM NT_ULC WHERE ProposalID =  ").Append(plProposalID)
+            If plExtractDetailID <> -1 Then
+                lstrSQL.Append(" AND ExtractDetailID = ").Append(plExtractDetailID)
+            End If
+            If piDocumentType <> -1 Then
+                lstrSQL.Append(" AND DocumentType = ").Append(piDocumentType)
+            End If
             Return clsDataAccessFunctions.DeleteData(lstrSQL.ToString, "TCDataSource", Nothing)
 
         Catch ex As Exception

@@ -238,6 +238,13 @@ Public Class UlcTests
         Assert.Equal(1, lobjUlc.GetULCList(701).Tables(0).Rows.Count)
         Assert.Equal(1, Count("NT_ULCOrder"))
         Assert.Equal(0, Count("NT_US19Detail"))
+
+        ' DeleteULCByID removes only the rows of the extract detail and document type it is given.
+        lobjUlc.DeleteULCByID(701, 93)
+        lobjUlc.DeleteULCByID(701, piDocumentType:=NTULCTMC.enDocumentType.PRC)
+        Assert.Equal(1, lobjUlc.GetULCList(701).Tables(0).Rows.Count)
+        lobjUlc.DeleteULCByID(701, 92, NTULCTMC.enDocumentType.Extract712)
+        Assert.Equal(0, lobjUlc.GetULCList(701).Tables(0).Rows.Count)
     End Sub
 
     <Fact>
