@@ -102,8 +102,8 @@ Public Class B_TitleSurvey
         End Set
     End Property
     ''' <summary>
-    ''' Inserts the header and stores the new key in Id. Errors are only logged, so Id is unchanged
-    ''' after a failure. The function returns Nothing.
+    ''' Inserts the header and stores the new key in Id. Errors are logged and rethrown, as Update
+    ''' does. The function returns Nothing.
     ''' </summary>
     Public Function Save()
 
@@ -115,6 +115,7 @@ Public Class B_TitleSurvey
             miId = clsDataAccessFunctions.AddData(lsSql, "B_TitleSurvey", "TCDataSource", Nothing)
         Catch ex As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_TitleSurvey", "Save", ex.Message)
+            Throw
         Finally
 
         End Try

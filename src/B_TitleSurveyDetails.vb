@@ -70,9 +70,8 @@ Public Class B_TitleSurveyDetails
         End Set
     End Property
     ''' <summary>
-    ''' Inserts this line and stores the new key in Id. Errors are logged and not rethrown, so on
-    ''' failure Id keeps its old value and the caller gets no signal. The function returns Nothing
-    ''' in every case.
+    ''' Inserts this line and stores the new key in Id. Errors are logged and rethrown. The function
+    ''' returns Nothing.
     ''' </summary>
     Public Function Save()
         Try
@@ -85,6 +84,7 @@ Public Class B_TitleSurveyDetails
             miId = clsDataAccessFunctions.AddData(lsSql, "B_TitleSurveyDetails", "TCDataSource", Nothing)
         Catch ex As Exception
             Call clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "B_TitleSurveyDetails", "Save", ex.Message)
+            Throw
         Finally
         End Try
     End Function

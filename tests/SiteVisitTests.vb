@@ -312,6 +312,10 @@ Public Class SiteVisitTests
         lobjLines.DeleteByParentID(lobjSurvey.Id)
         lobjRead.DeleteByID(lobjSurvey.Id)
         Assert.Equal(0, lobjRead.GetTitleSurvey(921).Rows.Count)
+
+        ' A header or line that cannot be inserted reaches the caller.
+        Assert.ThrowsAny(Of Exception)(Function() New B_TitleSurvey With {.ProposalId = 921, .SurveyNo = New String("S"c, 101)}.Save())
+        Assert.ThrowsAny(Of Exception)(Function() New B_TitleSurveyDetails With {.ParentId = 1, .DocumentNumber = New String("D"c, 201)}.Save())
     End Sub
 
 End Class
